@@ -1,0 +1,33 @@
+Option Strict On
+Option Explicit On 
+Namespace AutoFTPManager
+Public Class SimpleThread
+    ''' <summary>
+    ''' Returns the thread unstarted. The ByRef reference is copied into Args, so a reassignment by
+    ''' the delegate never reaches the caller.
+    ''' </summary>
+    Public Shared Function CreateThread(ByVal s As delSynchronize, ByRef objMainThread As clsSynchThreading) As System.Threading.Thread
+        Dim args As New Args()
+        args.objDelFun = s
+        args.objThread = objMainThread
+        Dim t As New Threading.Thread(AddressOf args.work)
+        Return t
+    End Function
+
+    Private Class Args
+        Public iType As Integer
+        Public objThread As clsSynchThreading
+        Public objDelFun As delSynchronize
+        Public Sub New()
+        End Sub
+
+
+        Public Sub work()
+            objDelFun.Invoke(objThread)
+        End Sub
+    End Class
+
+    Public Delegate Function delSynchronize(ByRef objMainThread As clsSynchThreading) As Object
+
+End Class
+End Namespace
