@@ -36,13 +36,6 @@ Partial Public Class cFMControls
         Delete
     End Enum
 
-    Private Enum ConfirmActionForOpenRemoteFile
-        No
-        Yes
-        [Resume]
-        Cancel
-    End Enum
-
 #End Region
 
 #Region " File Manager Control Events"

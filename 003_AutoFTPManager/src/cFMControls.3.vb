@@ -115,7 +115,6 @@ Partial Public Class cFMControls : Inherits Control
     Dim m_bShowMsgAgain As Boolean = True
     Private m_oFrmOneTimeMsg As New frmOneTimeMsg
     Dim m_bDragUpload As Boolean = False
-    Private objOpenFileFTP As New CSocksFTPEngine
     Dim oTime As New clsTimeBiasDetector
     Dim imgIconCombolist As New System.Windows.Forms.ImageList
     Dim imgRemoteIconcombolist As New System.Windows.Forms.ImageList

@@ -18,8 +18,6 @@ Partial Public Class frmMain
 #End Region
 #Region " Private Properties "
     ' Made Private to eliminate NewEntry creation.
-    Private Property oFrmCleanup() As frmRemoteCleanUp
-    Private Property lstProfile() As System.Windows.Forms.ListView
 #End Region
 
     ' Handles Clear Action Toolbar option to Clear Actions from GUI

@@ -41,7 +41,7 @@ Partial Public Class frmMain
     ''' 10000 ms interval, so Elapsed fires every ten seconds once the timer is enabled.
     ''' </summary>
     Private WithEvents m_Win98Timer As New System.Timers.Timer(10000)
-    Private lstProfileWndProc As clsLstProfile.SubClassing
+    Private WithEvents lstProfileWndProc As clsLstProfile.SubClassing
 
 #End Region
 

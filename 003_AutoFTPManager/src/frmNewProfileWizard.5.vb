@@ -5,7 +5,6 @@ Imports AutoFTPManager.AFMGetRemoteDirectory.modConnectForProfile
 Namespace AutoFTPManager
 Partial Public Class frmNewProfileWizard
 	Inherits System.Windows.Forms.Form
-	Dim objFTP As CSocksFTPEngine = New CSocksFTPEngine
 
 	''' <summary>
 	''' The numbering differs from SelectedPanelEnum for the same names, for example SynchFolder 4
