@@ -13,7 +13,7 @@ namespace USECABLib {
     [System.Runtime.InteropServices.ComSourceInterfacesAttribute("USECABLib._IMSCabEvents\0\0")]
     [System.Runtime.InteropServices.GuidAttribute("192C8833-1BB0-4545-9CA3-E76C14CC4089")]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public class MSCabClass : IMSCab, MSCab, _IMSCabEvents_Event, IRegistration {
+    public partial class MSCabClass : IMSCab, MSCab, _IMSCabEvents_Event, IRegistration {
         /// <summary>
         /// With ClassInterfaceType.None, these extern members have no bodies of their own. The
         /// runtime forwards each call to the interface that declares it, so signatures and
