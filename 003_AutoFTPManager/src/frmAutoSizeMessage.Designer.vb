@@ -21,6 +21,9 @@ Partial Class frmAutoSizeMessage
     'Do not modify it using the code editor.
     Friend WithEvents btnOk As System.Windows.Forms.Button
     Friend WithEvents picHidden As System.Windows.Forms.PictureBox
+    Friend WithEvents btnYes As System.Windows.Forms.Button
+    Friend WithEvents btnNo As System.Windows.Forms.Button
+    Friend WithEvents picIcon As System.Windows.Forms.PictureBox
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmAutoSizeMessage))
@@ -28,6 +31,9 @@ Partial Class frmAutoSizeMessage
         Me.chkShowAgain = New System.Windows.Forms.CheckBox()
         Me.btnOk = New System.Windows.Forms.Button()
         Me.picHidden = New System.Windows.Forms.PictureBox()
+        Me.btnYes = New System.Windows.Forms.Button()
+        Me.btnNo = New System.Windows.Forms.Button()
+        Me.picIcon = New System.Windows.Forms.PictureBox()
         Me.SuspendLayout()
         '
         'lblResizeTest
@@ -67,10 +73,42 @@ Partial Class frmAutoSizeMessage
         Me.picHidden.TabStop = False
         Me.picHidden.Visible = False
         '
+        'btnYes
+        '
+        Me.btnYes.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnYes.DialogResult = System.Windows.Forms.DialogResult.Yes
+        Me.btnYes.Location = New System.Drawing.Point(91, 54)
+        Me.btnYes.Name = "btnYes"
+        Me.btnYes.TabIndex = 5
+        Me.btnYes.Text = "&Yes"
+        Me.btnYes.Visible = False
+        '
+        'btnNo
+        '
+        Me.btnNo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnNo.DialogResult = System.Windows.Forms.DialogResult.No
+        Me.btnNo.Location = New System.Drawing.Point(172, 54)
+        Me.btnNo.Name = "btnNo"
+        Me.btnNo.TabIndex = 6
+        Me.btnNo.Text = "&No"
+        Me.btnNo.Visible = False
+        '
+        'picIcon
+        '
+        Me.picIcon.Location = New System.Drawing.Point(8, 7)
+        Me.picIcon.Name = "picIcon"
+        Me.picIcon.Size = New System.Drawing.Size(32, 32)
+        Me.picIcon.TabIndex = 7
+        Me.picIcon.TabStop = False
+        Me.picIcon.Visible = False
+        '
         'frmAutoSizeMessage
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(257, 86)
+        Me.Controls.Add(Me.picIcon)
+        Me.Controls.Add(Me.btnNo)
+        Me.Controls.Add(Me.btnYes)
         Me.Controls.Add(Me.picHidden)
         Me.Controls.Add(Me.btnOk)
         Me.Controls.Add(Me.chkShowAgain)

@@ -1,12 +1,14 @@
 Namespace AutoFTPManager
 ''' <summary>
 ''' Notice dialog that sizes itself to one fixed message, chosen by message ID, and saves the user's
-''' "show again" choice on OK.
+''' "show again" choice on OK. The message catalogue (cAFM_Msg_Manager) shows its texts in it too,
+''' with OK or Yes/No buttons and an icon.
 ''' </summary>
 Public Class frmAutoSizeMessage
     Inherits System.Windows.Forms.Form
     Private m_iMessageID As AFMCustomMessages
     Private m_sCaption As String
+    Private m_bCatalogueMessage As Boolean
     Public Sub New(ByVal iMessageID As AFMCustomMessages, ByRef oWin32Window As System.Windows.Forms.IWin32Window)
         MyBase.New()
 
@@ -20,6 +22,46 @@ Public Class frmAutoSizeMessage
         m_iMessageID = iMessageID
         m_sCaption = GetMessageForMessageID()
         Resize_messageBox()
+    End Sub
+    ''' <summary>
+    ''' A text of the message catalogue. The buttons close the form with their DialogResult; a
+    ''' Yes/No message has no close box, so the answer is Yes or No. Nothing is saved.
+    ''' </summary>
+    Public Sub New(ByVal sText As String, ByVal eButtons As MessageBoxButtons, ByVal eIcon As MessageBoxIcon)
+        MyBase.New()
+        InitializeComponent()
+        m_bCatalogueMessage = True
+        m_sCaption = sText
+        Resize_messageBox()
+        Select Case eIcon
+            Case MessageBoxIcon.Question
+                picIcon.Image = SystemIcons.Question.ToBitmap()
+            Case MessageBoxIcon.Warning
+                picIcon.Image = SystemIcons.Warning.ToBitmap()
+            Case MessageBoxIcon.Error
+                picIcon.Image = SystemIcons.Error.ToBitmap()
+            Case MessageBoxIcon.Information
+                picIcon.Image = SystemIcons.Information.ToBitmap()
+        End Select
+        If Not picIcon.Image Is Nothing Then
+            picIcon.Visible = True
+            Me.Width = Me.Width + picIcon.Width + 8
+            lblResizeTest.Left = picIcon.Right + 8
+            If lblResizeTest.Height < picIcon.Height Then
+                Me.Height = Me.Height + picIcon.Height - lblResizeTest.Height
+            End If
+        End If
+        If eButtons = MessageBoxButtons.YesNo Then
+            btnOk.Visible = False
+            btnYes.Visible = True
+            btnNo.Visible = True
+            AcceptButton = btnYes
+            ControlBox = False
+        Else
+            btnOk.DialogResult = System.Windows.Forms.DialogResult.OK
+            AcceptButton = btnOk
+            CancelButton = btnOk
+        End If
     End Sub
     Public Function Resize_messageBox()
         Dim l_font_Size As Single
@@ -58,9 +100,9 @@ Public Class frmAutoSizeMessage
         ' keep an image.
         l_graphic = Graphics.FromImage(l_image)
         l_SizeF = l_graphic.MeasureString(m_sCaption, lblResizeTest.Font)
-        ' This is the average width of one character across the whole caption, CR and LF included.
-        ' The caption must not be empty.
-        l_CharSizeF.Width = l_SizeF.Width / m_sCaption.Length
+        ' The measured width is that of the widest row, so the average width of one character is
+        ' taken over the longest row. The caption must not be empty.
+        l_CharSizeF.Width = l_SizeF.Width / l_int_Max_Char_length_per_Line
         If l_int_No_of_Lines > 0 Then
             l_CharSizeF.Height = l_SizeF.Height / l_int_No_of_Lines
         Else
@@ -126,7 +168,9 @@ Public Class frmAutoSizeMessage
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOk.Click
-        RegSaveCustomMsgSettings(m_iMessageID, chkShowAgain.Checked)
+        If Not m_bCatalogueMessage Then
+            RegSaveCustomMsgSettings(m_iMessageID, chkShowAgain.Checked)
+        End If
         Me.Close()
     End Sub
 
@@ -137,16 +181,17 @@ Public Class frmAutoSizeMessage
         End Select
     End Function
 
-    ''' <summary>
-    ''' Only USE_MDTM_FOR_SYNCH_TIME_RULE has text. Any other ID leaves the caption Nothing, and
-    ''' Resize_messageBox then fails on Split.
-    ''' </summary>
     Private Function GetMessageForMessageID() As String
         Select Case m_iMessageID
             Case AFMCustomMessages.USE_MDTM_FOR_SYNCH_TIME_RULE
                 ' The trailing vbCrLf and spaces make a second row, which adds one line of height
                 ' below the text.
                 GetMessageForMessageID = "It is recommended that you enable the option- Use Time Zone Difference for better synchronization." & vbCrLf & "                                                "
+            Case AFMCustomMessages.AFMMSGTimeSelectCommand, AFMCustomMessages.Remote_file_times_are_probably_shifted_by_different_hours
+                GetMessageForMessageID = "The rules for newer files compare the times of local and remote files." & vbCrLf & _
+                    "Remote file times are probably shifted by some hours, for example when the server" & vbCrLf & _
+                    "is in another time zone. Please set the time zone difference (Set Time Zone Difference...)" & vbCrLf & _
+                    "so that the right files are transferred."
         End Select
     End Function
 

@@ -1,4 +1,4 @@
-Namespace AutoFTPManager
+Namespace AutoFTPManager.AFMMessages
 Public Module modAFMMessages
     ''' <summary>
     ''' IDs passed to frmAutoSizeMessage through ShowCustomMsgBox rather than to the message
@@ -6,6 +6,8 @@ Public Module modAFMMessages
     ''' </summary>
     Public Enum AFMCustomMessages
         USE_MDTM_FOR_SYNCH_TIME_RULE = 0
+        AFMMSGTimeSelectCommand = 1
+        Remote_file_times_are_probably_shifted_by_different_hours = 2
     End Enum
 
 
