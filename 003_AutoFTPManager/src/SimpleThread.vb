@@ -1,12 +1,12 @@
 Option Strict On
 Option Explicit On 
 Namespace AutoFTPManager
-Public Class SimpleThread
+Public Module SimpleThread
     ''' <summary>
     ''' Returns the thread unstarted. The ByRef reference is copied into Args, so a reassignment by
     ''' the delegate never reaches the caller.
     ''' </summary>
-    Public Shared Function CreateThread(ByVal s As delSynchronize, ByRef objMainThread As clsSynchThreading) As System.Threading.Thread
+    Public Function CreateThread(ByVal s As delSynchronize, ByRef objMainThread As clsSynchThreading) As System.Threading.Thread
         Dim args As New Args()
         args.objDelFun = s
         args.objThread = objMainThread
@@ -29,5 +29,5 @@ Public Class SimpleThread
 
     Public Delegate Function delSynchronize(ByRef objMainThread As clsSynchThreading) As Object
 
-End Class
+End Module
 End Namespace

@@ -276,7 +276,7 @@ Public Class frmAssociationManager
             bug.ShowDialog()
         End Try
     End Sub
-    Private Sub lstAssociation_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lstAssociation_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstAssociation.MouseDown
         Try
             oClickedFileAssocItem = lstAssociation.GetItemAt(e.X, e.Y)
             AssocMouseArgs = e

@@ -762,7 +762,7 @@ Partial Public Class frmMain
         End If
         Application.DoEvents()
         arUdtSynch(arUdtSynch.Length - 1).szSynchProfile = sProfile
-        AddToExplicitActivatedProfiles(sProfile, Threading.Declarations.Operations.OPER_SYN)
+        AddToExplicitActivatedProfiles(sProfile, Operations.OPER_SYN)
         addCommentToProfileList(sProfile, "Examining remote contents...", 1, "0 KBps", "", 0)
         iSynchProcess = iSynchProcess + 1
         ' The preview flag is set on the shared thread object before Main runs.

@@ -16,6 +16,25 @@ Partial Public Class frmMain
     Private Const HTML_PROFILE_DETAIL = "	<tr>		<td width=" & Chr(34) & "25%" & Chr(34) & " bgcolor=" & Chr(34) & "#e0e0e0" & Chr(34) & "><b>@Heading</b></td>" & vbCrLf & _
     "		<td width=" & Chr(34) & "75%" & Chr(34) & ">@parameter</td> " & vbCrLf & "	</tr>"
 
+    ' Templates of the automated-transfer logs written by CreateSynchLogInHtmlForPreview and
+    ' CreateSynchLogInHtmlSynch. HTML_TITLE opens the page and the profile detail table, each
+    ' section header closes the open table and starts the section's table, a row template holds
+    ' the placeholders that the writer replaces, and HTML_CLOSE_TABLE starts the totals table.
+    Private Const HTML_TABLE_TAG = "<table border=""1"" cellpadding=""1"" cellspacing=""0"" style=""border-collapse: collapse"" bordercolor=""#C0C0C0"" width=""100%"" bordercolorlight=""#C0C0C0"" bordercolordark=""#C0C0C0"">" & vbCrLf
+    ' @profilename: the profile shown in the heading.
+    Private Const HTML_TITLE = "<html lang=""en_US"">" & vbCrLf & "<head>" & vbCrLf & "<title>Automated Transfer Log</title>" & vbCrLf & "</head>" & vbCrLf & "<body>" & vbCrLf & _
+    "<h1 align=""center""><span style=""font-weight: 400; text-decoration: underline"">Automated Transfer Log for profile ""@profilename"" <br><br></span></h1>" & vbCrLf & HTML_TABLE_TAG
+    ' szFolderType: the section's name ("Local Folder" or "Remote Folder").
+    Private Const HTML_TOP_TOW_OF_TABLE = vbCrLf & "</table>" & vbCrLf & "<br>" & vbCrLf & HTML_TABLE_TAG & _
+    "	<tr>" & vbCrLf & "		<td colSpan=""2""><strong>szFolderType</strong></td>" & vbCrLf & "	</tr>" & vbCrLf & _
+    "	<tr>" & vbCrLf & "		<td width=""58%"" bgcolor=""#e0e0e0""><b>Filename</b></td>" & vbCrLf & "		<td width=""42%"" bgcolor=""#e0e0e0""><b>Action</b></td>" & vbCrLf & "	</tr>" & vbCrLf
+    Private Const HTML_ROW_TAG = "	<tr>" & vbCrLf & "		<td width=""58%"">@filename</td>" & vbCrLf & "		<td width=""42%"">@actionrule</td>" & vbCrLf & "	</tr>" & vbCrLf
+    Private Const HTML_ROW_REMOTE = "	<tr>" & vbCrLf & "		<td colSpan=""3""><strong>szFolderType</strong></td>" & vbCrLf & "	</tr>" & vbCrLf & _
+    "	<tr>" & vbCrLf & "		<td width=""40%"" bgcolor=""#e0e0e0""><b>Filename</b></td>" & vbCrLf & "		<td width=""25%"" bgcolor=""#e0e0e0""><b>Action</b></td>" & vbCrLf & "		<td width=""35%"" bgcolor=""#e0e0e0""><b>Status</b></td>" & vbCrLf & "	</tr>" & vbCrLf
+    Private Const HTML_TOP_TOW_OF_TABLE_SYNCH = vbCrLf & "</table>" & vbCrLf & "<br>" & vbCrLf & HTML_TABLE_TAG & HTML_ROW_REMOTE
+    Private Const HTML_ROW_TAG_SYNCH = "	<tr>" & vbCrLf & "		<td width=""40%"">@filename</td>" & vbCrLf & "		<td width=""25%"">@actionrule</td>" & vbCrLf & "		<td width=""35%"">@actioncompleted</td>" & vbCrLf & "	</tr>" & vbCrLf
+    Private Const HTML_CLOSE_TABLE = vbCrLf & vbCrLf & HTML_TABLE_TAG
+
 #End Region
 #Region "Private Function to convert Synchronization log in HTML file on desired path "
     ''' <summary>
@@ -266,7 +285,7 @@ Partial Public Class frmMain
             End If
         End If
         swSynchFile.Write("</table>" + vbCrLf)
-        swSynchFile.Write("</body >" + vbCrLf + " <html>")
+        swSynchFile.Write("</body >" + vbCrLf + "</html>")
         swSynchFile.Close()
 
     End Function

@@ -37,7 +37,7 @@ Partial Public Class frmMain
         ' With no synch controls for the profile, the function returns before the StreamWriter is
         ' opened, so no existing report file is touched.
         If iProfileEntry <> -1 Then
-            udtSynchControl = arSynchControls.Item(iProfileEntry).GetProfileSynchControls
+            udtSynchControl = arSynchControls(iProfileEntry).GetProfileSynchControls
         Else
             Exit Function
         End If
@@ -142,7 +142,7 @@ Partial Public Class frmMain
         End If
 
         stmFileOut.Write("</table>" & vbNewLine)
-        stmFileOut.Write("</body >" & vbNewLine + " <html>")
+        stmFileOut.Write("</body >" & vbNewLine + "</html>")
         stmFileOut.Close()
 
 
@@ -189,7 +189,7 @@ Partial Public Class frmMain
         Dim iProfileEntry As Integer = getProfileControlsIndex(szProfileName)
         Dim udtSynchControl As udtSynchControls
         If iProfileEntry <> -1 Then
-            udtSynchControl = arSynchControls.Item(iProfileEntry).GetProfileSynchControls
+            udtSynchControl = arSynchControls(iProfileEntry).GetProfileSynchControls
         Else
             Exit Function
         End If
@@ -387,7 +387,7 @@ Partial Public Class frmMain
         End If
 
         stmFileOut.Write("</table>" & vbNewLine)
-        stmFileOut.Write("</body >" & vbNewLine + " <html>")
+        stmFileOut.Write("</body >" & vbNewLine + "</html>")
         stmFileOut.Close()
 
     End Function
@@ -427,7 +427,7 @@ Partial Public Class frmMain
             Dim udtSynchControl As udtSynchControls
             Dim tmp_ReplaceUploadArray As ArrayList
             If iProfileEntry <> -1 Then
-                tmp_ReplaceUploadArray = arSynchControls.Item(iProfileEntry).GetReplaceUploadArray
+                tmp_ReplaceUploadArray = arSynchControls(iProfileEntry).GetReplaceUploadArray
                 Return tmp_ReplaceUploadArray
             Else
                 Return Nothing
@@ -456,7 +456,7 @@ Partial Public Class frmMain
             Dim udtSynchControl As udtSynchControls
             Dim tmp_Replacedownloadarray As ArrayList
             If iProfileEntry <> -1 Then
-                tmp_Replacedownloadarray = arSynchControls.Item(iProfileEntry).GetReplaceDownloadArray
+                tmp_Replacedownloadarray = arSynchControls(iProfileEntry).GetReplaceDownloadArray
                 Return tmp_Replacedownloadarray
             Else
                 Return Nothing
@@ -488,7 +488,7 @@ Partial Public Class frmMain
             Dim udtSynchControl As udtSynchControls
             Dim tmp_arFoldersToDeleteFromLocal As ArrayList
             If iProfileEntry <> -1 Then
-                tmp_arFoldersToDeleteFromLocal = arSynchControls.Item(iProfileEntry).GetDeleteFolderListForLocal
+                tmp_arFoldersToDeleteFromLocal = arSynchControls(iProfileEntry).GetDeleteFolderListForLocal
                 Return tmp_arFoldersToDeleteFromLocal
             Else
                 Return Nothing
@@ -515,7 +515,7 @@ Partial Public Class frmMain
             Dim udtSynchControl As udtSynchControls
             Dim tmp_arFoldersToDeleteFromRemote As ArrayList
             If iProfileEntry <> -1 Then
-                tmp_arFoldersToDeleteFromRemote = arSynchControls.Item(iProfileEntry).GetDeleteFolderListForRemote
+                tmp_arFoldersToDeleteFromRemote = arSynchControls(iProfileEntry).GetDeleteFolderListForRemote
                 Return tmp_arFoldersToDeleteFromRemote
             Else
                 Return Nothing
@@ -547,7 +547,7 @@ Partial Public Class frmMain
         Try
             iProfileEntry = getProfileControlsIndex(szprofile)
             If iProfileEntry <> -1 Then
-                arSynchControls.Item(iProfileEntry).EnableStop = False
+                arSynchControls(iProfileEntry).EnableStop = False
             Else
                 Return 0
             End If

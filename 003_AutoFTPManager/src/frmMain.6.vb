@@ -14,6 +14,7 @@ Partial Public Class frmMain
 	Inherits System.Windows.Forms.Form
 
     Public Shared lstP As ListView
+    Public Shared lstSc As ListView
     ' Defines the array of thread information (process id...etc). It is used to update progress of each of the active thread [Auto Synch Profiles]
     Public Shared szSpeed As String
     Public Shared szComment As String

@@ -42,6 +42,19 @@ Partial Public Class frmMain
     ''' </summary>
     Private WithEvents m_Win98Timer As New System.Timers.Timer(10000)
     Private WithEvents lstProfileWndProc As clsLstProfile.SubClassing
+    Private components As System.ComponentModel.IContainer
+    ' The Schedules pane and the docking window that it shares with the Profiles pane.
+    Private cSchedule As Crownwood.Magic.Docking.Content
+    Private winContent As Crownwood.Magic.Docking.WindowContent
+    Private TrimSpaces As Boolean
+    ' Percentage done of the transfer last reported to mBytesArrived.
+    Private lLength As Long
+    ' Title of the main window and of its message boxes.
+    Private Const PROGRAM As String = "Auto FTP Manager"
+    ' Scheduler timer interval in milliseconds.
+    Private Const cOneMinute As Integer = 60000
+    ' Separator of the fields of a task line in the task file.
+    Private Const g_SCHDULE_TASK_DELIMITER As String = "?"
 
 #End Region
 

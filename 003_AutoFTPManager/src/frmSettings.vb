@@ -530,7 +530,7 @@ Public Class frmSettings
             setFTPSetting.bResumeUpload = CBool(chkResumeUpload.CheckState)
             setFTPSetting.bUseSafeTransfer = CBool(chkSafeUpload.CheckState)
 
-            SetFTPSetting(setFTPSetting)
+            modFTPSetting.SetFTPSetting(setFTPSetting)
 
 
         Catch ex As Exception

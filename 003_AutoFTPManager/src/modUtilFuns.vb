@@ -1231,7 +1231,7 @@ Module modUtilFuns
 
             ' The log is named after the profile description returned by GetProfileDescForName,
             ' not the name passed in: ErrorLog\<description> error.log.
-            sProfileName = modProfile.GetProfileDescForName(sProfileName)
+            sProfileName = AFMProfileFunctions.modProfile.GetProfileDescForName(sProfileName)
 
             sMiddleString = "--------------------------------------------------------------------------------"
             If System.IO.File.Exists(Application.StartupPath() & "\ErrorLog\" & sProfileName & " error.log") = False Then
@@ -1294,7 +1294,7 @@ Module modUtilFuns
         Dim sEndString As String
 
         Try
-            sProfileName = modProfile.GetProfileDescForName(sProfileName)
+            sProfileName = AFMProfileFunctions.modProfile.GetProfileDescForName(sProfileName)
 
             sMiddleString = "--------------------------------------------------------------------------------"
 
@@ -1355,7 +1355,7 @@ Module modUtilFuns
         Dim OutputFile As System.IO.FileStream
 
         Try
-            sProfileName = modProfile.GetProfileDescForName(sProfileName)
+            sProfileName = AFMProfileFunctions.modProfile.GetProfileDescForName(sProfileName)
 
             If System.IO.File.Exists(Application.StartupPath() & "\ErrorLog\" & sProfileName & " error.log") = False Then
                 OutputFile = System.IO.File.Create(Application.StartupPath() & "\ErrorLog\" & sProfileName & " error.log")
