@@ -47,9 +47,9 @@ Module modUtilFuns
     ''' <summary>
     ''' Returns the text after the last cChar_Renamed. Example: "C:\a\b.txt" with "\" gives "b.txt".
     ''' With no separator the whole string comes back. On failure the dialog is shown and Nothing is
-    ''' returned.
+    ''' returned. Without a separator argument the local "\" is used.
     ''' </summary>
-    Public Function GetFileTitle(ByVal sFileName As String, ByVal cChar_Renamed As String) As String
+    Public Function GetFileTitle(ByVal sFileName As String, Optional ByVal cChar_Renamed As String = "\") As String
 
         Try
             Dim sResult As String
