@@ -54,8 +54,8 @@ Public Class clsTimeBiasDetector
             ' case-insensitive name match.
             objDir = objFTP.GetDirectoryListing(szFileName) 'fix for bug 3524
             If objDir.Count <> 0 Then
-                If objDir(1).m_sFileName.ToLower = szFileName.ToLower Then
-                    m_iDiffMin = getDifference(objDir(1).m_dtDate, System.Windows.Forms.Application.StartupPath & "\" & szFileName)
+                If objDir.Item(1).m_sFileName.ToLower = szFileName.ToLower Then
+                    m_iDiffMin = getDifference(objDir.Item(1).m_dtDate, System.Windows.Forms.Application.StartupPath & "\" & szFileName)
                 End If
                 ' Both copies are removed only when the listing returned entries.
                 objFTP.FileDelete(szFileName) 'for bug 3561

@@ -589,5 +589,147 @@ Partial Friend Class frmEditProfileProperties
     End Sub
 
 #End Region
+
+    Private Sub btntestftp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btntestftp.Click
+        Dim hostname As String = Me.txtHostName.Text
+        If Me.txtHostName.Text.Trim = "" Then
+            Call modAFMMessages.ShowMsgBox(AFM_Message.AFM_Messages.TestConnectionFailedNeedHost, Me)
+            Exit Sub
+
+        End If
+        If hostname.IndexOf("ftp://") <> -1 Then
+            hostname = hostname.Substring((hostname.IndexOf("ftp://") + ("ftp://").Length))
+        End If
+        Try
+            Me.Cursor = Cursors.WaitCursor
+            ' Only a True result shows a message. A False result gives no feedback, and only
+            ' FtpException is caught here. The mode is the one the profile saves: item 1 of
+            ' cmbTransferMode is active.
+            If modTestFTPConnection.TestConnection(hostname, txtUserName.Text, txtPassword.Text, txtServerPort.Text, cmbTransferMode.SelectedIndex = 1) Then
+                MsgBox("Test Connection succeeded ")
+            End If
+            Me.Cursor = Cursors.Default
+        Catch ex As FtpException
+            Me.Cursor = Cursors.Default
+            Call modAFMMessages.ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.TestConnectionFailed, ex.Message, Me)
+        End Try
+    End Sub
+
+    Private Sub txtLoginRetries_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtLoginRetries.KeyPress
+
+    End Sub
+    ''' <summary>
+    ''' NoError has no tree node, so SetFocusToPanel selects nothing for it.
+    ''' </summary>
+    Private Enum ValidateInputEnum
+        NoError = 0
+        FTPServer = 1
+        ConnType = 2
+        TimeOut = 3
+        SynchFolder = 4
+        ActionRules = 5
+        AdvOptions = 6
+    End Enum
+
+    Private Sub pnlTimeout_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnlTimeout.Paint
+
+    End Sub
+
+    ''' <summary>
+    ''' Same codes as the new profile wizard: type 1 is automatic (value -1), 2 is a leading offset
+    ''' stored as negative seconds, 3 is a trailing offset stored as positive seconds, and -1/-1
+    ''' means disabled. Cancel leaves the settings untouched.
+    ''' </summary>
+    Private Sub btntimezonesetting_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btntimezonesetting.Click
+        Dim frmtimeZoneSetting1 As New frmtimeZoneSetting(objTimeZone.m_iTimeZonetype, objTimeZone.m_itimeZoneValue)
+        If frmtimeZoneSetting1.ShowDialog(Me) = DialogResult.OK Then
+            If frmtimeZoneSetting1.chkTimeZone.Checked = True Then
+                If frmtimeZoneSetting1.optauto.Checked = True Then
+                    objTimeZone.m_iTimeZonetype = 1
+                    objTimeZone.m_itimeZoneValue = -1
+                ElseIf frmtimeZoneSetting1.optmanually.Checked = True Then
+                    If frmtimeZoneSetting1.opttzleading.Checked = True Then
+                        objTimeZone.m_iTimeZonetype = 2
+                        objTimeZone.m_itimeZoneValue = GetSecondsFromTime(frmtimeZoneSetting1.dtTimeZoneLeading.Text) * -1
+                    ElseIf frmtimeZoneSetting1.opttzmore.Checked = True Then
+                        objTimeZone.m_iTimeZonetype = 3
+                        objTimeZone.m_itimeZoneValue = GetSecondsFromTime(frmtimeZoneSetting1.dtTimeZoneMore.Text)
+                    End If
+                End If
+            Else
+                objTimeZone.m_iTimeZonetype = -1
+                objTimeZone.m_itimeZoneValue = -1
+            End If
+        End If
+        frmtimeZoneSetting1.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Time-zone settings only matter with the MDTM option, so the button follows it.
+    ''' </summary>
+    Private Sub chkMDTM_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkMDTM.CheckStateChanged
+        btntimezonesetting.Enabled = chkMDTM.Checked
+    End Sub
+
+    ''' <summary>
+    ''' Checking fills in the anonymous login unless the user name already is anonymous, so a
+    ''' stored anonymous password is kept. Unchecking clears the user name and password.
+    ''' </summary>
+    Private Sub chkanonymous_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkanonymous.CheckStateChanged
+        If chkanonymous.Checked = True Then
+            If String.Compare(txtUserName.Text.Trim.ToLower, "anonymous") <> 0 Then
+                txtUserName.Text = "anonymous"
+                txtPassword.Text = "AFM@"
+            End If
+            txtUserName.Enabled = False
+            txtPassword.Enabled = False
+        Else
+            txtUserName.Text = ""
+            txtPassword.Text = ""
+            txtUserName.Enabled = True
+            txtPassword.Enabled = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A user name of "anonymous" (any case, surrounding spaces ignored) is the anonymous login,
+    ''' so the check box follows it, as on Load.
+    ''' </summary>
+    Private Sub txtUserName_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtUserName.TextChanged
+        If String.Compare(txtUserName.Text.Trim.ToLower, "anonymous") = 0 And chkanonymous.Checked = False Then
+            chkanonymous.Checked = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Items 2 and 3 upload local files that the server lacks. Without MDTM the uploads take the
+    ''' server's time, so, once the profile is loaded, the form recommends the time option once, as
+    ''' the "newer" rules do.
+    ''' </summary>
+    Private Sub cmbRfnp_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbRfnp.SelectedIndexChanged
+        If bDisplayTime And m_bShowTimeMessage Then
+            If (cmbRfnp.SelectedIndex = 2 Or cmbRfnp.SelectedIndex = 3) And chkMDTM.Checked = False Then
+                ShowCustomMsgBox(AFMCustomMessages.USE_MDTM_FOR_SYNCH_TIME_RULE, Me)
+                bDisplayTime = False
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The buttons that open a dialog hand the focus to OK when they lose it, so that the focus is
+    ''' not back on the button when the dialog closes, and Tab goes on to OK from the last control
+    ''' of each tab.
+    ''' </summary>
+    Private Sub btntimezonesetting_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btntimezonesetting.LostFocus, cmdRemoteBrowse.LostFocus, cmdIgnoringList.LostFocus, btnIncludeList.LostFocus
+        cmdFinish.Focus()
+    End Sub
+
+    ''' <summary>
+    ''' Cancel is the last visible control in the tab order; the controls after it lie outside the
+    ''' form, so the focus goes back to the tabs.
+    ''' </summary>
+    Private Sub cmdCancel_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCancel.LostFocus
+        tbEditProfileProperties.Focus()
+    End Sub
 End Class
 End Namespace

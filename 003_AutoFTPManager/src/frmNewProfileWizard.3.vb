@@ -148,7 +148,7 @@ Partial Public Class frmNewProfileWizard
                     Dim regstatus As Integer
                     Dim RCmd As RegCmd = RegCmd.RC_CHECKONLY
                     regstatus = RegDoReg(0, RCmd)
-                    If (regstatus <> RegStatus.DR_REGISTERED) Then
+                    If (regstatus <> moduleReg.RegStatus.DR_REGISTERED) Then
                         ' This only applies to unregistered copies. If Nodes(1) has no children,
                         ' the limit dialog is shown with False and the wizard moves on. Otherwise
                         ' it is shown with True, Quick Connect is forced, and the wizard stays on

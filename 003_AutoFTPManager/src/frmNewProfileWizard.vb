@@ -96,6 +96,14 @@ Partial Public Class frmNewProfileWizard
     End Sub
 
     ''' <summary>
+    ''' Wizard for a call type that needs no profile name, such as
+    ''' NewProfileFormCallType.CALL_DUPLICATE_PROFILE, whose source is g_iProfileRecordNumber.
+    ''' </summary>
+    Public Sub New(ByVal dupflag As Integer)
+        Me.New(dupflag, "")
+    End Sub
+
+    ''' <summary>
     ''' Builds an empty wizard. The profile type comes from the caller and is stored before
     ''' InitializeComponent, so handlers that fire during control setup already see it.
     ''' </summary>

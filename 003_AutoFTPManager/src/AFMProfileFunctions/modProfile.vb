@@ -103,6 +103,23 @@ Public Module modProfile
         EXTENSION
     End Enum
 
+    ''' <summary>
+    ''' Kind of a new profile: the wizard keeps it in iProfileType, 1 for automated transfer and 0
+    ''' for quick connect.
+    ''' </summary>
+    Public Enum enumProfileType
+        rpType_QuickConnectProfile = 0
+        rpType_AutomationProfile = 1
+    End Enum
+
+    ''' <summary>
+    ''' Comparison rule stored in m_actionrule (field 37): 0 compares by time, 1 by size.
+    ''' </summary>
+    Public Enum eActionRules
+        TIME_STAMP = 0
+        SIZE = 1
+    End Enum
+
     Public Structure udtIgnoreRec
         Dim m_sName As String
         Dim m_iType As IgnoreType
@@ -2430,4 +2447,13 @@ Public Module modProfile
     End Function
 
 End Module
+
+''' <summary>
+''' Kind of profile that the properties form is opened for. 0 is quick connect, whose form has no
+''' action rules tab, and 1 is automated transfer.
+''' </summary>
+Public Enum ProfType
+    QuickConnectProfile = 0
+    AutomationProfile = 1
+End Enum
 End Namespace
