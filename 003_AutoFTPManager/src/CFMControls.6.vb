@@ -632,6 +632,50 @@ Partial Public Class cFMControls
             lSendError.ShowDialog()
         End Try
     End Sub
+    Private Sub RemoteTB_Views_List()
+        Try
+            If Cursor Is m_BusyCursor Then
+                Exit Sub
+            End If
+            MnuLstRem_Click(MnuLstRem, New System.EventArgs)
+            mainMenuViewUpdations(Me.lstFMRemote)
+        Catch lExcp As System.Threading.ThreadAbortException
+        Catch lExcp As System.Exception
+            Dim lSendError As New frmSendError
+            With lSendError
+                .FormNameForBug = "cFMControls"
+                .SubroutineNameForBug = "RemoteTB_Views_List"
+                .ErrDescriptionForBug = lExcp.Message
+                .Errn = -1
+                .ErrStacktrace = lExcp.StackTrace
+                .Errp = lExcp.Source
+            End With
+
+            lSendError.ShowDialog()
+        End Try
+    End Sub
+    Private Sub RemoteTB_Views_Details()
+        Try
+            If Cursor Is m_BusyCursor Then
+                Exit Sub
+            End If
+            MnuDetRem_Click(MnuDetRem, New System.EventArgs)
+            mainMenuViewUpdations(Me.lstFMRemote)
+        Catch lExcp As System.Threading.ThreadAbortException
+        Catch lExcp As System.Exception
+            Dim lSendError As New frmSendError
+            With lSendError
+                .FormNameForBug = "cFMControls"
+                .SubroutineNameForBug = "RemoteTB_Views_Details"
+                .ErrDescriptionForBug = lExcp.Message
+                .Errn = -1
+                .ErrStacktrace = lExcp.StackTrace
+                .Errp = lExcp.Source
+            End With
+
+            lSendError.ShowDialog()
+        End Try
+    End Sub
 #End Region
 End Class
 End Namespace

@@ -135,8 +135,8 @@ Partial Public Class CSocksFTPEngine
                         End If
                     Else
                         bPassive = True
-                        Dim sIP As String = CSocksFTPEngine.GetIPAddress(Dns.GetHostName())
-                        Dim iTempPort As Integer = CSocksFTPEngine.GetFreePort()
+                        Dim sIP As String = GetIPAddress(Dns.GetHostName())
+                        Dim iTempPort As Integer = GetFreePort()
                         RaiseEvent eCtrlMsgArrival("Port number : " & Str(iTempPort) & vbNewLine)
                     ' The PORT command carries the port as two bytes, port = upper * 256 + lower.
                     ' "/" is floating division and the Integer assignment rounds to nearest, so
@@ -149,7 +149,7 @@ Partial Public Class CSocksFTPEngine
                     End If
                     iPortLower = iTempPort Mod 256
 
-                    SendCommand(CSocksFTPEngine.GetPortString(sIP), True)
+                    SendCommand(GetPortString(sIP), True)
                         InitDataSocket(sGlobalControl)
                     End If
                 End While
@@ -401,8 +401,8 @@ Partial Public Class CSocksFTPEngine
                         End If
                     Else
                         bPassive = True
-                        Dim sIP As String = CSocksFTPEngine.GetIPAddress(Dns.GetHostName())
-                    Dim iTempPort As Integer = CSocksFTPEngine.GetFreePort()
+                        Dim sIP As String = GetIPAddress(Dns.GetHostName())
+                    Dim iTempPort As Integer = GetFreePort()
                     RaiseEvent eCtrlMsgArrival("Port number : " & Str(iTempPort) & vbNewLine)
                     ' Same two-byte split as the download path; port 5000 gives upper 19 and lower
                     ' 136.
@@ -412,7 +412,7 @@ Partial Public Class CSocksFTPEngine
                             iPortUpper = iTempPort / 256
                         End If
                         iPortLower = iTempPort Mod 256
-                        SendCommand(CSocksFTPEngine.GetPortString(sIP), True)
+                        SendCommand(GetPortString(sIP), True)
                         InitDataSocket(sGlobalControl)
                     End If
                 End While

@@ -478,7 +478,7 @@ Public Class cDownLoader
                         If m_iConfirm <> OverWriteConfirm.NoToAll And _
                            m_iConfirm <> OverWriteConfirm.YesToAll And _
                            m_iConfirm <> OverWriteConfirm.AppendDatetimeAll Then
-                            frmOverWrite.setParameters(True, GetFileTitle(sDestn), lFileSize, sDate, oFileInfo.Length, oFileInfo.LastWriteTime.ToString, sDestn)
+                            frmOverWrite.setParameters(True, GetFileTitle(sDestn, "\"), lFileSize, sDate, oFileInfo.Length, oFileInfo.LastWriteTime.ToString, sDestn)
 
                             'Try to resume
                             If oFileInfo.Length < lFileSize And g_FTPSetting.bResumeDownload Then
@@ -515,7 +515,7 @@ Public Class cDownLoader
                             'will prevent the resume code if resume all wasclicked once before
                             'And new FileSIze>File.Length(previously downloaded)
                             If Not m_bResumeAll And lFileSize > oFileInfo.Length Then
-                                frmOverWrite.setParameters(True, GetFileTitle(sDestn), lFileSize, sDate, oFileInfo.Length, oFileInfo.LastWriteTime.ToString, sDestn)
+                                frmOverWrite.setParameters(True, GetFileTitle(sDestn, "\"), lFileSize, sDate, oFileInfo.Length, oFileInfo.LastWriteTime.ToString, sDestn)
                                 If oFileInfo.Length < lFileSize And g_FTPSetting.bResumeDownload Then
                                     frmOverWrite.btnResume.Enabled = True
                                     frmOverWrite.btnResumeAll.Enabled = True
@@ -765,7 +765,7 @@ Public Class cDownLoader
             If m_iConfirm <> OverWriteConfirm.NoToAll And _
                 m_iConfirm <> OverWriteConfirm.YesToAll Then
 
-                frmOverWriteFolder.setParameters(GetFileTitle(sLocalDestn))
+                frmOverWriteFolder.setParameters(GetFileTitle(sLocalDestn, "\"))
 
                 frmOverWriteFolder.ShowDialog(gfrm_main)
 
@@ -828,7 +828,7 @@ Public Class cDownLoader
                             m_bappenddt = False
                             If m_bappenddtall = False And m_iConfirm <> OverWriteConfirm.NoToAll And m_iConfirm <> OverWriteConfirm.YesToAll And _
                                Not (m_iConfirm = OverWriteConfirm.ResumeAll And oDirList.Item(iCount).m_lSize < oFileInfo.Length) Then
-                                frmOverWrite.setParameters(True, GetFileTitle(sLocalDestn), nSize, _
+                                frmOverWrite.setParameters(True, GetFileTitle(sLocalDestn, "\"), nSize, _
                                                             sDate, oFileInfo.Length, oFileInfo.LastWriteTime.ToString, sLocalDestn)
                                 If oFileInfo.Length < oDirList.Item(iCount).m_lSize And g_FTPSetting.bResumeDownload Then
                                     frmOverWrite.btnResume.Enabled = True
@@ -860,7 +860,7 @@ Public Class cDownLoader
                                 End Select
                             Else
                                 If Not m_bResumeAll And oDirList.Item(iCount).m_lSize > oFileInfo.Length Then
-                                    frmOverWrite.setParameters(True, GetFileTitle(sLocalDestn), nSize, _
+                                    frmOverWrite.setParameters(True, GetFileTitle(sLocalDestn, "\"), nSize, _
                                                              sDate, oFileInfo.Length, oFileInfo.LastWriteTime.ToString, sLocalDestn)
                                     If oFileInfo.Length < oDirList.Item(iCount).m_lSize Then
                                         frmOverWrite.btnResume.Enabled = True

@@ -232,6 +232,13 @@ Namespace AutoFTPManager
             m_llblRemoteListHide.Dock = DockStyle.Fill
         End Sub
 
+        ''' <summary>
+        ''' A LinkLabel shows the hand over its text; the overlay keeps the cursor of the control.
+        ''' </summary>
+        Private Sub m_llblRemoteListHide_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles m_llblRemoteListHide.MouseMove
+            m_llblRemoteListHide.Cursor = Me.Cursor
+        End Sub
+
         Private Sub AttachLinkLabelToLocalLV()
             lstFMLocal.Controls.Add(m_llblLocalListHide)
             m_llblLocalListHide.Dock = DockStyle.Fill
@@ -284,7 +291,7 @@ Namespace AutoFTPManager
                 szRemPath = objProf.m_sRemoteFolder
                 'bug no : 960
                 iPos = InStrRev(szLocPath, "\")
-                szLastlevelLoc = Left(szLocPath, iPos)
+                szLastlevelLoc = Microsoft.VisualBasic.Left(szLocPath, iPos)
                 szLastlevelRem = szRemPath
                 initializeLocalCombo(szLocPath)
                 WriteToRemoteLVHide("Retrieving remote listing...")
@@ -372,7 +379,7 @@ Namespace AutoFTPManager
                 m_oDirectDownLoader = New cDownLoader(True, _
                                                       m_sProfileName, _
                                                       oDirectDownloadList, _
-                                                      oDirectRemoteDeleteList, , _
+                                                      oDirectRemoteDeleteList, 0, _
                                                       , _
                                                       trvRemote, _
                                                       oTime)
@@ -441,7 +448,7 @@ Namespace AutoFTPManager
             m_oDirectDownLoader = New cDownLoader(True, _
                                                   m_sProfileName, _
                                                   oDirectDownloadList, _
-                                                  oDirectRemoteDeleteList, , _
+                                                  oDirectRemoteDeleteList, 0, _
                                                   , _
                                                   trvRemote, _
                                                   oTime)

@@ -454,14 +454,14 @@ Partial Public Class cFMControls
 	End Sub
 
 
-	Private Sub RemoteListKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+	Private Sub lstFMRemote_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstFMRemote.KeyDown
 		selitem = m_lvRemCurrentItem
 
 		Select Case e.KeyCode
 			Case Keys.Enter
 				' Enter opens an item only when exactly one is selected.
 				If lstFMRemote.SelectedItems.Count = 1 Then
-					RemotelvRemote_DoubleClick(lstFMRemote, New System.EventArgs)
+					lstFMRemote_DoubleClick(lstFMRemote, New System.EventArgs)
 				End If
 
 			Case Keys.Back
@@ -475,7 +475,26 @@ Partial Public Class cFMControls
 
 	End Sub
 
-	Private Sub RemoteCMViewRemLargeClick(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub lstFMLocal_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lstFMLocal.KeyDown
+		selitem = m_lvLocCurrentItem
+
+		Select Case e.KeyCode
+			Case Keys.Enter
+				If lstFMLocal.SelectedItems.Count = 1 Then
+					lstFMLocal_DoubleClick(lstFMLocal, New System.EventArgs)
+				End If
+
+			Case Keys.Back
+				LocalTB_Up()
+
+			Case Keys.Delete
+				If IsAnyDataTransferOn() Then Exit Sub
+				LocalTB_Delete()
+		End Select
+
+	End Sub
+
+	Private Sub CMViewRemLarge_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CMViewRemLarge.Click
 		Try
 			CMViewRemLarge.Checked = True
 			CMViewRemSmall.Checked = False
@@ -485,14 +504,14 @@ Partial Public Class cFMControls
 			' unchanged. The view change itself is skipped to avoid rebuilding the list.
 			If lstFMRemote.View = View.LargeIcon Then Exit Sub
             ' Routes through the main menu handler so both menus share one view-change path.
-            RemoteMnuLargeIcRem_Click(MnuLargeIcRem, New EventArgs)
+            MnuLargeIcRem_Click(MnuLargeIcRem, New EventArgs)
 
         Catch th_Ex As Threading.ThreadAbortException
         Catch ex As Exception
 			Dim myError As New frmSendError
 			With myError
 				.FormNameForBug = "cFMControls"
-				.SubroutineNameForBug = "RemoteCMViewRemLargeClick"
+				.SubroutineNameForBug = "CMViewRemLarge_Click"
 				.ErrDescriptionForBug = ex.Message
 				.Errn = - 1
 				.ErrStacktrace = ex.StackTrace
@@ -503,7 +522,7 @@ Partial Public Class cFMControls
 		End Try
 	End Sub
 
-	Private Sub RemoteCMViewRemSmall_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub CMViewRemSmall_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CMViewRemSmall.Click
 		Try
 			CMViewRemSmall.Checked = True
 			CMViewRemLarge.Checked = False
@@ -511,13 +530,13 @@ Partial Public Class cFMControls
 			CMViewRemDet.Checked = False
 			If lstFMRemote.View = View.SmallIcon Then Exit Sub
 
-            RemotemnuSmIcRem_Click(mnuSmIcRem, New EventArgs)
+            mnuSmIcRem_Click(mnuSmIcRem, New EventArgs)
         Catch th_Ex As Threading.ThreadAbortException
         Catch ex As Exception
 			Dim myError As New frmSendError
 			With myError
 				.FormNameForBug = "cFMControls"
-				.SubroutineNameForBug = "RemoteCMViewRemSmall_Click"
+				.SubroutineNameForBug = "CMViewRemSmall_Click"
 				.ErrDescriptionForBug = ex.Message
 				.Errn = - 1
 				.ErrStacktrace = ex.StackTrace
@@ -527,7 +546,7 @@ Partial Public Class cFMControls
 			Exit Sub
 		End Try
 	End Sub
-	Private Sub RemoteCMViewRemList_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub CMViewRemList_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CMViewRemList.Click
 		Try
 			CMViewRemList.Checked = True
 			CMViewRemSmall.Checked = False
@@ -535,13 +554,13 @@ Partial Public Class cFMControls
 			CMViewRemDet.Checked = False
 			If lstFMRemote.View = View.List Then Exit Sub
 
-            RemoteMnuLstRem_Click(MnuLstRem, New EventArgs)
+            MnuLstRem_Click(MnuLstRem, New EventArgs)
         Catch th_Ex As Threading.ThreadAbortException
         Catch ex As Exception
 			Dim myError As New frmSendError
 			With myError
 				.FormNameForBug = "cFMControls"
-				.SubroutineNameForBug = "RemoteCMViewRemList_Click"
+				.SubroutineNameForBug = "CMViewRemList_Click"
 				.ErrDescriptionForBug = ex.Message
 				.Errn = - 1
 				.ErrStacktrace = ex.StackTrace

@@ -6,7 +6,7 @@ Imports System.Threading
 Namespace AutoFTPManager
 Partial Public Class cFMControls
     Inherits Control
-    Private Sub RemoteCMViewRemDet_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CMViewRemDet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMViewRemDet.Click
 
         Try
             CMViewRemDet.Checked = True
@@ -16,14 +16,14 @@ Partial Public Class cFMControls
             ' The check marks are updated even when the view is already Details. Only the switch
             ' itself is skipped.
             If lstFMRemote.View = View.Details Then Exit Sub
-            RemoteMnuDetRem_Click(MnuDetRem, New System.EventArgs)
+            MnuDetRem_Click(MnuDetRem, New System.EventArgs)
         Catch tae As System.Threading.ThreadAbortException
             'Do nothing
         Catch exp As Exception
             Dim objSendError As New frmSendError
             With objSendError
                 .FormNameForBug = "cFMControls"
-                .SubroutineNameForBug = "RemoteCMViewRemDet_Click"
+                .SubroutineNameForBug = "CMViewRemDet_Click"
                 .ErrDescriptionForBug = exp.Message
                 ' Errn is always -1 here. The real details travel in the message, the stack trace
                 ' and the source.
@@ -35,7 +35,7 @@ Partial Public Class cFMControls
         End Try
     End Sub
 
-    Private Sub RemoteCMnuRtClicklvItemRem_Popup(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CMnuRtClicklvItemRem_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMnuRtClicklvItemRem.Popup
 
         Dim blnAllTimeStampCleared As Boolean
         Dim lvItem As ListViewItem
@@ -202,7 +202,7 @@ Partial Public Class cFMControls
             Dim objSendError As New frmSendError
             With objSendError
                 .FormNameForBug = "cFMControls"
-                .SubroutineNameForBug = "RemoteCMnuRtClicklvItemRem_Popup"
+                .SubroutineNameForBug = "CMnuRtClicklvItemRem_Popup"
                 .ErrDescriptionForBug = exp.Message
                 .Errn = -1
                 .ErrStacktrace = exp.StackTrace
@@ -299,8 +299,8 @@ Partial Public Class cFMControls
         Dim odownload As AutoFTPManager.AFMProfileFunctions.modProfile.udtDownLoadRec
     End Sub
 
-    Private Sub RemotelvRemote_DoubleClick(ByVal sender As Object, _
-                                        ByVal e As System.EventArgs)
+    Private Sub lstFMRemote_DoubleClick(ByVal sender As Object, _
+                                        ByVal e As System.EventArgs) Handles lstFMRemote.DoubleClick
         Try
             Dim y As Integer
             Dim sRemovePath As String
@@ -427,7 +427,7 @@ Partial Public Class cFMControls
     End Sub
 
 
-    Private Sub RemoteCmbServer_SelectedIndexChanged()
+    Private Sub cmbRemote_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbRemote.SelectedIndexChanged
         Call m_llblRemoteListHide.Show()
         If cmbRemote.Items.Count = 0 Then
             Call m_llblRemoteListHide.Hide()

@@ -282,7 +282,7 @@ Partial Public Class cFMControls
         Return -1
     End Function
 
-    Private Sub LocalCmbLocal_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+    Private Sub cmbLocal_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles cmbLocal.DrawItem
         Dim oBrush As Brush = Brushes.Black
         Dim szPath As String
 
@@ -348,7 +348,7 @@ Partial Public Class cFMControls
         bdropdown = False
     End Sub
 
-    Private Sub LocalCmbLocal_SelectedIndexChanged(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs)
+    Private Sub cmbLocal_SelectedIndexChanged(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs) Handles cmbLocal.SelectedIndexChanged
         If bdropdown = False Then
             Try
                 Dim szPath As String
@@ -424,7 +424,7 @@ Partial Public Class cFMControls
         bdropdown = False
     End Sub
 
-    Private Sub LocalCmbLocal_DropDown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmbLocal_DropDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLocal.DropDown
         Try
         Catch ex As System.Exception
             Dim oSend As New frmSendError
@@ -440,7 +440,7 @@ Partial Public Class cFMControls
         End Try
     End Sub
 
-    Private Sub LocallvLocal_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub lstFMLocal_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFMLocal.DoubleClick
         Dim sICowl As vbAccelerator.Components.Controls.IconComboItem = New vbAccelerator.Components.Controls.IconComboItem
         Dim iParIdx As vbAccelerator.Components.Controls.IconComboItem = New vbAccelerator.Components.Controls.IconComboItem
         Dim Index As Integer
@@ -573,7 +573,7 @@ Partial Public Class cFMControls
         SelLv = "local"
     End Sub
 
-    Private Sub LocalMnuLargeIcon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MnuLargeIcon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuLargeIcon.Click
         ' The menu checks are updated before the early exit, so they always show the chosen view
         ' even when the view does not change.
         cmnudetails.Checked = False
@@ -588,7 +588,7 @@ Partial Public Class cFMControls
         lstFMLocal.ArrangeIcons()
     End Sub
 
-    Private Sub LocalMnuSmIcon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MnuSmIcon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuSmIcon.Click
         cmnudetails.Checked = False
         cmnusmall.Checked = True
         cmnularge.Checked = False
@@ -598,7 +598,7 @@ Partial Public Class cFMControls
         lstFMLocal.ArrangeIcons()
     End Sub
 
-    Private Sub LocalMnuLst_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MnuLst_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuLst.Click
         cmnudetails.Checked = False
         cmnusmall.Checked = False
         cmnularge.Checked = False
@@ -608,7 +608,7 @@ Partial Public Class cFMControls
         lstFMLocal.ArrangeIcons()
     End Sub
 
-    Private Sub LocalMnuDetails_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MnuDetails_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuDetails.Click
         cmnudetails.Checked = True
         cmnusmall.Checked = False
         cmnularge.Checked = False
@@ -618,7 +618,7 @@ Partial Public Class cFMControls
         lstFMLocal.ArrangeIcons()
     End Sub
 
-    Private Sub RemotemnuSmIcRem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSmIcRem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSmIcRem.Click
         CMViewRemDet.Checked = False
         CMViewRemLarge.Checked = False
         CMViewRemSmall.Checked = True
@@ -633,7 +633,7 @@ Partial Public Class cFMControls
 
     End Sub
 
-    Private Sub RemoteMnuLargeIcRem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MnuLargeIcRem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuLargeIcRem.Click
         CMViewRemDet.Checked = False
         CMViewRemLarge.Checked = True
         CMViewRemSmall.Checked = False
@@ -644,7 +644,7 @@ Partial Public Class cFMControls
         mainMenuViewUpdations(lstFMRemote)
     End Sub
 
-    Private Sub RemoteMnuLstRem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MnuLstRem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuLstRem.Click
         CMViewRemDet.Checked = False
         CMViewRemLarge.Checked = False
         CMViewRemSmall.Checked = False

@@ -22,7 +22,7 @@ Partial Public Class cFMControls
 
 #Region "Assign Subs to Right Click , Drag drop Operations"
 
-    Private Sub RemoteMnuDetRem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MnuDetRem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuDetRem.Click
         CMViewRemDet.Checked = True
         CMViewRemLarge.Checked = False
         CMViewRemSmall.Checked = False
@@ -111,7 +111,7 @@ Partial Public Class cFMControls
 
 
 
-    Private Sub RemotelvRemote_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub lstFMRemote_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFMRemote.Enter
         Call HighLightRemote()
         ' A history list that is Nothing counts as empty, so Back and Forward are only enabled
         ' when there is an entry to go to.
@@ -137,9 +137,32 @@ Partial Public Class cFMControls
         End If
     End Sub
 
+    Private Sub lstFMLocal_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFMLocal.Enter
+        Call HighLightLocal()
+        If Not m_arLstLocalBack Is Nothing Then
+            If m_arLstLocalBack.Count > 0 Then
+                Call EnableBack(True)
+            Else
+                Call EnableBack(False)
+            End If
+        Else
+            Call EnableBack(False)
+        End If
 
-    Private Sub LocalcmnuUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Not m_arLstLocalForward Is Nothing Then
+            If m_arLstLocalForward.Count > 0 Then
+                Call EnableForward(True)
+            Else
+                Call EnableForward(False)
+            End If
+        Else
+            Call EnableForward(False)
+        End If
+    End Sub
 
+
+    Private Sub cmnuUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuUpload.Click
+        Call LocalTB_UpLoad()
     End Sub
 
 
@@ -202,8 +225,9 @@ Partial Public Class cFMControls
     End Sub
 
 
-    Private Sub LocalcmnuDel_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-
+    Private Sub cmnuDel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuDel.Click
+        Call LocalTB_CLearAction()
+        Call LocalTB_Delete()
     End Sub
     Private Sub Localcmnucopy_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim i As Integer
@@ -255,9 +279,9 @@ Partial Public Class cFMControls
         Next
     End Sub
 
-    Private Sub Localcmnuclearloc_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-
-
+    Private Sub cmnuclearloc_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuclearloc.Click
+        Call LocalTB_CLearAction()
+        Call ChangeButtonOFStartDataTransfer()
     End Sub
 
     Private Sub FileManagerchkApply_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -239,7 +239,7 @@ Partial Public Class cFMControls
 
 	Private Function ConnectToFTPServer(ByVal objProfile As AutoFTPManager.AFMProfileFunctions.modProfile.udtProfileRec)
 		Dim iTry As Integer
-		Dim oERRFtpException As Interop.Scripting.FtpException
+		Dim oERRFtpException As FtpException
 		Dim errthrdexp As ThreadAbortException
 		Try
 
@@ -342,7 +342,7 @@ Partial Public Class cFMControls
 
 			Try
 				ConnectToFTPServer(oProf)
-			Catch ex As Interop.Scripting.FtpException
+			Catch ex As FtpException
 				Throw ex
 			End Try
 
@@ -353,7 +353,7 @@ Partial Public Class cFMControls
 					' Quick-connect profiles stay in the server's starting folder.
 					objFTP.FTPChangeDirectory(objFTP.GetFTPCurrentDirectory())
 				End If
-			Catch ex As Interop.Scripting.FtpException
+			Catch ex As FtpException
 				Throw ex
 			End Try
 
@@ -529,7 +529,7 @@ Partial Public Class cFMControls
 				m_oFrmProgress.Close()
 				m_oFrmErrorDirectLog.lvErrorLog.Items.Clear()
 
-				LocalCmbLocal_SelectedIndexChanged(cmbLocal, New EventArgs)
+				cmbLocal_SelectedIndexChanged(cmbLocal, New EventArgs)
 			Else
 				m_oFrmErrorDirectLog.lvErrorLog.Items.Clear()
 				Dim oFrmSendError As New frmSendError

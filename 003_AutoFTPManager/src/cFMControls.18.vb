@@ -73,7 +73,7 @@ Partial Public Class cFMControls
             ' still propagates after the listing is refreshed.
             bIsDataTransferUnderWay = False
             bRefreshRemoteListing = True
-            RemoteCmbServer_SelectedIndexChanged()
+            cmbRemote_SelectedIndexChanged(cmbRemote, New System.EventArgs)
             bRefreshRemoteListing = False
             Me.Cursor = m_NormalCursor
 

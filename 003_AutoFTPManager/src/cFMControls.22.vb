@@ -30,7 +30,7 @@ Partial Public Class cFMControls
             ' Open treats only entries whose column 4 starts with "d" as folders. Open With and
             ' auto-navigation also treat "l" entries that way.
             If lstFMRemote.SelectedItems(0).SubItems(4).Text.StartsWith("d") Then
-                RemotelvRemote_DoubleClick(lstFMRemote, New System.EventArgs())
+                lstFMRemote_DoubleClick(lstFMRemote, New System.EventArgs())
             Else
                 ' Only one open-download may run at a time. A thread that is still alive or
                 ' blocked gets message 126 instead of a second thread sharing
@@ -64,12 +64,12 @@ Partial Public Class cFMControls
 
 
             If Directory.Exists(GetPathForList() & "\" & Me.lstFMLocal.SelectedItems(0).Text) Then
-                LocallvLocal_DoubleClick(lstFMLocal, New System.EventArgs())
+                lstFMLocal_DoubleClick(lstFMLocal, New System.EventArgs())
             Else
                 ' While the local pane lists drives, its path is "My Computer". There is no real
                 ' folder to join to, so the double-click handler handles the item.
                 If CStr(GetPathForList()) = "My Computer" Then
-                    LocallvLocal_DoubleClick(lstFMLocal, New System.EventArgs())
+                    lstFMLocal_DoubleClick(lstFMLocal, New System.EventArgs())
                 Else
                     Try
 
@@ -142,7 +142,7 @@ Partial Public Class cFMControls
                 If File.Exists(sLocalPath) Then
                     File.Delete(sLocalPath)
                 End If
-                objOpenFileFTP.FileDownLoad(sPath, sLocalPath, lSize, True, modFTPDecl.FTPTransferType.BINARY, #1/1/1857 1:01:00 AM#)
+                objOpenFileFTP.FileDownLoad(sPath, sLocalPath, lSize, True, modFTPDecl.FTPTransferType.TRANSFER_IMAGE, #1/1/1857 1:01:00 AM#)
             ElseIf iConfirmationForOverWriteLocalFile = ConfirmActionForOpenRemoteFile.Resume Then
                 objOpenFileFTP.FileResumeDownLoad(sLocalPath, sPath, #1/1/1857 1:01:00 AM#)
             End If
@@ -281,7 +281,7 @@ Partial Public Class cFMControls
             End If
 
             If lstFMRemote.SelectedItems(0).SubItems(4).Text.StartsWith("d") Or lstFMRemote.SelectedItems(0).SubItems(4).Text.StartsWith("l") Then
-                Call RemotelvRemote_DoubleClick(lstFMRemote, New System.EventArgs())
+                Call lstFMRemote_DoubleClick(lstFMRemote, New System.EventArgs())
             Else
                 Dim sPath As String = Me.GetLastItemFromRemoteAddressbar() & "/" & Me.lstFMRemote.SelectedItems(0).Text
                 sPath = sPath.Replace("//", "/")
@@ -298,11 +298,11 @@ Partial Public Class cFMControls
 
 
             If Directory.Exists(GetPathForList() & "\" & Me.lstFMLocal.SelectedItems(0).Text) Then
-                LocallvLocal_DoubleClick(lstFMLocal, New System.EventArgs())
+                lstFMLocal_DoubleClick(lstFMLocal, New System.EventArgs())
             Else
 
                 If CStr(GetPathForList()) = "My Computer" Then
-                    LocallvLocal_DoubleClick(lstFMLocal, New System.EventArgs())
+                    lstFMLocal_DoubleClick(lstFMLocal, New System.EventArgs())
                 Else
                     Try
                         ' Any exception from the dialog is ignored.
@@ -370,14 +370,14 @@ Partial Public Class cFMControls
             If Me.lstFMRemote.Items(iCount).Text.ToLower = szFolderName.ToLower And Me.lstFMRemote.Items(iCount).SubItems(4).Text.ToLower.StartsWith("d") = True Then
                 Me.lstFMRemote.Items(iCount).Selected = True
                 selitem = lstFMRemote.SelectedItems(0)
-                RemotelvRemote_DoubleClick(lstFMRemote, New System.EventArgs())
+                lstFMRemote_DoubleClick(lstFMRemote, New System.EventArgs())
                 Exit For
             End If
 
             If Me.lstFMRemote.Items(iCount).Text.ToLower = szFolderName.ToLower And Me.lstFMRemote.Items(iCount).SubItems(4).Text.ToLower.StartsWith("l") = True Then
                 Me.lstFMRemote.Items(iCount).Selected = True
                 selitem = lstFMRemote.SelectedItems(0)
-                RemotelvRemote_DoubleClick(lstFMRemote, New System.EventArgs())
+                lstFMRemote_DoubleClick(lstFMRemote, New System.EventArgs())
                 Exit For
             End If
         Next
@@ -405,7 +405,7 @@ Partial Public Class cFMControls
                 If Directory.Exists(szPath) Then
                     Me.lstFMLocal.Items(iCount).Selected = True
                     selitem = lstFMLocal.SelectedItems(0)
-                    LocallvLocal_DoubleClick(lstFMLocal, New System.EventArgs())
+                    lstFMLocal_DoubleClick(lstFMLocal, New System.EventArgs())
                     Exit For
                 Else
                     Exit For
@@ -689,6 +689,28 @@ Partial Public Class cFMControls
         If e.Button = MouseButtons.Left Then
             showRemoteStatus()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The first selected item becomes the current item, which a later mouse down or key press
+    ''' hands to the open, rename and drag routines as selitem.
+    ''' </summary>
+    Private Sub lstFMLocal_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFMLocal.SelectedIndexChanged
+        If lstFMLocal.SelectedItems.Count > 0 Then
+            m_lvLocCurrentItem = lstFMLocal.SelectedItems(0)
+        Else
+            m_lvLocCurrentItem = Nothing
+        End If
+        showLocalStatus()
+    End Sub
+
+    Private Sub lstFMRemote_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFMRemote.SelectedIndexChanged
+        If lstFMRemote.SelectedItems.Count > 0 Then
+            m_lvRemCurrentItem = lstFMRemote.SelectedItems(0)
+        Else
+            m_lvRemCurrentItem = Nothing
+        End If
+        showRemoteStatus()
     End Sub
 
 

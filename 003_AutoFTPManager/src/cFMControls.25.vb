@@ -314,19 +314,19 @@ Partial Public Class cFMControls
     ''' <summary>
     ''' Only the label is updated here. The bar moves in m_oDownLoader_SetPerAfterFinishedDelete.
     ''' </summary>
-    Private Sub m_oDownLoader_StartingDeleteOfItemNew(ByVal sFileOrFolderPath As String, ByVal iCurrent As Integer, ByVal iTotal As Integer)
+    Private Sub m_oDownLoader_StartingDeleteOfItemNew(ByVal sFileOrFolderPath As String, ByVal iCurrent As Integer, ByVal iTotal As Integer) Handles m_oDownLoader.StartingDeleteOfItemNew
         m_oFrmTransferProgress.Label1.Text = "Deleting : " & sFileOrFolderPath
 
     End Sub
 
-    Private Sub m_oDownLoader_FinishedDelete(ByVal sFileOrFolderPath As String)
+    Private Sub m_oDownLoader_FinishedDelete(ByVal sFileOrFolderPath As String) Handles m_oDownLoader.FinishedDelete
 
     End Sub
     ''' <summary>
     ''' iPer becomes the bar value directly, so it must stay within the bar's Minimum to Maximum
     ''' range (0 to 100 by default). Otherwise ProgressBar throws ArgumentOutOfRangeException.
     ''' </summary>
-    Private Sub m_oDownLoader_SetPerAfterFinishedDelete(ByVal iPer As Short)
+    Private Sub m_oDownLoader_SetPerAfterFinishedDelete(ByVal iPer As Short) Handles m_oDownLoader.SetPerAfterFinishedDelete
         m_oFrmTransferProgress.ProgressBar1.Value = iPer
         m_szDownloadFileAborted = ""
 
@@ -346,6 +346,42 @@ Partial Public Class cFMControls
         End If
         Return False
     End Function
+    ''' <summary>
+    ''' The pane with the highlighted heading is the one the toolbar and the menus act on.
+    ''' </summary>
+    Private Sub HighLightLocal()
+        bIsRemoteFocused = False
+        lblLocalHeading.BackColor = SystemColors.Highlight
+        lblLocalHeading.ForeColor = SystemColors.HighlightText
+        lblRemoteHeading.BackColor = SystemColors.Control
+        lblRemoteHeading.ForeColor = SystemColors.ControlText
+        showLocalStatus()
+    End Sub
+    Private Sub HighLightRemote()
+        bIsRemoteFocused = True
+        lblRemoteHeading.BackColor = SystemColors.Highlight
+        lblRemoteHeading.ForeColor = SystemColors.HighlightText
+        lblLocalHeading.BackColor = SystemColors.Control
+        lblLocalHeading.ForeColor = SystemColors.ControlText
+        showRemoteStatus()
+    End Sub
+    Private Sub DisableActions()
+        gfrm_main.disableFileManagerControls()
+    End Sub
+    Private Sub EnableActions()
+        gfrm_main.enableFileManagerControls()
+    End Sub
+    ''' <summary>
+    ''' Text shown on the overlay that hides the remote list while it is filled.
+    ''' </summary>
+    Private Sub WriteToRemoteLVHide(ByVal sText As String)
+        lblRemoteListHideChild.Text = sText
+    End Sub
+    Public ReadOnly Property Profilename() As String
+        Get
+            Return m_sProfileName
+        End Get
+    End Property
     Public Sub EnableDisableRemote()
         Try
             ' A list that is Nothing leaves the button's state unchanged. Only the toolbar buttons

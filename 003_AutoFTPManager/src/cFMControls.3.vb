@@ -47,6 +47,18 @@ Partial Public Class cFMControls : Inherits Control
         ' when the work finishes.
         m_BusyCursor = System.Windows.Forms.Cursors.AppStarting
         m_NormalCursor = System.Windows.Forms.Cursors.Arrow
+        ' The mark lists, the history of local folders, the copy list and the error logs are
+        ' read and filled by the handlers, so they exist from the start.
+        arLstUploadFiles = New ArrayList
+        arLstDownloadFiles = New ArrayList
+        arLstDirsUploaded = New ArrayList
+        arLstDirsDownloaded = New ArrayList
+        m_arLstDeleteLocalFiles = New ArrayList
+        m_arLstDirectUpload = New ArrayList
+        ReDim szTraverseArr(iArrUBound)
+        ReDim lvselitemsarr(iArrSelItemsUbound)
+        m_oFrmErrorLog = New frmViewLog
+        m_oFrmErrorDirectLog = New frmViewLog
         InitializeComponent()
         ' Init runs after InitializeComponent and replaces lstFMLocal, lstFMRemote, the panels,
         ' splitter, combos and labels with new instances, so any setting made to those controls
@@ -108,7 +120,7 @@ Partial Public Class cFMControls : Inherits Control
     Private m_hashFMTblImg As New Hashtable
     Private m_imlRemoteList As New ImageList
     Private m_imlRemoteLargeList As New ImageList
-    Dim m_bIsStartOfFilesPrev As Boolean = False
+    Public m_bIsStartOfFilesPrev As Boolean = False
     Dim m_iConfirm As Integer = -1
     Dim iml16Temp As New ImageList
     Dim iml32Temp As New ImageList

@@ -257,6 +257,16 @@ Partial Public Class cFMControls
             pnlFMMain_Resize(pnlFMMain, New System.EventArgs)
         End If
     End Sub
+
+    Private Sub pnlFMMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles pnlFMMain.Resize
+        If m_bIsTopDown = True Then
+            pnlFMBottom.Height = CInt(pnlFMMain.Height / 2)
+            pnlFMTop.Height = CInt(pnlFMMain.Height / 2)
+        Else
+            pnlFMTop.Width = CInt((pnlFMMain.Width / 2) - 5)
+            pnlFMBottom.Width = CInt((pnlFMMain.Width / 2) - 5)
+        End If
+    End Sub
     Private Function GetLocalListView(ByRef oTabPage As Crownwood.Magic.Controls.TabPage) As ListView
         Dim pnl As Panel = CType(oTabPage.Controls(0), Panel)
         pnl = CType(pnl.Controls(1), Panel)

@@ -152,6 +152,38 @@ Partial Public Class cFMControls
 
         Call ChangeButtonOFStartDataTransfer()
     End Sub
+    Private Sub cmnudownload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnudownload.Click
+
+        Call RemoteTB_DownLoad()
+
+    End Sub
+    Private Sub cmnudelrem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnudelrem.Click
+
+        Call RemoteTB_CLearAction()
+        Call RemoteTB_Delete()
+
+    End Sub
+    Private Sub cMnuclearrem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cMnuclearrem.Click
+
+        Call RemoteTB_CLearAction()
+        Call ChangeButtonOFStartDataTransfer()
+
+    End Sub
+    Private Sub cmnuRRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuRRefresh.Click
+
+        Call FileManagerToolBarClick(14)
+
+    End Sub
+    Private Sub cmnuprops_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuprops.Click
+
+        Call PropertiesLocal()
+
+    End Sub
+    Private Sub cmnupropsrem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnupropsrem.Click
+
+        Call PropertiesRemote()
+
+    End Sub
     Private Sub CMnuRtClicklvItemRemCreateFolder_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMnuRtClicklvItemRemCreateFolder.Click
         Try
             ' Folders are not created while a transfer runs.
@@ -617,7 +649,7 @@ Partial Public Class cFMControls
                 DragDropObject = e.Data.GetData("Remote AFM Format")
 
                 If Not DragDropObject Is Nothing Then
-                    bTemp = RemoteTB_DownLoad()
+                    Call RemoteTB_DownLoad()
                 Else
                     bTemp = copyLocalFilesFromExplorer(e, lstFMLocal.Handle)
                     If bTemp = True Then
@@ -713,7 +745,7 @@ Partial Public Class cFMControls
 #Region "m_oDirectDownLoader Events"
 
 
-    Private Sub m_oDirectDownLoader_ErrorInDelete(ByVal sFileOrFolderPath As String, ByVal sErrorString As String)
+    Private Sub m_oDirectDownLoader_ErrorInDelete(ByVal sFileOrFolderPath As String, ByVal sErrorString As String) Handles m_oDirectDownLoader.ErrorInDelete
         Try
             Dim oLstViewItem As System.Windows.Forms.ListViewItem
             ' Each failed delete adds one row to the log window (path, "Error in delete", reason)

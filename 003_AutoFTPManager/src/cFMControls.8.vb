@@ -19,7 +19,7 @@ Namespace AutoFTPManager
 #End Region
 		
 #Region "Direct DownLoader Event Subs"
-		Private Sub m_oDirectDownLoader_ErrorInDownload(ByVal sFileName As String, ByVal sErrorString As String)
+		Private Sub m_oDirectDownLoader_ErrorInDownload(ByVal sFileName As String, ByVal sErrorString As String) Handles m_oDirectDownLoader.ErrorInDownload
 			
 			Try
 				' Each error row has three columns: item name, kind of failure and the reason from
@@ -43,7 +43,7 @@ Namespace AutoFTPManager
 			End Try
 		End Sub
 		
-		Private Sub m_oDirectDownLoader_ErrorInFolderListing(ByVal sFolder As String, ByVal sErrorString As String)
+		Private Sub m_oDirectDownLoader_ErrorInFolderListing(ByVal sFolder As String, ByVal sErrorString As String) Handles m_oDirectDownLoader.ErrorInFolderListing
 			
 			Try
 				Dim lsiCurrent As ListViewItem = m_oFrmErrorDirectLog.lvErrorLog.Items.Add(sFolder)
@@ -65,7 +65,7 @@ Namespace AutoFTPManager
 			End Try
 		End Sub
 		
-		Private Sub m_oDirectDownLoader_EvalLimitExceeded()
+		Private Sub m_oDirectDownLoader_EvalLimitExceeded() Handles m_oDirectDownLoader.EvalLimitExceeded
 			Try
 				showNag()
 			Catch ex As ThreadAbortException
@@ -83,7 +83,7 @@ Namespace AutoFTPManager
 			End Try
 		End Sub
 		
-		Private Sub m_oDirectDownLoader_FinishedDownLoadWithCache(ByVal iProgress As Short)
+		Private Sub m_oDirectDownLoader_FinishedDownLoadWithCache(ByVal iProgress As Short) Handles m_oDirectDownLoader.FinishedDownLoadWithCache
 			Try
 				' The overall bar only moves forward, so a late event with a lower value cannot
 				' pull it back. A value outside the bar's range throws and ends in the bug-report
@@ -105,7 +105,7 @@ Namespace AutoFTPManager
 				frmBug.ShowDialog()
 			End Try
 		End Sub
-		Private Sub m_oDirectDownLoader_FinishedDownLoadWithoutCache(ByVal iProgress As Short)
+		Private Sub m_oDirectDownLoader_FinishedDownLoadWithoutCache(ByVal iProgress As Short) Handles m_oDirectDownLoader.FinishedDownLoadWithoutCache
 			Try
 				If m_oFrmProgress.prgOverall.Value < iProgress Then
 					m_oFrmProgress.prgOverall.Value = iProgress
@@ -125,7 +125,7 @@ Namespace AutoFTPManager
 			End Try
 		End Sub
 		
-		Private Sub m_oDirectDownLoader_StartingDeleteOfItem(ByVal sFileOrFolderPath As String)
+		Private Sub m_oDirectDownLoader_StartingDeleteOfItem(ByVal sFileOrFolderPath As String) Handles m_oDirectDownLoader.StartingDeleteOfItem
 			Try
 				m_oFrmProgress.lblFile.Text = "Deleting: " & sFileOrFolderPath
 				' Deletes report no byte progress here, so the file bar is set to a fixed 10 when
@@ -147,7 +147,7 @@ Namespace AutoFTPManager
 			End Try
 		End Sub
 		
-		Private Sub m_oDirectDownLoader_StartingDeleteOfItemNew(ByVal sFileOrFolderPath As String, ByVal iCurrent As Integer, ByVal iTotal As Integer)
+		Private Sub m_oDirectDownLoader_StartingDeleteOfItemNew(ByVal sFileOrFolderPath As String, ByVal iCurrent As Integer, ByVal iTotal As Integer) Handles m_oDirectDownLoader.StartingDeleteOfItemNew
 			Try
 				m_oFrmProgress.lblFile.Text = "Deleting: " & sFileOrFolderPath
 				m_oFrmProgress.prgFile.Value = 10
@@ -168,7 +168,7 @@ Namespace AutoFTPManager
 			End Try
 		End Sub
 		
-		Private Sub m_oDirectDownLoader_StartingDownLoadWithCache(ByVal sFileName As String)
+		Private Sub m_oDirectDownLoader_StartingDownLoadWithCache(ByVal sFileName As String) Handles m_oDirectDownLoader.StartingDownLoadWithCache
 			Try
 				m_oFrmProgress.lblFile.Text = "Downloading file: " & sFileName
 				m_oFrmProgress.prgFile.Value = 0
@@ -189,7 +189,7 @@ Namespace AutoFTPManager
 		End Sub
 		
 		
-		Private Sub m_oDirectDownLoader_StartingDownLoadWithoutCache(ByVal sFileName As String)
+		Private Sub m_oDirectDownLoader_StartingDownLoadWithoutCache(ByVal sFileName As String) Handles m_oDirectDownLoader.StartingDownLoadWithoutCache
 			Try
 				m_oFrmProgress.lblFile.Text = "Downloading file: " & sFileName
 				' Only the download path without cache records which file is in progress.
@@ -211,7 +211,7 @@ Namespace AutoFTPManager
 			End Try
 		End Sub
 		
-		Private Sub m_oDirectDownLoader_StartingDownLoadOfTopLevelItem(ByVal iNumber As Integer, ByVal iTotalItems As Integer)
+		Private Sub m_oDirectDownLoader_StartingDownLoadOfTopLevelItem(ByVal iNumber As Integer, ByVal iTotalItems As Integer) Handles m_oDirectDownLoader.StartingDownLoadOfTopLevelItem
 			Try
 				' Str puts a leading space before a non-negative number; Trim removes it so the
 				' label reads "item 3 of 10".
@@ -232,7 +232,7 @@ Namespace AutoFTPManager
 		End Sub
 		
 		
-		Private Sub m_oDirectDownLoader_IndividualFileProgress(ByVal iPer As Short, ByVal nBytesCopied As Long, ByVal nTotBytes As Long)
+		Private Sub m_oDirectDownLoader_IndividualFileProgress(ByVal iPer As Short, ByVal nBytesCopied As Long, ByVal nTotBytes As Long) Handles m_oDirectDownLoader.IndividualFileProgress
 			Try
 				m_oFrmProgress.prgFile.Value = iPer
 				' The "#,#" format gives 1234567 as "1,234,567"; a value of 0 prints as an empty
@@ -245,7 +245,7 @@ Namespace AutoFTPManager
 		End Sub
 		
 		'' Set the per after finished delete
-		Private Sub m_oDirectDownLoader_SetPerAfterFinishedDelete(ByVal iPer As Short)
+		Private Sub m_oDirectDownLoader_SetPerAfterFinishedDelete(ByVal iPer As Short) Handles m_oDirectDownLoader.SetPerAfterFinishedDelete
 			Try
 				' The file bar is filled once the delete is done, and the overall bar takes the
 				' reported percentage.
@@ -267,7 +267,7 @@ Namespace AutoFTPManager
 			End Try
 		End Sub
 		
-		Private Sub m_oDirectDownLoader_ModifyProgressForSingleDownload(ByVal szFileName As String)
+		Private Sub m_oDirectDownLoader_ModifyProgressForSingleDownload(ByVal szFileName As String) Handles m_oDirectDownLoader.ModifyProgressForSingleDownload
 			' Only the text after the last "/" is kept, so "/pub/a/file.zip" becomes "file.zip".
 			' With no "/", LastIndexOf returns -1 and the whole name stays.
 			szFileName = szFileName.Substring(szFileName.LastIndexOf("/") + 1)

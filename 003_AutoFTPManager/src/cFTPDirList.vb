@@ -1,4 +1,4 @@
-Imports CSocksFTPEngine
+Imports AutoFTPManager.CSocksFTPEngine
 
 Namespace AutoFTPManager
 ''' <summary>

@@ -22,6 +22,10 @@ Public Module modFTPDecl
         ''' </summary>
         TRANSFER_IMAGE = 0
         TRANSFER_ASCII = 1
+        ''' <summary>
+        ''' No type asked for: the transfer is made as image.
+        ''' </summary>
+        FTP_TRANSFER_TYPE_UNKNOWN = TRANSFER_IMAGE
     End Enum
 
     'FTP Transfer Modes
@@ -78,6 +82,33 @@ Public Module modFTPDecl
         E_COULD_NOT_GETFILESIZE = &H80040476           'Could not get file size.
         E_QUOTA_EXCEEDED = &H80040477                  'Quota exceeded.
         E_RAS_COULD_NOT_CONNECT = &H80040478           'RAS could not connect
+        E_STATIC_CONNECTION_SLOW = &H80040479          'No buffer space for the socket, connection slow.
+        'The SOCK4 replies 91 to 93 and the SOCK5 replies 1 to 8, under their names.
+        SOCK_E4_REJ = SOCK_E4_1                        'Request rejected or failed.
+        SOCK_E4_FAILCONTACT = SOCK_E4_2                'Proxy could not reach identd on the client.
+        SOCK_E4_AUTHERR = SOCK_E4_3                    'identd reports another user id.
+        SOCK_E5_GEN_FAIL = SOCK_E5_1                   'General SOCKS server failure.
+        SOCK_E5_NOT_PERTD = SOCK_E5_2                  'Connection not allowed by ruleset.
+        SOCK_E5_NET_UNRCH = SOCK_E5_3                  'Network unreachable.
+        SOCK_E5_HOST_UNRCH = SOCK_E5_4                 'Host unreachable.
+        SOCK_E5_CONN_REF = SOCK_E5_5                   'Connection refused.
+        SOCK_E5_TTL_EXP = SOCK_E5_6                    'TTL expired.
+        SOCK_E5_CMD_NOSPRTD = SOCK_E5_7                'Command not supported.
+        SOCK_E5_ADDR_NOSPRTD = SOCK_E5_8               'Address type not supported.
+        'Base of the codes made from a server reply: the reply number is added to it.
+        SOCK_E_GENERIC = &H80040200
+    End Enum
+
+    'Reply codes (byte 1) of a SOCK4 proxy
+    Public Enum SocketReplyCodes As Byte
+        SOCK4_REPLY_REJ = 91
+        SOCK4_REPLY_FAILCONTACT = 92
+        SOCK4_REPLY_AUTHERR = 93
+    End Enum
+
+    'Authentication methods of a SOCK5 proxy
+    Public Enum ClientAuthenticationType As Byte
+        SOCK5_NO_AUTH = 0
     End Enum
     'FTP Transfer priorities
     Public Enum TransferPriorities As Short
