@@ -120,11 +120,11 @@ Partial Public Class CSocksFTPEngine
                     RaiseEvent eCtrlMsgArrival("Port number : " & Str(iPortNumber) & vbCrLf)
 
                     ' VB "/" divides as Double, and assigning the result to an Integer rounds
-                    ' instead of truncating, so one is subtracted when the quotient has a
-                    ' fraction. Port 5000 gives 5000 / 256 = 19.53, minus 1 is 18.53, stored as
-                    ' 19; the lower part is 5000 Mod 256 = 136, and 19 * 256 + 136 = 5000.
+                    ' instead of truncating, so Int takes the whole part of a quotient with a
+                    ' fraction. Port 5000 gives 5000 / 256 = 19.53, Int gives 19; the lower part
+                    ' is 5000 Mod 256 = 136, and 19 * 256 + 136 = 5000.
                     If iPortNumber / 256 >= 1 And iPortNumber Mod 256 <> 0 Then
-                        iPortUpper = iPortNumber / 256 - 1
+                        iPortUpper = Int(iPortNumber / 256)
                     Else
                         iPortUpper = iPortNumber / 256
                     End If
@@ -393,7 +393,7 @@ Partial Public Class CSocksFTPEngine
                     ' Same split as in GetDirectoryListing: port 5000 gives an upper part of 19
                     ' and a lower part of 136.
                     If iPortNumber / 256 >= 1 And iPortNumber Mod 256 <> 0 Then
-                        iPortUpper = iPortNumber / 256 - 1
+                        iPortUpper = Int(iPortNumber / 256)
                     Else
                         iPortUpper = iPortNumber / 256
                     End If
@@ -683,7 +683,7 @@ Partial Public Class CSocksFTPEngine
                     ' Same split as in GetDirectoryListing: port 5000 gives an upper part of 19
                     ' and a lower part of 136.
                     If iPortNumber / 256 >= 1 And iPortNumber Mod 256 <> 0 Then
-                        iPortUpper = iPortNumber / 256 - 1
+                        iPortUpper = Int(iPortNumber / 256)
                     Else
                         iPortUpper = iPortNumber / 256
                     End If

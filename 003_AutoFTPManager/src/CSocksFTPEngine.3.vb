@@ -140,10 +140,10 @@ Partial Public Class CSocksFTPEngine
                         RaiseEvent eCtrlMsgArrival("Port number : " & Str(iTempPort) & vbNewLine)
                     ' The PORT command carries the port as two bytes, port = upper * 256 + lower.
                     ' "/" is floating division and the Integer assignment rounds to nearest, so
-                    ' for port 5000 the quotient 19.53 becomes 20 and the minus one brings it back
-                    ' to 19, with 5000 Mod 256 = 136.
+                    ' Int takes the whole part: for port 5000 the quotient 19.53 gives 19, with
+                    ' 5000 Mod 256 = 136.
                     If (iTempPort / 256) >= 1 And iTempPort Mod 256 <> 0 Then
-                        iPortUpper = iTempPort / 256 - 1
+                        iPortUpper = Int(iTempPort / 256)
                     Else
                         iPortUpper = iTempPort / 256
                     End If
@@ -407,7 +407,7 @@ Partial Public Class CSocksFTPEngine
                     ' Same two-byte split as the download path; port 5000 gives upper 19 and lower
                     ' 136.
                     If (iTempPort / 256) >= 1 And iTempPort Mod 256 <> 0 Then
-                            iPortUpper = iTempPort / 256 - 1
+                            iPortUpper = Int(iTempPort / 256)
                         Else
                             iPortUpper = iTempPort / 256
                         End If

@@ -754,10 +754,10 @@ Partial Public Class CSocksFTPEngine
                 'Stop keepalive to KeepAliveTimer
                 tmrKeepAlive.Stop()
                 iKeepAliveSecs = 0
-                ' Str adds a leading space for non-negative numbers, so 644 gives "SITE CHMOD  644
-                ' name" with two spaces. The integer is written in decimal, so callers pass the
-                ' digits as they should appear, such as 644, not the octal value 420.
-                sReply = SendCommand("SITE CHMOD " & Str(iPermissions) & " " & sRemoteFileName, True)
+                ' Str adds a leading space for non-negative numbers, and Trim removes it, so 644
+                ' gives "SITE CHMOD 644 name". The integer is written in decimal, so callers pass
+                ' the digits as they should appear, such as 644, not the octal value 420.
+                sReply = SendCommand("SITE CHMOD " & Trim(Str(iPermissions)) & " " & sRemoteFileName, True)
                 If IsFTPError(sReply) Then
                     bIsLastOpComplete = True
                     ' The error code is always E_PERMISSION_CHANGE_DENIED, whatever the reply

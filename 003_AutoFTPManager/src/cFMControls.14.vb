@@ -493,6 +493,7 @@ Partial Public Class cFMControls
 
                         ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_N_CONNECTED_MSG, strErrMsg, gfrm_main)
                         Me.m_llblRemoteListHide.Hide()
+                        Me.Cursor = m_NormalCursor
                         Exit Sub
                     End If
                 End If
@@ -545,6 +546,7 @@ Partial Public Class cFMControls
                         If ConnectSuccess = False Then
                             ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_N_CONNECTED_MSG, strErrMsg, gfrm_main)
                             Me.m_llblRemoteListHide.Hide()
+                            Me.Cursor = m_NormalCursor
                             Exit Sub
                         End If
 
@@ -596,6 +598,7 @@ Partial Public Class cFMControls
                     If ConnectSuccess = False Then
                         ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_N_CONNECTED_MSG, strErrMsg, gfrm_main)
                         Me.m_llblRemoteListHide.Hide()
+                        Me.Cursor = m_NormalCursor
                         Exit Sub
                     End If
 
@@ -624,6 +627,7 @@ restquick:
                 cMnuclearrem.Enabled = False
                 Call Me.SelectRemoteItems()
                 Call m_llblRemoteListHide.Hide()
+                Me.Cursor = m_NormalCursor
             Catch excp As FtpException
                 Me.m_llblRemoteListHide.Hide()
                 ' After an abort, the error is dropped without showing a message.

@@ -240,11 +240,11 @@ Partial Public Class cFMControls
                 ' The list of uploaded folders is per run, so it is emptied before each transfer.
                 arLstDirsUploaded.Clear()
 
-                ' The thread is started first because the progress window takes the thread as an
-                ' argument.
+                ' The thread is created first because the progress window takes the thread as an
+                ' argument, and started only after the window is shown, because the worker writes
+                ' to it.
                 m_threadDataTransfer = New Thread(AddressOf startDataTransfer)
                 m_threadDataTransfer.Name = "Files Preview Data Transfer : " & m_sProfileName
-                m_threadDataTransfer.Start()
 
                 m_oFrmTransferProgress = New frmBackupProgress(Nothing)
                 m_oFrmTransferProgress.Label2.Text = "Data transfer in progress..."
@@ -253,6 +253,7 @@ Partial Public Class cFMControls
                 m_oFrmTransferProgress.setProgressWindowForFileManager(m_threadDataTransfer)
                 m_oFrmTransferProgress.Owner = gfrm_main
                 m_oFrmTransferProgress.Show()
+                m_threadDataTransfer.Start()
 
             End If
 

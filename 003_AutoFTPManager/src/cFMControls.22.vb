@@ -693,7 +693,8 @@ Partial Public Class cFMControls
 
     ''' <summary>
     ''' The first selected item becomes the current item, which a later mouse down or key press
-    ''' hands to the open, rename and drag routines as selitem.
+    ''' hands to the open, rename and drag routines as selitem. The status bar follows the
+    ''' selection of the list the user works in.
     ''' </summary>
     Private Sub lstFMLocal_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFMLocal.SelectedIndexChanged
         If lstFMLocal.SelectedItems.Count > 0 Then
@@ -701,7 +702,7 @@ Partial Public Class cFMControls
         Else
             m_lvLocCurrentItem = Nothing
         End If
-        showLocalStatus()
+        If lstFMLocal.Focused Then showLocalStatus()
     End Sub
 
     Private Sub lstFMRemote_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFMRemote.SelectedIndexChanged
@@ -710,7 +711,7 @@ Partial Public Class cFMControls
         Else
             m_lvRemCurrentItem = Nothing
         End If
-        showRemoteStatus()
+        If lstFMRemote.Focused Then showRemoteStatus()
     End Sub
 
 

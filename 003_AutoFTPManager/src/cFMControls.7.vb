@@ -425,8 +425,7 @@ Partial Public Class cFMControls
 
                 Else
 
-                    Call ChangeItemOfRemoteDeleteListAfterRename(sBeforeEditName, sAfterEditName)
-                    Call ChangeItemOfRemoteDownLoadListAfterRename(sBeforeEditName, sAfterEditName)
+                    ' The rename failed, so the marks keep pointing at the old name.
                     e.CancelEdit = True
                 End If
             End If
