@@ -24,7 +24,7 @@ Public Class FrmFilesComparator
 #Region "Class Variables "
     Private frmMainwind As frmMain
     Private objProfile As udtProfileRec
-    Private m_threadCompare As Threading.Thread
+    Private m_threadCompare As System.Threading.Thread
     Private Const szLTitle As String = "Local Path : "
     Private Const szRTitle As String = "Remote Path : "
     ''' <summary>
@@ -124,7 +124,7 @@ Public Class FrmFilesComparator
         m_hDefIcon = getDefaultIcon(False)
 
         If objProfile.m_bInclSubFol Then
-            m_threadCompare = New Threading.Thread(AddressOf ExamineLocalAndRemoteContents)
+            m_threadCompare = New System.Threading.Thread(AddressOf ExamineLocalAndRemoteContents)
         End If
         wrapLabel(lblLName, szLTitle & objProfile.m_sLocalFolder)
         wrapLabel(lblRName, szRTitle & objProfile.m_sRemoteFolder)
@@ -219,7 +219,7 @@ Public Class FrmFilesComparator
             Try
                 Label1.Text = "Connecting to remote site..."
                 connectToFTPSite()
-            Catch ex As Threading.ThreadAbortException
+            Catch ex As System.Threading.ThreadAbortException
                 Debug.WriteLine("Exception caught at Connection Establishment in Synchronization")
                 Close()
                 Exit Sub
@@ -264,7 +264,7 @@ Public Class FrmFilesComparator
                 objDir = objFTP.GetDirectoryListing("")
                 Me.getAllSubcontents()
             Next
-        Catch ex As Threading.ThreadAbortException
+        Catch ex As System.Threading.ThreadAbortException
             Close()
             Exit Sub
 
@@ -278,7 +278,7 @@ Public Class FrmFilesComparator
                 Close()
                 Exit Sub
             End If
-            If ex.GetType.Equals(GetType(Threading.ThreadAbortException)) = False Then
+            If ex.GetType.Equals(GetType(System.Threading.ThreadAbortException)) = False Then
                 Dim frmscBug As New frmSendError
                 With frmscBug
                     .FormNameForBug = "FrmFilesComparator"
@@ -1059,7 +1059,7 @@ Public Class FrmFilesComparator
             btnok.Enabled = True
             btnok.Text = "&Close"
         Catch ex As Exception
-            If ex.GetType.Equals(GetType(Threading.ThreadAbortException)) = False Then
+            If ex.GetType.Equals(GetType(System.Threading.ThreadAbortException)) = False Then
                 Dim frmscBug As New frmSendError
                 With frmscBug
                     .FormNameForBug = "FrmFilesComparator"

@@ -223,7 +223,7 @@ Partial Class cSynchControls
         'cSynchControls
         '
         Me.ClientSize = New System.Drawing.Size(New System.Drawing.Point(m_oTabPage.Width, m_oTabPage.Height))
-        Me.pnlSynchMain.Controls.AddRange(New System.Windows.Forms.Control() {Me.pnlSynchBottom, Me.pnlButton, Me.pnlSynchStatus})
+        Me.pnlSynchMain.Controls.AddRange(New System.Windows.Forms.Control() {Me.pnlSynchBottom, Me.spltSynchHorizontal, Me.pnlSynchTop, Me.pnlButton, Me.pnlSynchStatus})
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.pnlSynchMain})
         Me.pnlSynchTop.ResumeLayout(False)
         Me.pnlSynchBottom.ResumeLayout(False)

@@ -66,11 +66,11 @@ Public Class clsSynchThreading
         ' transfer.
         If (iSynchState = -1) Then
 
-            frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).threadSynch = CreateThread(AddressOf oSynchRoutine.ScanForSynchronization, Me)
+            frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).threadSynch = SimpleThread.CreateThread(AddressOf oSynchRoutine.ScanForSynchronization, Me)
 
         Else
 
-            frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).threadSynch = CreateThread(AddressOf oSynchRoutine.StartActualSynchronization, Me)
+            frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).threadSynch = SimpleThread.CreateThread(AddressOf oSynchRoutine.StartActualSynchronization, Me)
 
         End If
 

@@ -426,7 +426,7 @@ Partial Public Class clsSynchronize
             ModFnWriteEndStatmtToErrorLog(szProfile, Operations.OPER_SYN)
             gfrm_main.setInActiveProfileIcon(GetProfileDescForName(szProfile))
 
-        Catch tae As Threading.ThreadAbortException
+        Catch tae As System.Threading.ThreadAbortException
             stopSynch(False)
             ' A user stop during transfer keeps the aborted-file info for resuming.
             modFnwriteAbortedFilesInfo(szProfile, m_szUploadFileAborted, m_szDownloadFileAborted)

@@ -162,7 +162,7 @@ Partial Public Class clsSynchronize
                 Throw exp
             End If
 
-        Catch exp As Threading.ThreadAbortException
+        Catch exp As System.Threading.ThreadAbortException
             objDirDeleteReader.Close()
             Throw exp
         Catch exp As Exception
@@ -251,7 +251,7 @@ Partial Public Class clsSynchronize
                     m_oMainSynchThread.errorInLocalDeletion(szProfile, m_szUploadFileAborted, exp.Message)
                 End If
 
-            Catch exp As Threading.ThreadAbortException
+            Catch exp As System.Threading.ThreadAbortException
                 ' The reader is closed before the abort is passed on, so the list file is not left
                 ' open.
                 objUploadFileReader.Close()

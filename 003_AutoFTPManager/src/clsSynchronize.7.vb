@@ -33,7 +33,7 @@ Partial Public Class clsSynchronize
 		objDir = New cFTPDirList()
 		'Mark the start of log
 		ModFnWriteErrorStatmtToErrorLog(szProfile, ControlChars.NewLine & "--------------------------------------------------------------------------------")
-		ModFnWriteErrorStatmtToErrorLog(szProfile, "Start of log for Preview of " & Operations.OPER_SYN.ToLower & " operations" & " at " & Now.ToString & ControlChars.NewLine)
+		ModFnWriteErrorStatmtToErrorLog(szProfile, "Start of log for Preview of " & "Automated Transfer".ToLower() & " operations" & " at " & Now.ToString & ControlChars.NewLine)
 		
 		m_oMainSynchThread = objMainThread
 		
@@ -145,9 +145,9 @@ Partial Public Class clsSynchronize
 			System.Diagnostics.Debug.WriteLine("Threading Exception caught at Connection Establishment in Synchronization")
 			objMainThread.DataTransferError(szProfile, m_bFromScheduler, "")
 			If m_bIsPreview Then
-				ModFnWriteErrorStatmtToErrorLog(szProfile, "Preview of " & Operations.OPER_SYN.ToLower & " aborted by User at " & Now.ToString)
+				ModFnWriteErrorStatmtToErrorLog(szProfile, "Preview of " & "Automated Transfer".ToLower() & " aborted by User at " & Now.ToString)
 			Else
-				ModFnWriteErrorStatmtToErrorLog(szProfile, Operations.OPER_SYN & " aborted by User at " & Now.ToString)
+				ModFnWriteErrorStatmtToErrorLog(szProfile, "Automated Transfer" & " aborted by User at " & Now.ToString)
 			End If
 			gfrm_main.setInActiveProfileIcon(modProfile.GetProfileDescForName(szProfile))
 			Exit Function
@@ -222,8 +222,8 @@ Partial Public Class clsSynchronize
 			objMainThread.ScanningCompleted(szProfile, m_hashDownloadDates, lTotalDownLoad, lTotalUpload, arLstReplaceUpload, arLstReplaceDownload, m_arrDeleteLocal, m_arrDeleteRemote)
 			
 			DisconnectFTP(False) 'Disconnect the FTP Server
-			objMainThread.DataTransferError(szProfile, m_bFromScheduler, "Preview of " & Operations.OPER_SYN.ToLower & " completed")
-			ModFnWriteErrorStatmtToErrorLog(szProfile, "Preview of " & Operations.OPER_SYN.ToLower & " operations completed at " & Now.ToString)
+			objMainThread.DataTransferError(szProfile, m_bFromScheduler, "Preview of " & "Automated Transfer".ToLower() & " completed")
+			ModFnWriteErrorStatmtToErrorLog(szProfile, "Preview of " & "Automated Transfer".ToLower() & " operations completed at " & Now.ToString)
 			'Mark the end of the log
 			ModFnWriteErrorStatmtToErrorLog(szProfile, "--------------------------------------------------------------------------------")
 			gfrm_main.setInActiveProfileIcon(modProfile.GetProfileDescForName(szProfile))
@@ -236,9 +236,9 @@ Partial Public Class clsSynchronize
 			stopSynch(False)
 			modSynchAborted.modFnwriteAbortedFilesInfo(szProfile, m_szUploadFileAborted, m_szDownloadFileAborted)
 			If m_bIsPreview Then
-				ModFnWriteErrorStatmtToErrorLog(szProfile, "Preview of " & Operations.OPER_SYN.ToLower & " aborted by User at " & Now.ToString)
+				ModFnWriteErrorStatmtToErrorLog(szProfile, "Preview of " & "Automated Transfer".ToLower() & " aborted by User at " & Now.ToString)
 			Else
-				ModFnWriteErrorStatmtToErrorLog(szProfile, Operations.OPER_SYN & " aborted by User at " & Now.ToString)
+				ModFnWriteErrorStatmtToErrorLog(szProfile, "Automated Transfer" & " aborted by User at " & Now.ToString)
 			End If
 			gfrm_main.setInActiveProfileIcon(modProfile.GetProfileDescForName(szProfile))
 			

@@ -170,9 +170,9 @@ Partial Public Class clsSynchronize
             objMainThread.DataTransferError(szProfile, m_bFromScheduler, "")
 
             If m_bIsPreview Then
-                modUtilFuns.ModFnWriteErrorStatmtToErrorLog(szProfile, "Preview of " & modFTPDecl.Operations.OPER_SYN.ToLower & " aborted by User at " & Now.ToString)
+                modUtilFuns.ModFnWriteErrorStatmtToErrorLog(szProfile, "Preview of " & "Automated Transfer".ToLower() & " aborted by User at " & Now.ToString)
             Else
-                modUtilFuns.ModFnWriteErrorStatmtToErrorLog(szProfile, modFTPDecl.Operations.OPER_SYN & " aborted by User at " & Now.ToString)
+                modUtilFuns.ModFnWriteErrorStatmtToErrorLog(szProfile, "Automated Transfer" & " aborted by User at " & Now.ToString)
             End If
 
             gfrm_main.setInActiveProfileIcon(AFMProfileFunctions.GetProfileDescForName(szProfile))

@@ -387,10 +387,8 @@ Partial Public Class clsSynchronize
                     bTransfer = createLocalDir(tDir)
                     If bTransfer Then
                         szUpDwn = szUpDwn.Replace("\", "/")
-                        ' The marker is lowercased before comparing, so a previous value that is
-                        ' not all lowercase never matches and the file is downloaded from the
-                        ' start.
-                        If m_szDownloadFileAborted.ToLower = m_szPreviouslyDownloadFileAborted Then
+                        ' Both markers are compared without case, as in actualReplaceDownLoad.
+                        If m_szDownloadFileAborted.ToLower = m_szPreviouslyDownloadFileAborted.ToLower Then
                             objFTP.FileResumeDownLoad(szFTPLocalFile, szUpDwn, getRemotDate(szUpDwn))
                         Else
                             objFTP.FileDownLoad(szUpDwn, szFTPLocalFile, lSizeofFile, True, 0, getRemotDate(szUpDwn))

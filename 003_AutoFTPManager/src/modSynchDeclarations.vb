@@ -81,5 +81,80 @@ Public Module modSynchDeclarations
         Dim m_arrDeleteLocal As ArrayList
         Dim m_arrDeleteRemote As ArrayList
     End Structure
+
+    ''' <summary>
+    ''' How the scan is built; the same values as SYNCH_NOUSECACHE_WITHNO_SUBDIRS and
+    ''' SYNCH_NOUSECACHE_WITH_SUBDIRS of clsSynchronize.
+    ''' </summary>
+    Public Enum SynchronizationType
+        NoCacheNoSubDirs = 0
+        NoCacheWithSubDirs = 1
+    End Enum
+
+    ''' <summary>
+    ''' The profile's file action codes (m_iRfnp, m_iLfnp, m_iLfNewer, m_iRfNewer, m_ilsize,
+    ''' m_irsize), the O_* codes of modFTPDecl. UP: 1 upload, 2 upload with confirmation, 18 upload
+    ''' and delete the local file, 5 delete local, 6 delete local with confirmation. DOWN: 3, 4, 17,
+    ''' 7 and 8 the same way for the remote side.
+    ''' </summary>
+    Public Enum eFileActions
+        ACT_UP_RENAME_NEW_DATE = 1
+        ACT_UP_NULL = 2
+        ACT_DOWN_RENAME_NEW_DATE = 3
+        ACT_DOWN_NULL = 4
+        ACT_UP_RENAME_2_DELETE = 5
+        ACT_UP_DELETE = 6
+        ACT_DOWN_RENAME_2_DELETE = 7
+        ACT_DOWN_DELETE = 8
+        ACT_DOWN_INFECT_AV = 17
+        ACT_UP_INFECT_AV = 18
+    End Enum
+
+    ''' <summary>
+    ''' The profile's folder action codes (m_iRfoldernp, m_iLfoldernp): 0 nothing, 9/10 delete the
+    ''' remote folder, 11/12 download the folder, 13/14 delete the local folder, 15/16 upload the
+    ''' folder; the even code of each pair asks first.
+    ''' </summary>
+    Public Enum eFoldernp
+        ACT_FOLDER_UP_NULL = 0
+        ACT_FOLDER_DOWN_NULL = 0
+        ACT_FOLDER_DOWN_DELETE = 9
+        ACT_FOLDER_DOWN_RENAME_DELETE = 10
+        ACT_FOLDER_DOWN_ADD_DATE = 11
+        ACT_FOLDER_DOWN_RENAME_ADD_DATE = 12
+        ACT_FOLDER_UP_DELETE = 13
+        ACT_FOLDER_UP_RENAME_DELETE = 14
+        ACT_FOLDER_UP_ADD_DATE = 15
+        ACT_FOLDER_UP_RENAME_ADD_DATE = 16
+    End Enum
+
+    ''' <summary>
+    ''' The profile's action rule (m_actionrule): 0 replaces newer files, 1 replaces larger ones.
+    ''' </summary>
+    Public Enum eAction
+        If_Newer = 0
+        If_Less_Size = 1
+    End Enum
+
+    ''' <summary>
+    ''' The first operation that the new profile wizard offers (its m_iOperation).
+    ''' </summary>
+    Public Enum AP_PROF_ACTIONS_OPERATIONS
+        OPER_NONE = -1
+        OPER_FILEMANAGER = 0
+        OPER_SYNCHRONIZE = 1
+        OPER_BACKUP = 2
+        OPER_COMPARE = 3
+        OPER_CLEANUP = 4
+        OPER_SCHEDULE = 5
+    End Enum
+
+    ''' <summary>
+    ''' Operations of a scheduler thread (cThreading's m_iOperation is 1 synchronize, 2 backup, 3
+    ''' cleanup). getFileList only lists files and has no Stop.
+    ''' </summary>
+    Public Enum SyncronizeOptions
+        getFileList = 0
+    End Enum
 End Module
 End Namespace
