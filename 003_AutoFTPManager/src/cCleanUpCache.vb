@@ -819,7 +819,7 @@ Public Class cCleanUpCache
     ''' CleanUp handles folders before files. Returns Nothing when both files are empty, which
     ''' CleanUp treats as nothing to do.
     ''' </summary>
-    Private Function GetCleanUpListFromFiles() As udtCleanupFileRec()
+    Public Function GetCleanUpListFromFiles() As udtCleanupFileRec()
         Dim arCleanUpFileRecs() As udtCleanupFileRec
         Dim oSyncCimpTemp As New cAsyncFile
         Dim iCount As Integer

@@ -165,6 +165,163 @@ Public Class frmBackupWizard
 
     End Sub
 
+    ''' <summary>
+    ''' Next moves through the pages: welcome, what to back up, the source page (specific items
+    ''' only), the destination page, then panelBackupStart again as the summary page, where the
+    ''' button reads "&amp;Finish". Finish runs the backup with the progress window and closes the
+    ''' wizard; m_bCompleted tells frmSiteBackUp that it finished.
+    ''' </summary>
+    Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        If Me.Cursor Is Cursors.WaitCursor Then
+            Exit Sub
+        End If
+
+        Try
+            If Me.panelBackupWhat.Visible Then
+
+                Me.panelBackupWhat.Visible = False
+                If Me.optSpecific.Checked Then
+                    Me.panelSelectSource.Left = 0
+                    Me.panelSelectSource.Top = 0
+                    Me.panelSelectSource.Visible = True
+                    ' The site is listed once. optSpecific_CheckedChanged drops the connection
+                    ' when the choice changes, so the site is listed again after that.
+                    If Not objFTP.IsConnected() Then
+                        Me.lblWait.Visible = True
+                        Application.DoEvents()
+                        fnRemoteFolder()
+                    End If
+                Else
+                    Me.panelSelectDestination.Left = 0
+                    Me.panelSelectDestination.Top = 0
+                    Me.panelSelectDestination.Visible = True
+                End If
+
+            ElseIf Me.panelSelectSource.Visible Then
+
+                If arLstItemsSelected.Count = 0 Then
+                    ShowMsgBox(AFM_Message.AFM_Messages.BACKUP_NO_ITEMS_SELECTED, Me)
+                    Exit Sub
+                End If
+                Me.panelSelectSource.Visible = False
+                Me.panelSelectDestination.Left = 0
+                Me.panelSelectDestination.Top = 0
+                Me.panelSelectDestination.Visible = True
+
+            ElseIf Me.panelSelectDestination.Visible Then
+
+                If Me.txtIdentifier.Text.Trim() = "" Then
+                    ShowMsgBox(AFM_Message.AFM_Messages.BACKUP_LABEL_BLANK, Me)
+                    Me.txtIdentifier.Focus()
+                    Exit Sub
+                End If
+                If Me.txtDestination.Text.Trim() = "" Or (Me.optLocally.Checked And Not Directory.Exists(Me.txtDestination.Text)) _
+                    Or (Me.optRemotely.Checked And Not Me.txtDestination.Text.Trim().StartsWith("/")) Then
+                    ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.MSG_DIR_NOT_EXIST, Me.txtDestination.Text, Me)
+                    Me.txtDestination.Focus()
+                    Exit Sub
+                End If
+                Dim objBackupFile As New clsBackupFileHandling
+                Dim bLabelExists As Boolean = objBackupFile.checkForExistance(Me.txtIdentifier.Text.Trim())
+                objBackupFile.closeBackupFile()
+                If bLabelExists Then
+                    ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.BACKUP_LABEL_EXISTS, Me.txtIdentifier.Text.Trim(), Me)
+                    Me.txtIdentifier.Focus()
+                    Exit Sub
+                End If
+
+                'the start panel shows the summary before the backup starts
+                Me.panelSelectDestination.Visible = False
+                Me.lblWelcomeTitle.Text = "Completing the Backup Wizard"
+                Me.lblDetails.Text = "Backup Name : " & Me.txtIdentifier.Text.Trim() & vbCrLf & _
+                    "Stored in : " & Me.txtDestination.Text & vbCrLf & "Backup of : " & objProfileRec.m_sHostName & objProfileRec.m_sRemoteFolder
+                Me.lblCompletion.Text = "The wizard has all the information it needs to back up the site."
+                Me.lblToContinue.Text = "To start the backup, click Finish"
+                Me.btnNext.Text = "&Finish"
+                Me.panelBackupStart.Visible = True
+
+            ElseIf Me.btnNext.Text = "&Finish" Then
+
+                objBackupStruct.szBackupLabel = Me.txtIdentifier.Text.Trim()
+                objBackupStruct.szDescription = Me.txtDescription.Text
+                objBackupStruct.bRemoteBackup = Me.optRemotely.Checked
+                ' The compression options are not used (hidden on the form).
+                objBackupStruct.bCompressed = False
+                objBackupStruct.overwriteflag = Me.Chkoverwrite.Checked
+
+                Me.Cursor = Cursors.WaitCursor
+                Me.btnBack.Enabled = False
+                Me.btnNext.Enabled = False
+                m_oFrmBakupProgress = New frmBackupProgress(Me)
+                m_oFrmBakupProgress.setValues(False, Me)
+                m_oFrmBakupProgress.Show()
+                Application.DoEvents()
+
+                doBackup()
+
+                Me.Cursor = Cursors.Arrow
+                If Not m_oFrmBakupProgress.bCancel Then
+                    m_oFrmBakupProgress.Close()
+                    If objFTP IsNot Nothing Then
+                        If objFTP.IsConnected() Then
+                            objFTP.FTPDisconnect()
+                        End If
+                    End If
+                    If m_bDataTransferExceeded Then
+                        showDataTransferExceeded()
+                    End If
+                    Me.Close()
+                End If
+
+            Else
+
+                'the welcome page: go on to the choice of what to back up
+                Me.panelBackupStart.Visible = False
+                Me.panelBackupWhat.Left = 0
+                Me.panelBackupWhat.Top = 0
+                Me.panelBackupWhat.Visible = True
+                Me.btnBack.Enabled = True
+
+            End If
+
+        Catch ex As FtpException
+            Me.Cursor = Cursors.Arrow
+            ' A cancel from the progress window has already closed the connection and the wizard.
+            If m_oFrmBakupProgress IsNot Nothing Then
+                If m_oFrmBakupProgress.bCancel Then
+                    Exit Sub
+                End If
+                m_oFrmBakupProgress.Close()
+            End If
+            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.AFM_CONNECT_FAILED, ex.Message, Me)
+            ModFnWriteErrorStatmtToErrorLog(objBackupStruct.szProfileName, "Error : " & ex.Message)
+            ModFnWriteEndStatmtToErrorLog(objBackupStruct.szProfileName, Operations.OPER_BACKUP)
+            Me.Close()
+        Catch ex As Exception
+            Me.Cursor = Cursors.Arrow
+            If m_oFrmBakupProgress IsNot Nothing Then
+                If m_oFrmBakupProgress.bCancel Then
+                    Exit Sub
+                End If
+                m_oFrmBakupProgress.Close()
+            End If
+            Dim objErrFrm As New frmSendError
+            With objErrFrm
+                .FormNameForBug = "frmBackupWizard"
+                .SubroutineNameForBug = "btnNext_Click"
+                .ErrDescriptionForBug = ex.Message
+                .Errn = -1
+                .ErrStacktrace = ex.StackTrace
+                .Errp = ex.Source
+            End With
+            objErrFrm.ShowDialog()
+            ModFnWriteEndStatmtToErrorLog(objBackupStruct.szProfileName, Operations.OPER_BACKUP)
+            Me.Close()
+        End Try
+
+    End Sub
+
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
 
         If Me.Cursor Is Cursors.WaitCursor Then
@@ -1223,6 +1380,132 @@ Public Class frmBackupWizard
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' The backup itself, for Finish and for the scheduler: connects when needed, lists the
+    ''' profile's remote folder for a whole-site backup, downloads the items into
+    ''' destination\label and writes the record. A scheduled run keeps the stored names and writes
+    ''' a record only for the new label that getBackupInformation gave it.
+    ''' </summary>
+    Private Sub doBackup()
+        Dim iCount As Integer
+
+        ModFnWriteStartStatmtToErrorLog(objBackupStruct.szProfileName, Operations.OPER_BACKUP)
+        If Not objFTP.IsConnected() Then
+            connectToFTPSite()
+        End If
+
+        ' A whole-site backup takes every entry of the profile's remote folder.
+        If Not m_bFromScheduler And Me.optWholeSite.Checked Then
+            arLstItemsSelected.Clear()
+            objDir = objFTP.GetDirectoryListing(objProfileRec.m_sRemoteFolder)
+            For iCount = 1 To objDir.Count
+                If (objDir.Item(iCount).m_sFileName <> ".") And (objDir.Item(iCount).m_sFileName <> "..") Then
+                    If objDir.Item(iCount).m_bDirectory Then
+                        arLstItemsSelected.Add(objDir.Item(iCount).m_sParentDir & "/" & objDir.Item(iCount).m_sFileName)
+                    Else
+                        arLstItemsSelected.Add("*" & objDir.Item(iCount).m_sParentDir & "/" & objDir.Item(iCount).m_sFileName _
+                            & "*" & CStr(objDir.Item(iCount).m_lSize))
+                    End If
+                End If
+            Next
+        End If
+
+        downloadBackupItems()
+
+        If m_oFrmBakupProgress.bCancel Then
+            ModFnWriteEndStatmtToErrorLog(objBackupStruct.szProfileName, Operations.OPER_BACKUP)
+            Exit Sub
+        End If
+
+        objBackupStruct.szDate = Now.ToString()
+        objBackupStruct.szStatus = "Completed"
+        ' The record lists the stored items (see downloadBackupItems).
+        objBackupStruct.bFolder = True
+        If Not m_bFromScheduler Then
+            If objBackupStruct.bRemoteBackup Then
+                objBackupStruct.szDestination = txtDestination.Text
+            Else
+                objBackupStruct.szDestination = szTempLocalDestination
+            End If
+            objBackupStruct.infoFiles.iNoOfFiles = arLstItemsSelected.Count
+            objBackupStruct.infoFiles.arLstFileNames = arLstItemsSelected
+        End If
+        If Not m_bFromScheduler Or objBackupStruct.overwriteflag Then
+            Dim objBackupFile As New clsBackupFileHandling
+            objBackupFile.writeBackupRecord(objBackupStruct)
+            objBackupFile.closeBackupFile()
+        End If
+
+        m_bCompleted = True
+        ModFnWriteEndStatmtToErrorLog(objBackupStruct.szProfileName, Operations.OPER_BACKUP)
+    End Sub
+
+    ''' <summary>
+    ''' Runs the backup stored under szLabel again with no questions (cThreading.CallBackup, on the
+    ''' scheduler's thread; the form is never shown). The stored names give the remote items back:
+    ''' the destination and label part is cut off and the rest hangs under the profile's remote
+    ''' folder. When the record asks for a new folder for every backup, getBackupInformation gives
+    ''' a label with the date and time added and a record is written for it; otherwise the folder
+    ''' of the label is replaced. Errors go to the caller.
+    ''' </summary>
+    Public Sub invokeBackupFromScheduler(ByVal szLabel As String)
+        Dim objBackupFile As New clsBackupFileHandling
+        Dim iCount As Integer
+        Dim szName As String
+        Dim szSize As String
+        Dim szRelative As String
+        Dim bFile As Boolean
+
+        m_bFromScheduler = True
+        m_iBackupRestoreFlag = 1
+        objBackupStruct = objBackupFile.getBackupInformation(szLabel)
+        m_iBackupRestoreFlag = -1
+        objBackupFile.closeBackupFile()
+        If objBackupStruct.szBackupLabel Is Nothing Then
+            Throw New Exception("No backup named " & szLabel)
+        End If
+
+        objProfileRec = ProfileRead(objBackupStruct.szProfileName)
+        txtDestination.Text = objBackupStruct.szDestination
+
+        arLstItemsSelected.Clear()
+        For iCount = 0 To objBackupStruct.infoFiles.iNoOfFiles - 1
+            szName = CStr(objBackupStruct.infoFiles.arLstFileNames.Item(iCount))
+            bFile = szName.StartsWith("*")
+            If bFile Then
+                szName = szName.Substring(1)
+                szSize = szName.Substring(szName.IndexOf("*") + 1)
+                szName = szName.Substring(0, szName.IndexOf("*"))
+            End If
+            ' Example: destination "C:\Bak", label "L" and "C:\Bak\L\img\a.png" give "img/a.png",
+            ' and remote folder "/www" makes it "/www/img/a.png".
+            szRelative = szName.Substring(Len(objBackupStruct.szDestination) + Len(objBackupStruct.szBackupLabel) + 2).Replace("\", "/")
+            If objProfileRec.m_sRemoteFolder <> "/" Then
+                szName = objProfileRec.m_sRemoteFolder & "/" & szRelative
+            Else
+                szName = "/" & szRelative
+            End If
+            If bFile Then
+                arLstItemsSelected.Add("*" & szName & "*" & szSize)
+            Else
+                arLstItemsSelected.Add(szName)
+            End If
+        Next
+
+        m_oFrmBakupProgress = New frmBackupProgress
+        m_oFrmBakupProgress.showFromTaskScheduler()
+        m_oFrmBakupProgress.setValues(False, Me)
+        Try
+            doBackup()
+        Finally
+            If objFTP IsNot Nothing Then
+                If objFTP.IsConnected() Then
+                    objFTP.FTPDisconnect()
+                End If
+            End If
+        End Try
+    End Sub
 
     Private Sub btnDeselectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeselectAll.Click
 

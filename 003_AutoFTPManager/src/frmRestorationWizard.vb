@@ -114,6 +114,134 @@ Public Class frmRestorationWizard
     End Sub
 
     ''' <summary>
+    ''' Next moves through the pages: welcome, the backup to restore, the destination, then the
+    ''' start panel again as the summary page, where the button reads "&amp;Finish". Finish restores
+    ''' with the progress window: a backup kept on the server is first downloaded under the
+    ''' startup folder, then the backup folder is copied to a local destination or uploaded to a
+    ''' remote one. m_bCompleted tells frmSiteBackUp that it finished.
+    ''' </summary>
+    Private Sub btnRestoreNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Try
+            If panelSelectBackup.Visible = True Then
+                If Not validateAllInputs() Then
+                    Exit Sub
+                End If
+                panelSelectBackup.Visible = False
+                panelSelectDestination.Left = 0
+                panelSelectDestination.Top = 0
+                panelSelectDestination.Visible = True
+
+            ElseIf panelSelectDestination.Visible = True Then
+                If Not validateAllInputs() Then
+                    Exit Sub
+                End If
+                panelSelectDestination.Visible = False
+                lblRestoreWelcome.Text = "Completing the Restore Wizard"
+                lblRestoreDescription.Text = "Backup : " & comboSelectBackup.Text & vbCrLf & "Restore to : " & txtRestoreDest.Text
+                lblCompletion.Text = "The wizard has all the information it needs to restore the backup."
+                lblRestoreContinue.Text = "To start restoring, click Finish"
+                btnRestoreNext.Text = "&Finish"
+                panelRestoreStart.Left = 0
+                panelRestoreStart.Top = 0
+                panelRestoreStart.Visible = True
+
+            ElseIf btnRestoreNext.Text = "&Finish" Then
+                btnRestoreBack.Enabled = False
+                btnRestoreNext.Enabled = False
+                Me.Cursor = Cursors.WaitCursor
+                m_oFrmRestoreProgress = New frmBackupProgress(Me)
+                m_oFrmRestoreProgress.setValues(True, Me)
+                Application.DoEvents()
+                ModFnWriteStartStatmtToErrorLog(m_szProfile, Operations.OPER_RESTORE)
+
+                If objBackupStruct.bRemoteBackup Then
+                    ' A backup kept on the server is downloaded under the startup folder first.
+                    szTempLocalDestination = Application.StartupPath & "\" & objBackupStruct.szBackupLabel
+                    If Directory.Exists(szTempLocalDestination) Then
+                        Directory.Delete(szTempLocalDestination, True)
+                    End If
+                    Directory.CreateDirectory(szTempLocalDestination)
+                    fnRemoteFolder(ProfileRead(objBackupStruct.szProfileName))
+                    downloadBackupItems()
+                Else
+                    If objBackupStruct.szDestination.EndsWith("\") Then
+                        szTempLocalDestination = objBackupStruct.szDestination & objBackupStruct.szBackupLabel
+                    Else
+                        szTempLocalDestination = objBackupStruct.szDestination & "\" & objBackupStruct.szBackupLabel
+                    End If
+                End If
+
+                If Not m_oFrmRestoreProgress.bCancel Then
+                    If optRestoreRemotely.Checked Then
+                        If Not objFTP.IsConnected Then
+                            fnRemoteFolder(objProfileRec)
+                        End If
+                        uploadDirectory(szTempLocalDestination)
+                    Else
+                        RecursiveCopyFiles(szTempLocalDestination, txtRestoreDest.Text, True, True)
+                    End If
+                End If
+
+                ModFnWriteEndStatmtToErrorLog(m_szProfile, Operations.OPER_RESTORE)
+                Me.Cursor = Cursors.Arrow
+                ' A cancel from the progress window has already closed the connection and the
+                ' wizard.
+                If Not m_oFrmRestoreProgress.bCancel Then
+                    m_bCompleted = True
+                    m_oFrmRestoreProgress.Close()
+                    If objFTP.IsConnected Then
+                        objFTP.FTPDisconnect()
+                    End If
+                    Me.Close()
+                End If
+
+            Else
+                'the welcome page: go on to the choice of the backup
+                panelRestoreStart.Visible = False
+                getBackupIds(comboSelectBackup)
+                lblnobackup.Visible = (comboSelectBackup.Items.Count = 0)
+                panelSelectBackup.Left = 0
+                panelSelectBackup.Top = 0
+                panelSelectBackup.Visible = True
+                btnRestoreBack.Enabled = True
+            End If
+
+        Catch ex As FtpException
+            Me.Cursor = Cursors.Arrow
+            If m_oFrmRestoreProgress IsNot Nothing Then
+                If m_oFrmRestoreProgress.bCancel Then
+                    Exit Sub
+                End If
+                m_oFrmRestoreProgress.Close()
+            End If
+            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.AFM_CONNECT_FAILED, ex.Message, Me)
+            ModFnWriteErrorStatmtToErrorLog(m_szProfile, "Error : " & ex.Message)
+            ModFnWriteEndStatmtToErrorLog(m_szProfile, Operations.OPER_RESTORE)
+            Me.Close()
+        Catch ex As Exception
+            Me.Cursor = Cursors.Arrow
+            If m_oFrmRestoreProgress IsNot Nothing Then
+                If m_oFrmRestoreProgress.bCancel Then
+                    Exit Sub
+                End If
+                m_oFrmRestoreProgress.Close()
+            End If
+            Dim frmSendError1 As New AutoFTPManager.frmSendError
+            With frmSendError1
+                .FormNameForBug = "frmRestorationWizard"
+                .SubroutineNameForBug = "btnRestoreNext_Click"
+                .ErrDescriptionForBug = ex.Message
+                .Errn = -1
+                .ErrStacktrace = ex.StackTrace
+                .Errp = ex.Source
+            End With
+            frmSendError1.ShowDialog()
+            ModFnWriteEndStatmtToErrorLog(m_szProfile, Operations.OPER_RESTORE)
+            Me.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Picks the FTPConnect overload that matches the profile's proxy type. Only the no-proxy case
     ''' passes the profile's active-mode flag; the others pass False. An unknown proxy type makes no
     ''' connection and raises no error.
@@ -499,6 +627,7 @@ labelDirExists:
             End If
 
             Dim szDest As String = txtRestoreDest.Text + "/" + f.FullName.Substring(Len(szTempLocalDestination) + 1)
+            szDest = szDest.Replace("\", "/")
             m_oFrmRestoreProgress.Label1.Text = "Uploading File: " + f.FullName
             Application.DoEvents()
             lProgress = lProgress + 1
@@ -573,15 +702,14 @@ labelDirExists:
         End If
 
         Dim dirNames() As String, fileNames() As String
-        Dim i, iCount, iPos As Integer
+        Dim i, iCount As Integer
         Dim szDirName, szFIleName As String
         If (fRecursive = True) Then
             dirNames = Directory.GetDirectories(sourceDir)
 
             For i = 0 To dirNames.GetUpperBound(0)
-                iPos = dirNames(i).LastIndexOf("\")
-                ' Takes the text after the last "\", so "C:\T\a" gives "a".
-                szDirName = dirNames(i).Substring(iPos + 1, dirNames(i).Length - (iPos + 1))
+                ' Takes the last part of the path, so "C:\T\a" gives "a".
+                szDirName = Path.GetFileName(dirNames(i))
                 m_oFrmRestoreProgress.ProgressBar1.Value = ((iCount + 1) * 100) / objBackupStruct.infoFiles.arLstFileNames.Count
                 iCount = iCount + 1
                 m_oFrmRestoreProgress.Label1.Text = "Transferring Folder: " + szDirName
@@ -597,8 +725,7 @@ labelDirExists:
             m_oFrmRestoreProgress.ProgressBar1.Value = ((iCount + 1) * 100) / objBackupStruct.infoFiles.arLstFileNames.Count
             m_oFrmRestoreProgress.Label1.Text = "Transferring File: " + fileNames(i)
             Application.DoEvents()
-            iPos = fileNames(i).LastIndexOf("\")
-            szFIleName = fileNames(i).Substring(iPos + 1, fileNames(i).Length - (iPos + 1))
+            szFIleName = Path.GetFileName(fileNames(i))
             ' Attempt to copy file; 
             ' if exception occurs, we'll know about it.
             iCount = iCount + 1
@@ -651,8 +778,7 @@ labelDirExists:
             dirNames = Directory.GetDirectories(sourceDir)
 
             For i = 0 To dirNames.GetUpperBound(0)
-                iCount = dirNames(i).LastIndexOf("\")
-                szDirName = dirNames(i).Substring(iCount + 1, dirNames(i).Length - (iCount + 1))
+                szDirName = Path.GetFileName(dirNames(i))
 
                 Directory.CreateDirectory(destDir + szDirName)
                 RecursiveCopySubContents(dirNames(i), destDir + szDirName, fRecursive, overWrite)
@@ -662,8 +788,7 @@ labelDirExists:
         fileNames = Directory.GetFiles(sourceDir)
 
         For i = 0 To fileNames.GetUpperBound(0)
-            iCount = fileNames(i).LastIndexOf("\")
-            szFIleName = fileNames(i).Substring(iCount + 1, fileNames(i).Length - (iCount + 1))
+            szFIleName = Path.GetFileName(fileNames(i))
 
             ' Attempt to copy file; 
             ' if exception occurs, we'll know about it.
@@ -729,6 +854,7 @@ labelDirExists:
                 Exit Function
             End If
             Dim szDest As String = txtRestoreDest.Text + "/" + f.FullName.Substring(Len(szTempLocalDestination) + 1)
+            szDest = szDest.Replace("\", "/")
             objFTP.FileUpLoad(f.FullName, szDest, FTPTransferType.TRANSFER_IMAGE)
             Count = Count + 1
         Next f

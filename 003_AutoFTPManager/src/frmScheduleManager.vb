@@ -29,7 +29,7 @@ Public Class frmScheduleManager
         InitializeComponent()
     End Sub
 
-    Private Sub lstScheduler_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lstScheduler_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstScheduler.MouseDown
         Try
             ' GetItemAt returns Nothing when the point is not on a row.
             oClickedTaskItem = lstScheduler.GetItemAt(e.X, e.Y)
@@ -1366,9 +1366,9 @@ Public Class frmScheduleManager
             While Not bfileOpenstate
                 Try
                     FileNumber1 = FreeFile()
-                    ' Write mode replaces the whole file, so every task line must be written back
+                    ' Create mode empties the whole file, so every task line must be written back
                     ' below.
-                    oAsFiles.Open(g_sTaskFileName, FileMode.Write)
+                    oAsFiles.Open(g_sTaskFileName, FileMode.Create)
                     bfileOpenstate = True
                 Catch ex1 As IOException
 
@@ -1772,7 +1772,7 @@ Public Class frmScheduleManager
             While Not bfileOpenstate
                 Try
                     FileNumber1 = FreeFile()
-                    oAsFiles.Open(g_sTaskFileName, FileMode.Write)
+                    oAsFiles.Open(g_sTaskFileName, FileMode.Create)
                     bfileOpenstate = True
                 Catch ex1 As IOException
                     bfileOpenstate = False

@@ -1243,7 +1243,7 @@ Module modScheduler
     Public Function GetNow() As Date
         Try
             Dim sAMPM As String = CvrtTo12HrCLk(Format(TimeOfDay.Hour, "00") & ":" & Format(TimeOfDay.Minute, "") & ":" & Format(TimeOfDay.Second, ""))
-            Return CDate(DateSerial(Year(Today), Month(Today), Day(Today)) & g_sTaskFileSep & sAMPM)
+            Return CDate(DateSerial(Year(Today), Month(Today), Microsoft.VisualBasic.Day(Today)) & g_sTaskFileSep & sAMPM)
         Catch ex As Exception
             Dim errfrm As New frmSendError
             With errfrm
