@@ -562,6 +562,7 @@ Public Class cThreading
                 Dim objBackupFileHandling As New clsBackupFileHandling
                 Dim sBckpProfileName As String = _
                                 objBackupFileHandling.getProfileName(sBackupLabel)
+                objBackupFileHandling.closeBackupFile()
                 oThreadInfos(oThreadInfos.Length - 1).m_sProfileName = sBckpProfileName
             Else
                 oThreadInfos(oThreadInfos.Length - 1).m_sProfileName = sProfileName

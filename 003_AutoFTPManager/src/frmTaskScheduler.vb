@@ -1192,7 +1192,7 @@ Friend Class frmTaskScheduler
         Try
 
             Dim indx As Integer
-            Dim BkObj As New clsBackupFileHandling
+            Dim BkObj As clsBackupFileHandling
             Dim szOperation As String
             Dim szWhen As String
             szOperation = Me.cmbOperation.Text.Trim
@@ -1226,6 +1226,7 @@ Friend Class frmTaskScheduler
                 ' Backup labels are loaded once per dialog, and later switches reuse the list.
                 If cmbBackupLabels.Items.Count = 0 Then
                     Dim lstbackuplabels As ArrayList
+                    BkObj = New clsBackupFileHandling
                     lstbackuplabels = BkObj.getBackupList
                     BkObj.closeBackupFile()
 
@@ -1549,6 +1550,7 @@ Friend Class frmTaskScheduler
                         Dim ObjBackup As New clsBackupFileHandling
                         Dim objBackupInfo As New structBackupInfo
                         objBackupInfo = ObjBackup.getBackupInformation(Me.cmbBackupLabels.Text.Trim)
+                        ObjBackup.closeBackupFile()
                         objProfCurrentTask = ProfileRead(objBackupInfo.szProfileName)
                     End If
                 End If
@@ -1617,6 +1619,7 @@ Friend Class frmTaskScheduler
                             Dim ObjBackup As New clsBackupFileHandling
                             Dim objBackupInfo As New structBackupInfo
                             objBackupInfo = ObjBackup.getBackupInformation(objTaskList(i).m_sTaskname)
+                            ObjBackup.closeBackupFile()
                             szProfDesc = objBackupInfo.szProfileName
                             szProfDesc = GetProfileDescForName(szProfDesc)
                         Else
