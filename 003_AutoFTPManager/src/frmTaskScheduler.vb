@@ -883,7 +883,7 @@ Friend Class frmTaskScheduler
     End Sub
 
 
-    Private Sub vsbFrequency_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub vsbFrequency_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles vsbFrequency.Enter
         Try
             iFreqPrevVal = vsbFrequency.Value
         Catch ex As Exception
