@@ -233,5 +233,12 @@ Public Enum AFM_Messages
     REMOTE_FOLDER_FAIL = 200
     NO_BACKUP = 201
     NO_RESTORE_DEST = 202
+    BACKUP_NO_ITEMS_SELECTED = 203
+    BACKUP_LABEL_BLANK = 204
+    BACKUP_LABEL_EXISTS = 205
+
+    ' Test connection from the profile properties
+    TestConnectionFailedNeedHost = 206
+    TestConnectionFailed = 207
 End Enum
 End Namespace

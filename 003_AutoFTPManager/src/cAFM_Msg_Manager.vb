@@ -286,6 +286,13 @@ Public Class cAFM_Msg_Manager
         Add(AFM_Messages.REMOTE_FOLDER_FAIL, "The remote folders could not be listed:" & vbCrLf & "%1", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Add(AFM_Messages.NO_BACKUP, "Please select a backup.", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Add(AFM_Messages.NO_RESTORE_DEST, "Please enter a valid destination: an existing local folder," & vbCrLf & "or a remote folder that starts with ""/"".", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Add(AFM_Messages.BACKUP_NO_ITEMS_SELECTED, "Please select the remote files and folders to back up.", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Add(AFM_Messages.BACKUP_LABEL_BLANK, "Please enter a label for the backup.", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Add(AFM_Messages.BACKUP_LABEL_EXISTS, "A backup with the label ""%1"" already exists. Please enter another label.", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+
+        ' Test connection from the profile properties
+        Add(AFM_Messages.TestConnectionFailedNeedHost, "Please enter the FTP server's host name before testing the connection.", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Add(AFM_Messages.TestConnectionFailed, "Test Connection failed:" & vbCrLf & "%1", MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 End Class
 End Namespace
