@@ -397,6 +397,8 @@ Module modUtilFuns
                 End If
             End If
 
+            ' The default is written through another handle: reopen the key so that it is read.
+            regSaveDir = Registry.CurrentUser.OpenSubKey(m_sRegPath, True)
             GetAppKeyValue = CInt(regSaveDir.GetValue(sKeyName))
 
         Catch excep As Exception
