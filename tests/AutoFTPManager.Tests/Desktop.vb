@@ -10,8 +10,12 @@ Public Class Desktop
 
     Public ReadOnly Folder As String
     Public ReadOnly Program As Process
+    ' The windows that were there before the program started (those of a program that the tests
+    ' run in their own process): Mono's windows carry no process id to tell them apart.
+    Private ReadOnly m_sOtherWindows As String()
 
     Public Sub New()
+        m_sOtherWindows = XDoTool("search --name "".*""").Split(ControlChars.Lf)
         Folder = Path.Combine(Path.GetTempPath(), "afm-" & Guid.NewGuid().ToString("N"))
         CopyFolder(AppDomain.CurrentDomain.BaseDirectory, Folder)
         Dim oStart As New ProcessStartInfo("mono", "AutoFTPManager.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False,
@@ -25,12 +29,18 @@ Public Class Desktop
         Program.BeginErrorReadLine()
     End Sub
 
+    ' What the program (also the one that the tests run in their own process) writes beside its exe
+    ' and the tests' home: left out, so that the program starts as a new user's.
+    Private Shared ReadOnly m_sProgramData As String() = {"Data", "ErrorLog", "SynchFile", "backupinfo.bkf", "home"}
+
     Private Shared Sub CopyFolder(ByVal sFrom As String, ByVal sTo As String)
         Directory.CreateDirectory(sTo)
         For Each sFile As String In Directory.GetFiles(sFrom)
+            If Array.IndexOf(m_sProgramData, Path.GetFileName(sFile)) >= 0 Then Continue For
             File.Copy(sFile, Path.Combine(sTo, Path.GetFileName(sFile)))
         Next
         For Each sDir As String In Directory.GetDirectories(sFrom)
+            If Array.IndexOf(m_sProgramData, Path.GetFileName(sDir)) >= 0 Then Continue For
             CopyFolder(sDir, Path.Combine(sTo, Path.GetFileName(sDir)))
         Next
     End Sub
@@ -49,7 +59,9 @@ Public Class Desktop
         Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
         Do
             Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """")
-            If sFound <> "" Then Return sFound.Split(ControlChars.Lf)(0)
+            For Each sWindow As String In sFound.Split(ControlChars.Lf)
+                If sWindow <> "" AndAlso Array.IndexOf(m_sOtherWindows, sWindow) < 0 Then Return sWindow
+            Next
             If Program.HasExited OrElse Date.Now > dtEnd Then Return Nothing
             Thread.Sleep(250)
         Loop

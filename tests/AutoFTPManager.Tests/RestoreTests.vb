@@ -1,0 +1,64 @@
+Imports System.IO
+Imports AutoFTPManager
+
+Public Class RestoreTests
+    ' Opens the Restore Wizard from the toolbar's Backup window, picks the backup, sets the
+    ' destination and clicks Finish.
+    Private Shared Sub Restore(ByVal sLabel As String, ByVal bRemote As Boolean, ByVal sTo As String, ByVal sBackups As List(Of String))
+        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
+                                                                              f.btnRestore.PerformClick()
+                                                                              f.Close()
+                                                                          End Sub))
+        ProgramHost.WhenShown(Of frmRestorationWizard)(Sub(w) BackupHost.Later(w, Sub()
+                                                                                     w.btnRestoreNext.PerformClick()   ' welcome -> the backups
+                                                                                     For Each o As Object In w.comboSelectBackup.Items
+                                                                                         sBackups.Add(CStr(o))
+                                                                                     Next
+                                                                                     w.comboSelectBackup.SelectedItem = sLabel
+                                                                                     w.btnRestoreNext.PerformClick()   ' -> destination
+                                                                                     If bRemote Then
+                                                                                         w.optRestoreRemotely.PerformClick()   ' the profile's remote folder
+                                                                                     Else
+                                                                                         w.txtRestoreDest.Text = sTo
+                                                                                     End If
+                                                                                     w.btnRestoreNext.PerformClick()   ' -> summary
+                                                                                     w.btnRestoreNext.PerformClick()   ' Finish
+                                                                                 End Sub))
+        BackupHost.Answer()
+        BackupHost.Run(Sub() BackupHost.ClickToolbar(gfrm_main.tbBackup))
+        ProgramHost.WaitAnswered()
+    End Sub
+
+    <Fact>
+    Public Sub RestoreOfABackupToALocalFolder()
+        Dim sDest As String = ProgramHost.LocalFolder("j-backup-dest3")
+        Dim sDesc As String = BackupHost.NewProfile("j-backup site three", ProgramHost.LocalFolder("j-backup-prof3"), ProgramHost.RemoteFolder("j-backup-site3"))
+        BackupHost.NewBackup(sDesc, sDest, "older", "x.txt")
+        BackupHost.NewBackup(sDesc, sDest, "third", "a.txt", "sub/b.txt")
+        Dim sTo As String = ProgramHost.LocalFolder("j-backup-to3")
+        Dim sBackups As New List(Of String)
+
+        Restore("third", False, sTo, sBackups)
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Equal("The restoration has been completed.", BackupHost.TakeMessages())
+        Assert.Equal({"older", "third"}, sBackups)
+        Assert.Equal("a.txt", File.ReadAllText(Path.Combine(sTo, "a.txt")))
+        Assert.Equal("sub/b.txt", File.ReadAllText(Path.Combine(sTo, "sub", "b.txt")))
+        Assert.False(File.Exists(Path.Combine(sTo, "x.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub RestoreOfABackupToTheRemoteSite()
+        Dim sDest As String = ProgramHost.LocalFolder("j-backup-dest4")
+        Dim sRemote As String = ProgramHost.RemoteFolder("j-backup-site4")
+        Dim sDesc As String = BackupHost.NewProfile("j-backup site four", ProgramHost.LocalFolder("j-backup-prof4"), sRemote)
+        BackupHost.NewBackup(sDesc, sDest, "fourth", "a.txt", "sub/b.txt")
+        Dim sBackups As New List(Of String)
+
+        Restore("fourth", True, Nothing, sBackups)
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Equal("The restoration has been completed.", BackupHost.TakeMessages())
+        Assert.Equal("a.txt", File.ReadAllText(ProgramHost.FtpRoot & sRemote & "/a.txt"))
+        Assert.Equal("sub/b.txt", File.ReadAllText(ProgramHost.FtpRoot & sRemote & "/sub/b.txt"))
+    End Sub
+End Class
