@@ -467,14 +467,17 @@ Namespace AutoFTPManager
             Try
                 Dim BkpInfoStruct As New modBackupDeclaration.structBackupInfo
                 Dim objBackupHandling As New clsBackupFileHandling
-                ' The loop ends only when a record's label equals bkpname or when readBackupRecord
-                ' throws. The profile name of the first matching record is returned.
+                ' The profile name of the first record whose label equals bkpname is returned;
+                ' Nothing when no record has it. The reader is closed either way.
                 While (1)
                     BkpInfoStruct = objBackupHandling.readBackupRecord()
+                    If BkpInfoStruct.szBackupLabel Is Nothing Then Exit While
                     If BkpInfoStruct.szBackupLabel = bkpname Then
+                        objBackupHandling.closeBackupFile()
                         Return BkpInfoStruct.szProfileName
                     End If
                 End While
+                objBackupHandling.closeBackupFile()
             Catch ex As Exception
                 Dim frmbug As New frmSendError
                 With frmbug

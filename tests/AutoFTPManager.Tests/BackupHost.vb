@@ -13,13 +13,13 @@ Public NotInheritable Class BackupHost
     ' Writes the profile and returns its description (the text shown in the Profiles pane). The
     ' unregistered copy lets backup and cleanup run on the first automated profile only
     ' (frmMain.CheckForLimit), so the node goes first among the automated profiles.
-    Public Shared Function NewProfile(ByVal sDesc As String, ByVal sLocal As String, ByVal sRemote As String, Optional ByVal sPassword As String = ProgramHost.FtpPassword) As String
+    Public Shared Function NewProfile(ByVal sDesc As String, ByVal sLocal As String, ByVal sRemote As String, Optional ByVal sPassword As String = ProgramHost.FtpPassword, Optional ByVal iPort As Integer = ProgramHost.FtpPort) As String
         ProgramHost.Start()
         Return ProgramHost.UI(Function()
                                   Dim oRec As New udtProfileRec
                                   oRec.m_sProfileDesc = sDesc
                                   oRec.m_sHostName = ProgramHost.FtpHost
-                                  oRec.m_iServerPort = ProgramHost.FtpPort
+                                  oRec.m_iServerPort = iPort
                                   oRec.m_sUserName = ProgramHost.FtpUser
                                   oRec.m_sPassWord = sPassword
                                   oRec.m_sLocalFolder = sLocal

@@ -104,4 +104,56 @@ Public Class BackupTests
         Assert.Equal({"source", "destination"}, sPages)
         Assert.False(Directory.Exists(Path.Combine(sDest, "new")))
     End Sub
+
+    ' This version has no list of backups in frmSiteBackUp to delete one from: the records of a
+    ' profile go when the profile is deleted (Profile > Delete Profile), and the others stay.
+    <Fact>
+    Public Sub DeletingAProfileDeletesItsBackupRecordsOnly()
+        Dim sDest As String = ProgramHost.LocalFolder("j-backup-dest5")
+        Dim sOther As String = BackupHost.NewProfile("j-backup site kept", ProgramHost.LocalFolder("j-backup-prof5a"), ProgramHost.RemoteFolder("j-backup-site5a"))
+        BackupHost.NewBackup(sOther, sDest, "kept", "a.txt")
+        Dim sDesc As String = BackupHost.NewProfile("j-backup site gone", ProgramHost.LocalFolder("j-backup-prof5b"), ProgramHost.RemoteFolder("j-backup-site5b"))
+        BackupHost.NewBackup(sDesc, sDest, "gone1", "a.txt")
+        BackupHost.NewBackup(sDesc, sDest, "gone2", "a.txt")
+
+        BackupHost.Answer()
+        BackupHost.Run(Sub() gfrm_main.mnuEditProfDel.PerformClick())
+        ProgramHost.WaitAnswered()
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Equal("Do you want to delete the selected profile?", BackupHost.TakeMessages())
+        Dim sLabels As List(Of String) = ProgramHost.UI(Function()
+                                                            Dim oFile As New clsBackupFileHandling
+                                                            Dim oLabels As New List(Of String)
+                                                            Do
+                                                                Dim oRecord As structBackupInfo = oFile.readBackupRecord()
+                                                                If oRecord.szBackupLabel Is Nothing Then Exit Do
+                                                                oLabels.Add(oRecord.szBackupLabel)
+                                                            Loop
+                                                            oFile.closeBackupFile()
+                                                            Return oLabels
+                                                        End Function)
+        Assert.Contains("kept", sLabels)
+        Assert.DoesNotContain("gone1", sLabels)
+        Assert.DoesNotContain("gone2", sLabels)
+    End Sub
+
+    ' The unregistered copy allows one automated profile: a second one (here a duplicate) shows the
+    ' limit dialog, whose Register Now leaves the copy unregistered, and no profile is added.
+    <Fact>
+    Public Sub TheUnregisteredCopyShowsTheLimitDialogForASecondAutomatedProfile()
+        BackupHost.NewProfile("j-backup site six", ProgramHost.LocalFolder("j-backup-prof6"), ProgramHost.RemoteFolder("j-backup-site6"))
+        Dim iProfiles As Integer = ProgramHost.UI(Function() gfrm_main.trvProfiles.GetNodeCount(True))
+        Dim bLimitText As Boolean
+        ProgramHost.WhenShown(Of frmBackUpExceed)(Sub(f) BackupHost.Later(f, Sub()
+                                                                                bLimitText = f.Label5.Visible
+                                                                                f.btnRegister.PerformClick()
+                                                                                f.btnContinue.PerformClick()
+                                                                            End Sub))
+        BackupHost.Run(Sub() gfrm_main.Mnuduplicateprofile.PerformClick())
+        ProgramHost.WaitAnswered()
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.True(bLimitText)
+        Assert.Equal("Auto FTP Manager - UNREGISTERED", ProgramHost.UI(Function() gfrm_main.Text))
+        Assert.Equal(iProfiles, ProgramHost.UI(Function() gfrm_main.trvProfiles.GetNodeCount(True)))
+    End Sub
 End Class

@@ -35,4 +35,46 @@ Public Class CleanupTests
         Assert.Equal({"a.txt", "keep"}, Directory.GetFileSystemEntries(ProgramHost.FtpRoot & sRemote).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s))
         Assert.Equal({"b.txt"}, Directory.GetFileSystemEntries(ProgramHost.FtpRoot & sRemote & "/keep").Select(Function(s) Path.GetFileName(s)))
     End Sub
+
+    ' The notice shows while the server is asked; Cancel then stops the cleanup midway (here while
+    ' a server that never answers keeps it waiting) and frees the profile for the next operation.
+    <Fact>
+    Public Sub TheCleanupShowsItsNoticeWhileItWorksAndCancelStopsItMidway()
+        Dim oSilent As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        oSilent.Start()
+        Dim sLocal As String = ProgramHost.LocalFolder("j-backup-clean2")
+        ' The profile's server: one that takes the connection and never answers.
+        Dim sDesc As String = BackupHost.NewProfile("j-backup clean two", ProgramHost.LocalFolder("j-backup-clean2"), "/j-backup-clean2", , CType(oSilent.LocalEndpoint, Net.IPEndPoint).Port)
+        Dim oForm As frmRemoteCleanUp = Nothing
+        Dim sNotice As String = Nothing
+        ProgramHost.WhenShown(Of frmRemoteCleanUp)(Sub(f) oForm = f)
+        ProgramHost.WhenShown(Of frmNotify)(Sub(n) sNotice = n.lblNotify.Text)
+
+        Dim oDone = BackupHost.Begin(Sub() gfrm_main.mnuToolsCleanup.PerformClick())
+        ProgramHost.WaitAnswered()
+        Dim oClient As Net.Sockets.TcpClient = oSilent.AcceptTcpClient()
+        ProgramHost.UI(Sub() oForm.btnCancel.PerformClick())
+        BackupHost.WaitFor(oDone)
+        BackupHost.WaitUntil(Function() Not modThreading.IsExplicitlyActivatedProfile(AFMProfileFunctions.modProfile.GetProfileNameForDesc(sDesc)))
+        oClient.Close()
+        oSilent.Stop()
+
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Equal("Searching the remote site for files and folders that are not present locally. Please wait...", sNotice)
+        Assert.False(ProgramHost.UI(Function() gfrm_main.oCleanupThread.IsAlive))
+        Assert.False(ProgramHost.UI(Function() Application.OpenForms.OfType(Of frmNotify).Any()))
+    End Sub
+
+    ' A server that refuses the log-on: the message says so and the cleanup window closes.
+    <Fact>
+    Public Sub TheCleanupReportsARefusedLogOnAndCloses()
+        Dim sDesc As String = BackupHost.NewProfile("j-backup clean three", ProgramHost.LocalFolder("j-backup-clean3"), ProgramHost.RemoteFolder("j-backup-clean3"), "wrong")
+        BackupHost.Answer()
+        BackupHost.Run(Sub() gfrm_main.mnuToolsCleanup.PerformClick())
+        ProgramHost.WaitAnswered()
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.StartsWith("The cleanup could not log on to the FTP server:", BackupHost.TakeMessages())
+        BackupHost.WaitUntil(Function() Not modThreading.IsExplicitlyActivatedProfile(AFMProfileFunctions.modProfile.GetProfileNameForDesc(sDesc)))
+    End Sub
 End Class
+

@@ -61,4 +61,36 @@ Public Class RestoreTests
         Assert.Equal("a.txt", File.ReadAllText(ProgramHost.FtpRoot & sRemote & "/a.txt"))
         Assert.Equal("sub/b.txt", File.ReadAllText(ProgramHost.FtpRoot & sRemote & "/sub/b.txt"))
     End Sub
+
+    ' A backup kept on the server is first downloaded under the program's folder; a name in its
+    ' record that leads out of the backup folder is not downloaded.
+    <Fact>
+    Public Sub RestoreOfABackupKeptOnTheServerStaysInsideItsFolder()
+        Dim sRemote As String = ProgramHost.RemoteFolder("j-backup-site7")
+        BackupHost.RemoteFile(sRemote & "/seventh/a.txt", "alpha")
+        BackupHost.RemoteFile(sRemote & "/x.txt", "outside")
+        Dim sDesc As String = BackupHost.NewProfile("j-backup site seven", ProgramHost.LocalFolder("j-backup-prof7"), sRemote)
+        ProgramHost.UI(Sub()
+                           Dim oRecord As New structBackupInfo
+                           oRecord.szBackupLabel = "seventh"
+                           oRecord.szProfileName = AFMProfileFunctions.modProfile.GetProfileNameForDesc(sDesc)
+                           oRecord.szDestination = sRemote
+                           oRecord.bRemoteBackup = True
+                           oRecord.bFolder = True
+                           oRecord.infoFiles.iNoOfFiles = 2
+                           oRecord.infoFiles.arLstFileNames = New ArrayList From {"*" & sRemote & "/seventh/a.txt*5", "*" & sRemote & "/seventh/../x.txt*7"}
+                           Dim oFile As New clsBackupFileHandling
+                           oFile.writeBackupRecord(oRecord)
+                           oFile.closeBackupFile()
+                       End Sub)
+        Dim sTo As String = ProgramHost.LocalFolder("j-backup-to7")
+
+        Restore("seventh", False, sTo, New List(Of String))
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Equal("The restoration has been completed.", BackupHost.TakeMessages())
+        Assert.Equal("alpha", File.ReadAllText(Path.Combine(sTo, "a.txt")))
+        Assert.False(File.Exists(Path.Combine(sTo, "x.txt")))
+        Assert.False(File.Exists(Path.Combine(Application.StartupPath, "x.txt")))
+    End Sub
 End Class
+
