@@ -76,7 +76,7 @@ Public Class frmRestorationWizard
 
 
     Private Sub btnRestoreCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestoreCancel.Click
-        ActiveForm.Close()
+        Me.Close()
     End Sub
 
     Private Sub btnRestoreBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestoreBack.Click

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Threading.Tasks
 Imports AutoFTPManager
 
 Public Class CleanupTests
@@ -52,11 +53,12 @@ Public Class CleanupTests
 
         Dim oDone = BackupHost.Begin(Sub() gfrm_main.mnuToolsCleanup.PerformClick())
         ProgramHost.WaitAnswered()
-        Dim oClient As Net.Sockets.TcpClient = oSilent.AcceptTcpClient()
+        Dim oClient As Task(Of Net.Sockets.TcpClient) = oSilent.AcceptTcpClientAsync()
+        Assert.True(oClient.Wait(30000))
         ProgramHost.UI(Sub() oForm.btnCancel.PerformClick())
         BackupHost.WaitFor(oDone)
         BackupHost.WaitUntil(Function() Not modThreading.IsExplicitlyActivatedProfile(AFMProfileFunctions.modProfile.GetProfileNameForDesc(sDesc)))
-        oClient.Close()
+        oClient.Result.Close()
         oSilent.Stop()
 
         Assert.Equal("", ProgramHost.TakeErrors())

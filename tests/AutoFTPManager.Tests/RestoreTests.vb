@@ -92,5 +92,27 @@ Public Class RestoreTests
         Assert.False(File.Exists(Path.Combine(sTo, "x.txt")))
         Assert.False(File.Exists(Path.Combine(Application.StartupPath, "x.txt")))
     End Sub
+
+    ' Cancel closes the wizard, restores nothing and shows no completion.
+    <Fact>
+    Public Sub TheRestoreWizardsCancelClosesIt()
+        BackupHost.NewProfile("j-backup site eight", ProgramHost.LocalFolder("j-backup-prof8"), ProgramHost.RemoteFolder("j-backup-site8"))
+        Dim oWizard As frmRestorationWizard = Nothing
+        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
+                                                                              f.btnRestore.PerformClick()
+                                                                              f.Close()
+                                                                          End Sub))
+        ProgramHost.WhenShown(Of frmRestorationWizard)(Sub(w) BackupHost.Later(w, Sub()
+                                                                                     oWizard = w
+                                                                                     w.btnRestoreNext.PerformClick()
+                                                                                     w.btnRestoreCancel.PerformClick()
+                                                                                 End Sub))
+        BackupHost.Run(Sub() BackupHost.ClickToolbar(gfrm_main.tbBackup), 60)
+        ProgramHost.WaitAnswered()
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Equal("", BackupHost.TakeMessages())
+        Assert.False(ProgramHost.UI(Function() oWizard.Visible))
+        Assert.False(oWizard.m_bCompleted)
+    End Sub
 End Class
 
