@@ -139,9 +139,9 @@ Partial Public Class frmMain
                                 oCleanupThread.Abort()
 
                                 ' Abort only requests the stop, so this pumps messages in 55 ms
-                                ' steps until the thread leaves Running, keeping the form
+                                ' steps until the thread has ended, keeping the form
                                 ' responsive meanwhile.
-                                While oCleanupThread.ThreadState = Threading.ThreadState.Running
+                                While oCleanupThread.IsAlive
                                     Application.DoEvents()
                                     Call Threading.Thread.Sleep(55)
                                 End While
@@ -160,7 +160,7 @@ Partial Public Class frmMain
                     If oCleanupThread.ThreadState = ThreadState.Running Or oCleanupThread.ThreadState = ThreadState.WaitSleepJoin Then
                         oCleanupThread.Abort()
 
-                        While oCleanupThread.ThreadState = Threading.ThreadState.Running
+                        While oCleanupThread.IsAlive
                             Application.DoEvents()
                             Call Threading.Thread.Sleep(55)
                         End While

@@ -78,5 +78,30 @@ Public Class CleanupTests
         Assert.StartsWith("The cleanup could not log on to the FTP server:", BackupHost.TakeMessages())
         BackupHost.WaitUntil(Function() Not modThreading.IsExplicitlyActivatedProfile(AFMProfileFunctions.modProfile.GetProfileNameForDesc(sDesc)))
     End Sub
+
+    ' Cancel while the list waits for the choice stops the cleanup thread, deletes nothing and frees
+    ' the profile, each time.
+    <Fact>
+    Public Sub CancelWhileTheListWaitsDeletesNothing()
+        Dim sRemote As String = ProgramHost.RemoteFolder("j-backup-clean4")
+        BackupHost.RemoteFile(sRemote & "/old.txt", "stale")
+        Dim sDesc As String = BackupHost.NewProfile("j-backup clean four", ProgramHost.LocalFolder("j-backup-clean4"), sRemote)
+        For i As Integer = 1 To 3
+            Dim oForm As frmRemoteCleanUp = Nothing
+            ProgramHost.WhenShown(Of frmRemoteCleanUp)(Sub(f) oForm = f)
+            Dim oDone = BackupHost.Begin(Sub() gfrm_main.mnuToolsCleanup.PerformClick())
+            ProgramHost.WaitAnswered()
+            BackupHost.WaitUntil(Function() oForm.btnDelete.Enabled)
+            ' The stop returns once the thread has ended, so the two resets never overlap.
+            Assert.False(ProgramHost.UI(Function()
+                                            oForm.btnCancel.PerformClick()
+                                            Return gfrm_main.oCleanupThread.IsAlive
+                                        End Function))
+            BackupHost.WaitFor(oDone)
+            Assert.False(modThreading.IsExplicitlyActivatedProfile(AFMProfileFunctions.modProfile.GetProfileNameForDesc(sDesc)))
+            Assert.Equal("", ProgramHost.TakeErrors())
+        Next
+        Assert.True(File.Exists(ProgramHost.FtpRoot & sRemote & "/old.txt"))
+    End Sub
 End Class
 
