@@ -45,6 +45,16 @@ Public Class BackupTests
         Assert.Equal("alpha", File.ReadAllText(Path.Combine(sDest, "first", "a.txt")))
         Assert.Equal("beta", File.ReadAllText(Path.Combine(sDest, "first", "sub", "b.txt")))
         Assert.False(File.Exists(Path.Combine(sDest, "first", "c.txt")))
+        Dim oRecord As structBackupInfo = ProgramHost.UI(Function()
+                                                             Dim oFile As New clsBackupFileHandling
+                                                             Dim oRead As structBackupInfo = oFile.getBackupInformation("first")
+                                                             oFile.closeBackupFile()
+                                                             Return oRead
+                                                         End Function)
+        Assert.Equal(GetProfileNameForDesc(sDesc), oRecord.szProfileName)
+        Assert.Equal("a and sub", oRecord.szDescription)
+        Assert.Equal(sDest, oRecord.szDestination)
+        Assert.Equal(2, oRecord.infoFiles.iNoOfFiles)
     End Sub
 
     ' The wizard's checks: nothing chosen, no label, a destination that does not exist, a label that
