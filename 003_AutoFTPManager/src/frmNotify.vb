@@ -1,7 +1,7 @@
 Namespace AutoFTPManager
 ''' <summary>
-''' Small notice without buttons shown while a job works in the background (the cleanup list being
-''' gathered, the chosen items being deleted). The owner closes it when the work is done.
+''' Small notice without buttons shown while a job works in the background (frmRemoteCleanUp shows
+''' it while the cleanup list is gathered). The owner closes it when the work is done.
 ''' </summary>
 Public Class frmNotify
     Inherits System.Windows.Forms.Form
@@ -13,14 +13,6 @@ Public Class frmNotify
         InitializeComponent()
 
         lblNotify.Text = sMessage
-    End Sub
-
-    ''' <summary>
-    ''' Replaces the text of the notice and repaints it at once.
-    ''' </summary>
-    Public Sub SetMessage(ByVal sMessage As String)
-        lblNotify.Text = sMessage
-        lblNotify.Refresh()
     End Sub
 
     'Form overrides dispose to clean up the component list.
