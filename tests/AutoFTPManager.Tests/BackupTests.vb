@@ -166,4 +166,37 @@ Public Class BackupTests
         Assert.Equal("Auto FTP Manager - UNREGISTERED", ProgramHost.UI(Function() gfrm_main.Text))
         Assert.Equal(iProfiles, ProgramHost.UI(Function() gfrm_main.trvProfiles.GetNodeCount(True)))
     End Sub
+
+    ' A server that refuses the log-on: the message says so, the wizard closes, and no backup
+    ' folder or record is left.
+    <Fact>
+    Public Sub ABackupThatCannotLogOnSaysSoAndLeavesNothing()
+        Dim sDest As String = ProgramHost.LocalFolder("j-backup-dest9")
+        BackupHost.NewProfile("j-backup site nine", ProgramHost.LocalFolder("j-backup-prof9"), ProgramHost.RemoteFolder("j-backup-site9"), "wrong")
+        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
+                                                                              f.btnBackup.PerformClick()
+                                                                              f.Close()
+                                                                          End Sub))
+        ProgramHost.WhenShown(Of frmBackupWizard)(Sub(w) BackupHost.Later(w, Sub()
+                                                                                w.btnNext.PerformClick()
+                                                                                w.btnNext.PerformClick()
+                                                                                w.txtDestination.Text = sDest
+                                                                                w.txtIdentifier.Text = "ninth"
+                                                                                w.btnNext.PerformClick()
+                                                                                w.btnNext.PerformClick()   ' Finish
+                                                                            End Sub))
+        BackupHost.Answer()
+        BackupHost.Run(Sub() gfrm_main.mnuToolsBackup.PerformClick())
+        ProgramHost.WaitAnswered()
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.StartsWith("Could not connect to the FTP server:", BackupHost.TakeMessages())
+        Assert.Empty(Directory.GetFileSystemEntries(sDest))
+        Assert.False(ProgramHost.UI(Function()
+                                        Dim oFile As New clsBackupFileHandling
+                                        Dim bFound As Boolean = oFile.checkForExistance("ninth")
+                                        oFile.closeBackupFile()
+                                        Return bFound
+                                    End Function))
+    End Sub
 End Class
+
