@@ -138,8 +138,8 @@ L0:
     Public Declare Function AdjustTokenPrivileges Lib "advapi32" (ByVal TokenHandle As Long, ByVal DisableAllPrivileges As Long, ByVal NewState As TOKEN_PRIVILEGES, ByVal BufferLength As Long, ByVal PreviousState As TOKEN_PRIVILEGES, ByVal ReturnLength As Long) As Long
 
     Public Structure MEMORYSTATUS
-        Dim dwLength As Long
-        Dim dwMemoryLoad As Long
+        Dim dwLength As Integer
+        Dim dwMemoryLoad As Integer
         Dim dwTotalPhys As Long
         Dim dwAvailPhys As Long
         Dim dwTotalPageFile As Long

@@ -413,8 +413,8 @@ Public Class frmSettings
         End If
         chkContinueTransfer.Checked = objGeneralSettings.m_bContinueOnError
         ' The picker is reset to 0:0 before the stored minutes are applied as "h:m" text.
-        dtpSynchTimeDiff.Text = "0:0"
-        dtpSynchTimeDiff.Text = GetHHMMFromString(objGeneralSettings.m_iIgnoreSynchTimeDiff)
+        dtpSynchTimeDiff.Value = Date.Parse("0:0")
+        dtpSynchTimeDiff.Value = Date.Parse(GetHHMMFromString(objGeneralSettings.m_iIgnoreSynchTimeDiff))
     End Sub
 
     Private Function IsValidInput() As Boolean
@@ -561,7 +561,7 @@ Public Class frmSettings
             chkResumeUpload.Checked = CBool(FTPSettings.bResumeUpload)
             chkSafeUpload.Checked = CBool(FTPSettings.bUseSafeTransfer)
 
-            dtsertimeout.Text = ModFunction.GetMinuteSeconds(FTPSettings.iServerTimout)
+            dtsertimeout.Value = Date.Parse(ModFunction.GetMinuteSeconds(FTPSettings.iServerTimout))
 
         Catch ex As Exception
             Dim objErrorHandler As New frmSendError
@@ -680,8 +680,8 @@ Public Class frmSettings
             txtKAInterval.Text = CStr(25)
             rbPWD.Checked = True
             chkContinueTransfer.Checked = False
-            dtpSynchTimeDiff.Text = "0:0"
-            dtpSynchTimeDiff.Text = GetHHMMFromString(5)
+            dtpSynchTimeDiff.Value = Date.Parse("0:0")
+            dtpSynchTimeDiff.Value = Date.Parse(GetHHMMFromString(5))
 
             chkRunAtStart.Checked = False
             chkAutoNavigation.Checked = False
@@ -704,7 +704,7 @@ Public Class frmSettings
     Private Sub btnAdvanceDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdvanceDefault.Click
         Try
             ' Default server timeout is 60 seconds.
-            dtsertimeout.Text = ModFunction.GetMinuteSeconds(60)
+            dtsertimeout.Value = Date.Parse(ModFunction.GetMinuteSeconds(60))
             txtdatatransfertimeout.Text = CStr(50)
             txtLoginretries.Text = CStr(2)
             chkResumeDownload.Checked = CBool(True)
