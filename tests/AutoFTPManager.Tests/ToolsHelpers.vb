@@ -10,9 +10,11 @@ Imports AutoFTPManager.AFMQuickConnectFunctions.modQuickConnect
 ' Helpers of the Tools, Help, tray and error report tests.
 Friend NotInheritable Class ToolsHelpers
 
-    ' The text of a window and of every control on it.
+    ' The text of a window and of every control on it; of Mono's message box, its message.
     Public Shared Function AllText(ByVal oControl As Control) As String
-        Return oControl.Text & " " & String.Join(" ", oControl.Controls.Cast(Of Control).Select(Function(c) AllText(c)))
+        Dim oMessage As Reflection.FieldInfo = oControl.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim sText As String = If(oMessage Is Nothing, oControl.Text, CStr(oMessage.GetValue(oControl)))
+        Return sText & " " & String.Join(" ", oControl.Controls.Cast(Of Control).Select(Function(c) AllText(c)))
     End Function
 
     ' Adds a quick connect profile for the test FTP server as the New Profile wizard's quick
