@@ -309,12 +309,21 @@ Friend NotInheritable Class XDesktop
         oReady.WaitOne()
     End Sub
 
-    ' The window of the icon that docked last, waited for up to the given seconds.
-    Public Function WaitForIcon(Optional ByVal iSeconds As Integer = 30) As String
+    ' How many times an icon has docked.
+    Public ReadOnly Property Docked() As Integer
+        Get
+            SyncLock m_oIcons
+                Return m_oIcons.Count
+            End SyncLock
+        End Get
+    End Property
+
+    ' The window of the icon that docks after the first iDocked, waited for up to the given seconds.
+    Public Function WaitForIcon(ByVal iDocked As Integer, Optional ByVal iSeconds As Integer = 30) As String
         Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
         Do
             SyncLock m_oIcons
-                If m_oIcons.Count > 0 Then Return m_oIcons(m_oIcons.Count - 1)
+                If m_oIcons.Count > iDocked Then Return m_oIcons(m_oIcons.Count - 1)
             End SyncLock
             If Date.Now > dtEnd Then Return Nothing
             Thread.Sleep(100)
