@@ -11,7 +11,12 @@ Public Class Desktop
     Public ReadOnly Folder As String
     Public ReadOnly Program As Process
 
+    ' The windows on the display before the program started (the test process may show the
+    ' program's windows too): WaitForWindow passes over them.
+    Private ReadOnly m_asOldWindows As String()
+
     Public Sub New()
+        m_asOldWindows = XDoTool("search --onlyvisible --name .").Split(ControlChars.Lf)
         Folder = Path.Combine(Path.GetTempPath(), "afm-" & Guid.NewGuid().ToString("N"))
         CopyFolder(AppDomain.CurrentDomain.BaseDirectory, Folder)
         Dim oStart As New ProcessStartInfo("mono", "AutoFTPManager.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False,
@@ -44,12 +49,12 @@ Public Class Desktop
         End Using
     End Function
 
-    ' The first window whose name matches the pattern, waited for up to the given seconds.
+    ' The first new window whose name matches the pattern, waited for up to the given seconds.
     Public Function WaitForWindow(ByVal sNamePattern As String, Optional ByVal iSeconds As Integer = 60) As String
         Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
         Do
-            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """")
-            If sFound <> "" Then Return sFound.Split(ControlChars.Lf)(0)
+            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """").Split(ControlChars.Lf).FirstOrDefault(Function(w) w <> "" AndAlso Not m_asOldWindows.Contains(w))
+            If sFound IsNot Nothing Then Return sFound
             If Program.HasExited OrElse Date.Now > dtEnd Then Return Nothing
             Thread.Sleep(250)
         Loop
