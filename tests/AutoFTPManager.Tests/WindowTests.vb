@@ -82,11 +82,18 @@ Public Class WindowTests
             oX.StartTray()
             Using oDesktop As New Desktop
                 Dim sMain As String = MainWindowOf(oDesktop.Program, asOld)
-                Thread.Sleep(1000)
-                Desktop.XDoTool("key --window " & sMain & " alt+t")
-                Thread.Sleep(1000)
-                Desktop.XDoTool("key --window " & sMain & " s")
-                Dim sBackground As String = WaitForNewWindow(oDesktop.Program, "In &Background$", asOld)
+                ' Tools > Settings from the keyboard (Alt+T, S), again if the window was not ready.
+                Dim sBackground As String = Nothing
+                For iTry As Integer = 1 To 3
+                    Thread.Sleep(1000)
+                    Desktop.XDoTool("key --window " & sMain & " alt+t")
+                    Thread.Sleep(1000)
+                    Desktop.XDoTool("key --window " & sMain & " s")
+                    sBackground = WaitForNewWindow(oDesktop.Program, "In &Background$", asOld, 10)
+                    If sBackground IsNot Nothing Then Exit For
+                    Desktop.XDoTool("key --window " & sMain & " Escape")
+                Next
+                Assert.NotNull(sBackground)
                 oDesktop.Click(sBackground, 5, 5)
                 oDesktop.Click(WaitForNewWindow(oDesktop.Program, "^&OK$", asOld), 5, 5)
 
