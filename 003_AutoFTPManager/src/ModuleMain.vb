@@ -467,11 +467,12 @@ Namespace AutoFTPManager
             Try
                 Dim BkpInfoStruct As New modBackupDeclaration.structBackupInfo
                 Dim objBackupHandling As New clsBackupFileHandling
-                ' The loop ends only when a record's label equals bkpname or when readBackupRecord
-                ' throws. The profile name of the first matching record is returned.
+                ' The loop ends when a record's label equals bkpname, with that record's profile
+                ' name, or at the end of the file (no label), with Nothing; the reader is closed.
                 While (1)
                     BkpInfoStruct = objBackupHandling.readBackupRecord()
-                    If BkpInfoStruct.szBackupLabel = bkpname Then
+                    If BkpInfoStruct.szBackupLabel = bkpname Or BkpInfoStruct.szBackupLabel Is Nothing Then
+                        objBackupHandling.closeBackupFile()
                         Return BkpInfoStruct.szProfileName
                     End If
                 End While

@@ -81,6 +81,7 @@ Partial Public Class frmMain
                     l_sProfileName = GetRealBackUpLabel(sFirstTask(0))
                     Dim clBackup As New clsBackupFileHandling
                     l_sProfileName = clBackup.getProfileName(l_sProfileName)
+                    clBackup.closeBackupFile()
                     l_sProfileDesc = l_sProfileName
                 Else
                     l_sProfileName = sFirstTask(0)

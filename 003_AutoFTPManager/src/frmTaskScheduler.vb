@@ -698,22 +698,23 @@ Friend Class frmTaskScheduler
                     iDayIndex = Val(temparray(0)) - 1
 
                     temparray = Split(rowvalues(6), ":")
-                    ' Setting Text makes the picker parse the string back into its Value, so the
+                    ' The string is parsed into the picker's Value as a Windows picker parses its
+                    ' Text (Mono's picker takes Text only in its own "HH : mm" format), so the
                     ' 12-hour hour has to be followed by its AM/PM field.
-                    DtpTime.Text = temparray(0) & " : " & temparray(1) & " " & rowvalues(7)
+                    DtpTime.Value = Date.Parse(temparray(0) & " : " & temparray(1) & " " & rowvalues(7))
                 Case 2 'Hourly
 
                     timeparts = Split(rowvalues(7), ":")
-                    DtpTime.Text = timeparts(0) & " : " & timeparts(1) & " " & rowvalues(8)
+                    DtpTime.Value = Date.Parse(timeparts(0) & " : " & timeparts(1) & " " & rowvalues(8))
                 Case 3 'Daily
 
                     temparray = Split(rowvalues(5), ":")
-                    DtpTime.Text = temparray(0) & " : " & temparray(1) & " " & rowvalues(6)
+                    DtpTime.Value = Date.Parse(temparray(0) & " : " & temparray(1) & " " & rowvalues(6))
 
                 Case 4 'weekly
 
                     timeparts = Split(rowvalues(8), ":")
-                    DtpTime.Text = timeparts(0) & " : " & timeparts(1) & " " & rowvalues(9)
+                    DtpTime.Value = Date.Parse(timeparts(0) & " : " & timeparts(1) & " " & rowvalues(9))
                     If CDbl(rowvalues(5)) = 1 Then
                         Me.OptSun.Checked = True
 
@@ -738,7 +739,7 @@ Friend Class frmTaskScheduler
                     End If
                 Case 5 'Monthly
                     timeparts = Split(rowvalues(8), ":")
-                    DtpTime.Text = timeparts(0) & " : " & timeparts(1) & " " & rowvalues(9)
+                    DtpTime.Value = Date.Parse(timeparts(0) & " : " & timeparts(1) & " " & rowvalues(9))
 
                     ' Fills 01 to 28 here so the stored day can be selected. Because an item is
                     ' then selected, cmbWhen_SelectedIndexChanged does not fill the list again
@@ -762,14 +763,14 @@ Friend Class frmTaskScheduler
                     Me.cmbYearlyMonth.SelectedIndex = Val(temparray(5)) - 1
                     Me.cmbYearlyDay.SelectedIndex = CDbl(temparray(6)) - 1
                     timeparts = Split(rowvalues(9), ":")
-                    DtpTime.Text = timeparts(0) & " : " & timeparts(1) & " " & rowvalues(10)
+                    DtpTime.Value = Date.Parse(timeparts(0) & " : " & timeparts(1) & " " & rowvalues(10))
 
                 Case 7
                     frCustom.Visible = True
                     Me.cmbCustom.SelectedIndex = Val(rowvalues(5)) - 1
                     txtCustom.Text = rowvalues(6)
                     timeparts = Split(rowvalues(9), ":")
-                    DtpTime.Text = timeparts(0) & " : " & timeparts(1) & " " & rowvalues(10)
+                    DtpTime.Value = Date.Parse(timeparts(0) & " : " & timeparts(1) & " " & rowvalues(10))
             End Select
             ' Set last so cmbWhen_SelectedIndexChanged finds the frame controls already filled and
             ' shows the matching frame. Frequency codes 1 to 7 map to items 0 to 6.

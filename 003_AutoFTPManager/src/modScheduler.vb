@@ -1238,12 +1238,13 @@ Module modScheduler
 
     ''' <summary>
     ''' Combines today's date with the current time through a 12-hour string and CDate, so the
-    ''' result depends on how the current culture parses that string.
+    ''' result depends on how the current culture parses that string. The task separators, before
+    ''' the time and before AM/PM, are read as spaces.
     ''' </summary>
     Public Function GetNow() As Date
         Try
             Dim sAMPM As String = CvrtTo12HrCLk(Format(TimeOfDay.Hour, "00") & ":" & Format(TimeOfDay.Minute, "") & ":" & Format(TimeOfDay.Second, ""))
-            Return CDate(DateSerial(Year(Today), Month(Today), Microsoft.VisualBasic.Day(Today)) & g_sTaskFileSep & sAMPM)
+            Return CDate((DateSerial(Year(Today), Month(Today), Microsoft.VisualBasic.Day(Today)) & g_sTaskFileSep & sAMPM).Replace(g_sTaskFileSep, " "))
         Catch ex As Exception
             Dim errfrm As New frmSendError
             With errfrm
