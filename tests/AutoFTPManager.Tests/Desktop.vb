@@ -10,10 +10,13 @@ Public Class Desktop
 
     Public ReadOnly Folder As String
     Public ReadOnly Program As Process
+    ' The windows on the display before the start (those of the in-process program among them).
+    Private ReadOnly m_oOtherWindows As Dictionary(Of String, String)
 
     Public Sub New()
         Folder = Path.Combine(Path.GetTempPath(), "afm-" & Guid.NewGuid().ToString("N"))
         CopyFolder(AppDomain.CurrentDomain.BaseDirectory, Folder)
+        m_oOtherWindows = SetOtherWindowsAside()
         Dim oStart As New ProcessStartInfo("mono", "AutoFTPManager.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False,
             .RedirectStandardOutput = True, .RedirectStandardError = True}
         oStart.EnvironmentVariables("MONO_IOMAP") = "all"
@@ -25,12 +28,18 @@ Public Class Desktop
         Program.BeginErrorReadLine()
     End Sub
 
+    ' What the in-process program (ProgramHost) writes beside the build output: its data, logs,
+    ' backup records, and the test run's home. A new user's copy leaves them out.
+    Public Shared ReadOnly ProgramWrites As New HashSet(Of String)({"Data", "ErrorLog", "SynchFile", "backupinfo.bkf", "home"})
+
     Private Shared Sub CopyFolder(ByVal sFrom As String, ByVal sTo As String)
         Directory.CreateDirectory(sTo)
         For Each sFile As String In Directory.GetFiles(sFrom)
+            If ProgramWrites.Contains(Path.GetFileName(sFile)) Then Continue For
             File.Copy(sFile, Path.Combine(sTo, Path.GetFileName(sFile)))
         Next
         For Each sDir As String In Directory.GetDirectories(sFrom)
+            If ProgramWrites.Contains(Path.GetFileName(sDir)) Then Continue For
             CopyFolder(sDir, Path.Combine(sTo, Path.GetFileName(sDir)))
         Next
     End Sub
@@ -44,12 +53,13 @@ Public Class Desktop
         End Using
     End Function
 
-    ' The first window whose name matches the pattern, waited for up to the given seconds.
+    ' The first window of this program whose name matches the pattern, waited for up to the given
+    ' seconds.
     Public Function WaitForWindow(ByVal sNamePattern As String, Optional ByVal iSeconds As Integer = 60) As String
         Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
         Do
-            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """")
-            If sFound <> "" Then Return sFound.Split(ControlChars.Lf)(0)
+            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """").Split(ControlChars.Lf).FirstOrDefault(Function(s) s <> "" AndAlso Not m_oOtherWindows.ContainsKey(s))
+            If sFound IsNot Nothing Then Return sFound
             If Program.HasExited OrElse Date.Now > dtEnd Then Return Nothing
             Thread.Sleep(250)
         Loop
@@ -66,8 +76,31 @@ Public Class Desktop
         Return CInt(sGeometry.Substring(sGeometry.LastIndexOf("x"c) + 1))
     End Function
 
+    ' The windows on the display, with the position of those shown at the top (the in-process
+    ' program's main window), which are moved off the screen: with no window manager, they could
+    ' cover the windows of a program started now.
+    Public Shared Function SetOtherWindowsAside() As Dictionary(Of String, String)
+        Dim oWindows As New Dictionary(Of String, String)
+        For Each sWindow As String In XDoTool("search --name .").Split(ControlChars.Lf)
+            oWindows(sWindow) = Nothing
+        Next
+        For Each sWindow As String In XDoTool("search --onlyvisible --maxdepth 1 --name .").Split(ControlChars.Lf).Where(Function(s) s <> "")
+            Dim sGeometry() As String = XDoTool("getwindowgeometry --shell " & sWindow).Split(ControlChars.Lf)
+            oWindows(sWindow) = sGeometry(1).Substring(2) & " " & sGeometry(2).Substring(2)
+            XDoTool("windowmove " & sWindow & " 4000 0")
+        Next
+        Return oWindows
+    End Function
+
+    Public Shared Sub PutOtherWindowsBack(ByVal oWindows As Dictionary(Of String, String))
+        For Each oWindow As KeyValuePair(Of String, String) In oWindows.Where(Function(w) w.Value IsNot Nothing)
+            XDoTool("windowmove " & oWindow.Key & " " & oWindow.Value)
+        Next
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Program.HasExited Then Program.Kill()
         Program.Dispose()
+        PutOtherWindowsBack(m_oOtherWindows)
     End Sub
 End Class

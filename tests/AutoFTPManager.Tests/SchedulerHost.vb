@@ -164,6 +164,8 @@ Public Class SeededProgram
 
     Public ReadOnly Folder As String
     Public ReadOnly Program As Process
+    ' The windows already on the display (the in-process program's among them); not this program's.
+    Private ReadOnly m_oOtherWindows As Dictionary(Of String, String)
 
     Public Sub New(ByVal udtProfiles() As modProfile.udtProfileRec, ByVal sTasks() As String, Optional ByVal sBackupLines() As String = Nothing)
         Folder = Path.Combine(Path.GetTempPath(), "afm-" & Guid.NewGuid().ToString("N"))
@@ -174,6 +176,8 @@ Public Class SeededProgram
                                Dim sSaved As String = modProfile.g_sProfileFileName
                                modProfile.g_sProfileFileName = Path.Combine(Folder, "Data", "Profiles.WUM")
                                Try
+                                   ' The file made as the program makes it at its start.
+                                   modProfile.CheckProfileFileForChange()
                                    For Each udtProfile As modProfile.udtProfileRec In udtProfiles
                                        modProfile.g_bModifyProfile = False
                                        modProfile.ProfileWrite(udtProfile)
@@ -185,6 +189,7 @@ Public Class SeededProgram
         End If
         SchedulerHost.WriteTasks(TaskFile, sTasks)
         If sBackupLines IsNot Nothing Then File.WriteAllLines(Path.Combine(Folder, "backupinfo.bkf"), sBackupLines)
+        m_oOtherWindows = Desktop.SetOtherWindowsAside()
         Dim oStart As New ProcessStartInfo("mono", "AutoFTPManager.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False,
             .RedirectStandardOutput = True, .RedirectStandardError = True}
         oStart.EnvironmentVariables("MONO_IOMAP") = "all"
@@ -205,9 +210,11 @@ Public Class SeededProgram
     Private Shared Sub CopyFolder(ByVal sFrom As String, ByVal sTo As String)
         Directory.CreateDirectory(sTo)
         For Each sFile As String In Directory.GetFiles(sFrom)
+            If Desktop.ProgramWrites.Contains(Path.GetFileName(sFile)) Then Continue For
             File.Copy(sFile, Path.Combine(sTo, Path.GetFileName(sFile)))
         Next
         For Each sDir As String In Directory.GetDirectories(sFrom)
+            If Desktop.ProgramWrites.Contains(Path.GetFileName(sDir)) Then Continue For
             CopyFolder(sDir, Path.Combine(sTo, Path.GetFileName(sDir)))
         Next
     End Sub
@@ -216,8 +223,8 @@ Public Class SeededProgram
     Public Function WaitForWindow(ByVal sNamePattern As String, Optional ByVal iSeconds As Integer = 60) As String
         Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
         Do
-            Dim sFound As String = Desktop.XDoTool("search --onlyvisible --pid " & Program.Id & " --name """ & sNamePattern & """")
-            If sFound <> "" Then Return sFound.Split(ControlChars.Lf)(0)
+            Dim sFound As String = Desktop.XDoTool("search --onlyvisible --name """ & sNamePattern & """").Split(ControlChars.Lf).FirstOrDefault(Function(s) s <> "" AndAlso Not m_oOtherWindows.ContainsKey(s))
+            If sFound IsNot Nothing Then Return sFound
             If Program.HasExited OrElse Date.Now > dtEnd Then Return Nothing
             Thread.Sleep(250)
         Loop
@@ -242,5 +249,6 @@ Public Class SeededProgram
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Program.HasExited Then Program.Kill()
         Program.Dispose()
+        Desktop.PutOtherWindowsBack(m_oOtherWindows)
     End Sub
 End Class
