@@ -1558,8 +1558,13 @@ Friend Class frmTaskScheduler
                 ArrFollowedLaunch = Split(GetFollowedUpLaunch, "?")
                 ' Fields 0 to 2 of the next launch are joined into "date time" using
                 ' frmScheduleManager's time helpers. That matches the form of m_sFollowedLaunch in
-                ' the task list.
-                szFollowedupLaunch = ArrFollowedLaunch(0) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(ArrFollowedLaunch(1), ArrFollowedLaunch(2)))
+                ' the task list. A "once" time that has passed has no next launch ("NoLaunch"),
+                ' which the task list writes as "No Launch".
+                If ArrFollowedLaunch(0) = "NoLaunch" Then
+                    szFollowedupLaunch = "No Launch"
+                Else
+                    szFollowedupLaunch = ArrFollowedLaunch(0) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(ArrFollowedLaunch(1), ArrFollowedLaunch(2)))
+                End If
 
                 Return IsAnyConflictTaskPresent()
 

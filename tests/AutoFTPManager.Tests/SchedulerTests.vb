@@ -57,20 +57,27 @@ Public Class SchedulerTests
         End Try
     End Sub
 
+    ' With another task enabled, so that the conflict check runs too.
     <Fact>
     Public Sub AddTaskWarnsOfATimeInThePastAndNoLeavesWithoutSaving()
         Dim sProfile As String = SchedulerHost.AllowedProfile()
-        Dim iCount As Integer = TaskCount()
+        Dim iTask As Integer = TaskCount() + 1
         Dim dtAt As Date = Now.AddDays(-1)
-        Dim oAnswer As Task(Of String) = Task.Run(Function() SchedulerHost.AnswerMsgBox("No"))
-        SchedulerHost.AddTask(Sub(f)
-                                  f.cmbProfiles.SelectedIndex = f.cmbProfiles.FindStringExact(sProfile)
-                                  f.cmbWhen.SelectedIndex = f.cmbWhen.FindStringExact("Once at")
-                                  f.dtpOnce.Value = dtAt
-                                  f.DtpTime.Value = dtAt
-                              End Sub)
-        Assert.Contains("older than the current date or time", oAnswer.Result)
-        Assert.Equal(iCount, TaskCount())
+        Try
+            AddDaily(sProfile, Now.AddHours(3))
+            Dim oAnswer As Task(Of String) = Task.Run(Function() SchedulerHost.AnswerMsgBox("No"))
+            SchedulerHost.AddTask(Sub(f)
+                                      f.cmbProfiles.SelectedIndex = f.cmbProfiles.FindStringExact(sProfile)
+                                      f.cmbWhen.SelectedIndex = f.cmbWhen.FindStringExact("Once at")
+                                      f.dtpOnce.Value = dtAt
+                                      f.DtpTime.Value = dtAt
+                                  End Sub)
+            Assert.Contains("older than the current date or time", oAnswer.Result)
+            Assert.Equal(iTask, TaskCount())
+            Assert.Equal("", ProgramHost.TakeErrors())
+        Finally
+            SchedulerHost.DeleteTasksFrom(iTask)
+        End Try
     End Sub
 
     <Fact>
