@@ -191,31 +191,43 @@ Public Class SchedulerRuleTests
         Assert.Equal(5, iEntries)
     End Sub
 
+    ' Each schedule type due this minute, run now: the previous launch is the run, the next launch
+    ' moves on by the type's step (hourly, weekly, monthly and yearly from the run's time).
     <Fact>
     Public Sub UpdateTaskAfterInvokeStampsTheRunAndMovesTheNextLaunchOn()
         Dim dtDue As Date = ToMinute(Now)
         Dim sDue As String = Format(dtDue, "MM/dd/yyyy") & "?" & SchedulerHost.TaskTime(dtDue)
         Dim dtRun As Date
-        Dim sLines() As String = WithTaskFile({"1?daily?1?1?3?" & SchedulerHost.TaskTime(dtDue) & "?NA?" & sDue & "?0",
-                                               "2?hourly?1?1?2?NA?" & sDue & "?0",
-                                               "3?once?1?1?1?" & sDue & "?NA?" & sDue & "?0"},
+        Dim sInput() As String = {"1?once?1?1?1?" & sDue & "?NA?" & sDue & "?0",
+                                  "2?hourly?1?1?2?NA?" & sDue & "?0",
+                                  "3?daily?1?1?3?" & SchedulerHost.TaskTime(dtDue) & "?NA?" & sDue & "?0",
+                                  "4?weekly?1?1?4?" & Weekday(dtDue) & "?NA?" & sDue & "?0",
+                                  "5?monthly?1?1?5?" & Format(dtDue, "dd") & "?NA?" & sDue & "?0",
+                                  "6?yearly?1?1?6?" & Format(dtDue, "MM?dd") & "?NA?" & sDue & "?0",
+                                  "7?custom?1?1?7?1?30?NA?" & sDue & "?0"}
+        Dim sLines() As String = WithTaskFile(sInput,
                                               Sub()
                                                   dtRun = Now
-                                                  For i As Short = 1 To 3
+                                                  For i As Short = 1 To 7
                                                       modScheduler.UpdateTaskAfterInvoke(False, i, "1", False)
                                                   Next
-                                                  modScheduler.UpdateTaskAfterInvoke(False, 3, "2", True)
+                                                  modScheduler.UpdateTaskAfterInvoke(False, 1, "2", True)
                                               End Sub)
-        Dim sDaily() As String = sLines(1).Split("?"c), sHourly() As String = sLines(2).Split("?"c), sOnce() As String = sLines(3).Split("?"c)
-        Dim sStamp As String = sDaily(7)
-        Dim dtStamp As Date = Date.ParseExact(sStamp, "MM/dd/yyyy*hh:mm:sstt", Globalization.CultureInfo.InvariantCulture)
-        Assert.InRange(dtStamp, dtRun.AddSeconds(-1), dtRun.AddSeconds(2))
-        Assert.Equal({"1", "daily", "1", "1", "3", sDue.Split("?"c)(1), sDue.Split("?"c)(2)}, sDaily.Take(7))
-        Assert.Equal(FirstAfterNow(dtDue, Function(d) d.AddDays(1)), SchedulerHost.Launch(sDaily(8), sDaily(9), sDaily(10)))
-        Assert.Equal("1", sDaily(11))
-        Assert.Equal(sStamp, sHourly(5))
-        Assert.InRange(SchedulerHost.Launch(sHourly(6), sHourly(7), sHourly(8)), dtRun.AddHours(1).AddSeconds(-1), dtRun.AddHours(1).AddSeconds(1))
-        Assert.Equal({sStamp, "NoLaunch", "NoLaunch", "NoLaunch", "2"}, sOnce.Skip(8))
+        Dim sTasks()() As String = sLines.Skip(1).Select(Function(s) s.Split("?"c)).ToArray()
+        Dim iPrevious() As Integer = {8, 5, 7, 6, 6, 7, 7}
+        For i As Integer = 0 To 6
+            Assert.Equal(sInput(i).Substring(0, sInput(i).IndexOf("?NA?")), String.Join("?", sTasks(i).Take(iPrevious(i))))
+            Assert.InRange(Date.ParseExact(sTasks(i)(iPrevious(i)), "MM/dd/yyyy*hh:mm:sstt", Globalization.CultureInfo.InvariantCulture), dtRun.AddSeconds(-1), dtRun.AddSeconds(2))
+            Assert.Equal(If(i = 0, "2", "1"), sTasks(i).Last())
+        Next
+        Assert.Equal({"NoLaunch", "NoLaunch", "NoLaunch"}, sTasks(0).Skip(9).Take(3))
+        Dim oNext As Func(Of Integer, Date) = Function(i) SchedulerHost.Launch(sTasks(i)(iPrevious(i) + 1), sTasks(i)(iPrevious(i) + 2), sTasks(i)(iPrevious(i) + 3))
+        Assert.InRange(oNext(1), dtRun.AddHours(1).AddSeconds(-1), dtRun.AddHours(1).AddSeconds(1))
+        Assert.Equal(FirstAfterNow(dtDue, Function(d) d.AddDays(1)), oNext(2))
+        Assert.InRange(oNext(3), dtRun.AddDays(7).AddSeconds(-1), dtRun.AddDays(7).AddSeconds(1))
+        Assert.InRange(oNext(4), dtRun.AddMonths(1).AddSeconds(-1), dtRun.AddMonths(1).AddSeconds(1))
+        Assert.InRange(oNext(5), dtRun.AddYears(1).AddSeconds(-1), dtRun.AddYears(1).AddSeconds(1))
+        Assert.Equal(dtDue.AddMinutes(30), oNext(6))
     End Sub
 
     <Fact>

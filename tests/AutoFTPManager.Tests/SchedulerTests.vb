@@ -57,6 +57,31 @@ Public Class SchedulerTests
         End Try
     End Sub
 
+    ' The new-profile wizard's way in: the dialog opens for the new profile alone.
+    <Fact>
+    Public Sub ANewProfileIsScheduledThroughTheTaskDialogLockedToIt()
+        Dim sProfile As String = SchedulerHost.AllowedProfile()
+        Dim iTask As Integer = TaskCount() + 1
+        Dim sShown As String = Nothing
+        Try
+            ProgramHost.WhenShown(Of frmTaskScheduler)(Sub(f)
+                                                           sShown = f.Text & "|" & f.cmbProfiles.Text & "|" & f.cmbProfiles.Enabled & "|" & f.cmbOperation.Enabled
+                                                           f.DtpTime.Value = Now.AddHours(3)
+                                                           SchedulerHost.ClickLater(f, "cmdOK_Click", f.cmdOK)
+                                                       End Sub)
+            Assert.True(ProgramHost.UI(Function()
+                                           gfrm_main.trvProfiles.SelectedNode = gfrm_main.trvProfiles.Nodes(1).Nodes(0)
+                                           Return CBool(ProgramHost.CallPrivate(gfrm_main, "AddTaskForProfile", sProfile))
+                                       End Function))
+            Assert.Equal("New Scheduled Task|" & sProfile & "|False|False", sShown)
+            Assert.Equal({sProfile, "1", "1", "3"}, TaskFields(iTask).Skip(1).Take(4))
+            Assert.Equal(sProfile, Node(iTask).Text)
+            Assert.Equal("", ProgramHost.TakeErrors())
+        Finally
+            SchedulerHost.DeleteTasksFrom(iTask)
+        End Try
+    End Sub
+
     ' With another task enabled, so that the conflict check runs too.
     <Fact>
     Public Sub AddTaskWarnsOfATimeInThePastAndNoLeavesWithoutSaving()
