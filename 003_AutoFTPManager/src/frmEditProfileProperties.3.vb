@@ -185,7 +185,7 @@ Partial Friend Class frmEditProfileProperties
             End If
 
             txtServerPort.Text = objProfile.m_iServerPort
-            dtsertimeout.Text = GetMinuteSeconds(objProfile.m_iOperTimeout)
+            dtsertimeout.Value = Date.Parse(GetMinuteSeconds(objProfile.m_iOperTimeout))
             txtDataTimeout.Text = objProfile.m_iDataTimeout
             txtLoginRetries.Text = objProfile.m_iLoginRetries
 

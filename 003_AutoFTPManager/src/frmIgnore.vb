@@ -1716,7 +1716,7 @@ Public Class frmIgnore
     Private Function GetFileName(ByVal sFullPath As String, Optional ByVal sSeparator As String = "\") As String
         Try
             Dim arrsStrings() As String
-            arrsStrings = sFullPath.Split(CType(sSeparator, Char))
+            arrsStrings = sFullPath.Split(CType(sSeparator, Char), IO.Path.DirectorySeparatorChar)
             Return arrsStrings(UBound(arrsStrings))
         Catch objException As Exception
             Dim objfrmBug As New frmSendError

@@ -1782,9 +1782,9 @@ Public Class frmInclude
     Private Function GetFileName(ByVal sFullPath As String, Optional ByVal sSeparator As String = "\") As String
 
         Try
-            ' CType to Char uses the first character of the separator. "C:\data\a.txt" gives
-            ' "a.txt", and a path ending in "\" gives "".
-            Dim sParts() As String = sFullPath.Split(CType(sSeparator, Char))
+            ' CType to Char uses the first character of the separator; the host's own separator
+            ' also splits. "C:\data\a.txt" gives "a.txt", and a path ending in "\" gives "".
+            Dim sParts() As String = sFullPath.Split(CType(sSeparator, Char), IO.Path.DirectorySeparatorChar)
             Return sParts(UBound(sParts))
         Catch eEx As Exception
             Dim oFrmBug As New frmSendError

@@ -321,7 +321,7 @@ Partial Public Class frmNewProfileWizard
 			txtServerPort.Text = CStr(oProfile.m_iServerPort)
 			' The operation timeout is stored in seconds and shown as minutes and seconds.
 			' GetProfile converts it back with GetSecondsFromTime.
-			dtsertimeout.Text = GetMinuteSeconds(oProfile.m_iOperTimeout)
+			dtsertimeout.Value = Date.Parse(GetMinuteSeconds(oProfile.m_iOperTimeout))
 			txtDataTimeout.Text = CStr(oProfile.m_iDataTimeout)
 			txtLoginRetries.Text = CStr(oProfile.m_iLoginRetries)
 			If oProfile.m_bResumeDownload = True Then

@@ -187,7 +187,7 @@ Partial Public Class frmNewProfileWizard
 			End If
 
 			txtServerPort.Text = oProfileRec.m_iServerPort
-			dtsertimeout.Text = GetMinuteSeconds(oProfileRec.m_iOperTimeout)
+			dtsertimeout.Value = Date.Parse(GetMinuteSeconds(oProfileRec.m_iOperTimeout))
 			txtDataTimeout.Text = oProfileRec.m_iDataTimeout
 			txtLoginRetries.Text = oProfileRec.m_iLoginRetries
 
@@ -527,10 +527,10 @@ Partial Public Class frmNewProfileWizard
 				ElseIf frmtimeZoneSetting1.optmanually.Checked = True Then
 					If frmtimeZoneSetting1.opttzleading.Checked = True Then
 						objTimeZone.m_iTimeZonetype = 2
-						objTimeZone.m_itimeZoneValue = GetSecondsFromTime(frmtimeZoneSetting1.dtTimeZoneLeading.Text) * -1
+						objTimeZone.m_itimeZoneValue = GetSecondsFromTime(frmtimeZoneSetting1.dtTimeZoneLeading.Value.ToString("HH : mm")) * -1
 					ElseIf frmtimeZoneSetting1.opttzmore.Checked = True Then
 						objTimeZone.m_iTimeZonetype = 3
-						objTimeZone.m_itimeZoneValue = GetSecondsFromTime(frmtimeZoneSetting1.dtTimeZoneMore.Text)
+						objTimeZone.m_itimeZoneValue = GetSecondsFromTime(frmtimeZoneSetting1.dtTimeZoneMore.Value.ToString("HH : mm"))
 					End If
 				End If
 			Else

@@ -51,7 +51,7 @@ Partial Public Class frmNewProfileWizard
         InitializeComponent()
         ' Controls exist only after InitializeComponent, so every default that touches a control
         ' must come after that call.
-        dtsertimeout.Text = "0:2:00"
+        dtsertimeout.Value = Date.Parse("0:2:00")
         ' Needs at least one designer item in the combo box, or SelectedIndex = 0 throws
         ' ArgumentOutOfRangeException.
         cmbTransferMode.SelectedIndex = 0
@@ -112,7 +112,7 @@ Partial Public Class frmNewProfileWizard
         duplicationflag = dupflag
         iProfileType = profiletype
         InitializeComponent()
-        dtsertimeout.Text = "0:2:00"
+        dtsertimeout.Value = Date.Parse("0:2:00")
         cmbTransferMode.SelectedIndex = 0
         m_ControlToFocusAfterValidate = Nothing
         ' At this point the text boxes hold only designer defaults, so these checks change

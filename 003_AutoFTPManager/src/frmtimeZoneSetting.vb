@@ -17,8 +17,8 @@ Public Class frmtimeZoneSetting
         'This call is required by the Windows Form Designer.
         InitializeComponent()
         'change the default time setting
-        Me.dtTimeZoneLeading.Text = "0:0"
-        Me.dtTimeZoneMore.Text = "0:0"
+        Me.dtTimeZoneLeading.Value = Date.Parse("0:0")
+        Me.dtTimeZoneMore.Value = Date.Parse("0:0")
 
         If m_itimezonetype = -1 Then
             Me.chkTimeZone.Checked = False
@@ -41,13 +41,13 @@ Public Class frmtimeZoneSetting
                 Me.dtTimeZoneLeading.Enabled = True
                 ' Only this branch negates the difference, so types 2 and 3 take opposite signs
                 ' for the same displayed hh:mm.
-                Me.dtTimeZoneLeading.Text = ModFunction.GetHHMMFromString(m_itimezonedifference * -1)
+                Me.dtTimeZoneLeading.Value = Date.Parse(ModFunction.GetHHMMFromString(m_itimezonedifference * -1))
             Else
                 Me.opttzleading.Checked = False
                 Me.dtTimeZoneLeading.Enabled = False
                 Me.opttzmore.Checked = True
                 Me.dtTimeZoneMore.Enabled = True
-                Me.dtTimeZoneMore.Text = ModFunction.GetHHMMFromString(m_itimezonedifference)
+                Me.dtTimeZoneMore.Value = Date.Parse(ModFunction.GetHHMMFromString(m_itimezonedifference))
             End If
 
 

@@ -1,0 +1,156 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports AutoFTPManager
+Imports AutoFTPManager.AFMProfileFunctions
+
+' Helpers of the profile tests: the test thread drives the program's windows on the UI thread,
+' posting a click that opens a modal window so that the test goes on while the window is open.
+Friend Module ProfileSupport
+    ' Runs the action on the UI thread later, without waiting for it (a click that opens a modal
+    ' window); the returned event is set when the action has ended.
+    Function Post(ByVal oAction As Action) As ManualResetEvent
+        Dim oDone As New ManualResetEvent(False)
+        ProgramHost.UI(Sub() gfrm_main.BeginInvoke(Sub()
+                                                       Try
+                                                           oAction()
+                                                       Finally
+                                                           oDone.Set()
+                                                       End Try
+                                                   End Sub))
+        Return oDone
+    End Function
+
+    ' Waits for a posted action to end.
+    Sub WaitDone(ByVal oDone As ManualResetEvent, Optional ByVal iSeconds As Integer = 60)
+        If Not oDone.WaitOne(iSeconds * 1000) Then Throw New TimeoutException("The command did not end")
+    End Sub
+
+    ' The next window of type TForm that is shown.
+    Function WaitShown(Of TForm As Form)() As TForm
+        Dim oForm As TForm = Nothing
+        ProgramHost.WhenShown(Of TForm)(Sub(f) oForm = f)
+        ProgramHost.WaitAnswered()
+        Return oForm
+    End Function
+
+    ' Waits until the window is closed or hidden.
+    Sub WaitClosed(ByVal oForm As Form, Optional ByVal iSeconds As Integer = 60)
+        Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
+        While ProgramHost.UI(Function() Not oForm.IsDisposed AndAlso oForm.Visible)
+            If Date.Now > dtEnd Then Throw New TimeoutException(oForm.GetType().Name & " did not close")
+            Thread.Sleep(100)
+        End While
+    End Sub
+
+    ' Answers the next message of the program's catalogue (frmAutoSizeMessage) with the given
+    ' button; the returned function gives its text once it has been answered.
+    Function Answer(Optional ByVal eAnswer As DialogResult = DialogResult.OK) As Func(Of String)
+        Dim sText As String = Nothing
+        ProgramHost.WhenShown(Of frmAutoSizeMessage)(
+            Sub(m)
+                sText = m.lblResizeTest.Text
+                Select Case eAnswer
+                    Case DialogResult.Yes : m.btnYes.PerformClick()
+                    Case DialogResult.No : m.btnNo.PerformClick()
+                    Case Else : m.btnOk.PerformClick()
+                End Select
+            End Sub)
+        Return Function() sText
+    End Function
+
+    ' The catalogue's text of a message, with %1 filled.
+    Function MessageText(ByVal eMessage As AFM_Message.AFM_Messages, Optional ByVal sFirst As String = "") As String
+        Return AFM_Message.cAFM_Msg_Manager.GetString(eMessage).Replace("%1", sFirst).Replace("%2", "").Trim()
+    End Function
+
+    ' Closes the next message box of VB's MsgBox (the runtime's own message box form) and returns
+    ' its text.
+    Function CloseMsgBox(Optional ByVal iSeconds As Integer = 60) As String
+        Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
+        Do
+            Dim sText As String = ProgramHost.UI(
+                Function()
+                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                        If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" Then
+                            Dim oField As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                            Dim s As String = CStr(oField.GetValue(f))
+                            f.Close()
+                            Return s
+                        End If
+                    Next
+                    Return Nothing
+                End Function)
+            If sText IsNot Nothing Then Return sText
+            If Date.Now > dtEnd Then Throw New TimeoutException("No message box")
+            Thread.Sleep(100)
+        Loop
+    End Function
+
+    ' Fills the wizard's server page for the local FTP server.
+    Sub FillServerPage(ByVal w As frmNewProfileWizard, ByVal sName As String, ByVal sLocal As String, ByVal sRemote As String)
+        ProgramHost.UI(Sub()
+                           w.txtProfileDesc.Text = sName
+                           w.txtHostName.Text = ProgramHost.FtpHost
+                           w.txtServerPort.Text = ProgramHost.FtpPort.ToString()
+                           w.txtUserName.Text = ProgramHost.FtpUser
+                           w.txtPassword.Text = ProgramHost.FtpPassword
+                           w.txtLocalFolder.Text = sLocal
+                           w.txtRemoteFolder.Text = sRemote
+                       End Sub)
+    End Sub
+
+    ' The profile node of that name under the root (0 quick connect, 1 automated transfer).
+    Function ProfileNode(ByVal iRoot As Integer, ByVal sName As String) As TreeNode
+        Return ProgramHost.UI(Function() gfrm_main.trvProfiles.Nodes(iRoot).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = sName))
+    End Function
+
+    ' The stored profile of that name, read back from Data\Profiles.WUM.
+    Function StoredProfile(ByVal sName As String) As modProfile.udtProfileRec
+        Return ProgramHost.UI(Function() modProfile.ProfileRead(modProfile.GetProfileNameForDesc(sName)))
+    End Function
+
+    ' Creates an automated transfer profile through File > New Profile (the unregistered copy
+    ' allows one: the ones that earlier tests left are deleted first), first operation none.
+    Function NewAutomatedProfile(ByVal sName As String, ByVal sLocal As String, ByVal sRemote As String) As TreeNode
+        ProgramHost.Start()
+        DeleteProfiles(1)
+        Dim oDone As ManualResetEvent = Post(Sub() gfrm_main.mnuFileNewProfile.PerformClick())
+        Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
+        ProgramHost.UI(Sub() w.OptAutomation.Checked = True)
+        ProgramHost.UI(Sub() w.btnNext.PerformClick())
+        FillServerPage(w, sName, sLocal, sRemote)
+        ProgramHost.UI(Sub() w.optNone.Checked = True)
+        ProgramHost.UI(Sub() w.btnFinish.PerformClick())
+        WaitDone(oDone)
+        Return ProfileNode(1, sName)
+    End Function
+
+    ' Creates a quick connect profile through File > Quick Connect, first operation none.
+    Function NewQuickConnectProfile(ByVal sName As String, ByVal sLocal As String, ByVal sRemote As String) As TreeNode
+        Dim oDone As ManualResetEvent = Post(Sub() gfrm_main.mnuFileQuickConnect.PerformClick())
+        Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
+        FillServerPage(w, sName, sLocal, sRemote)
+        ProgramHost.UI(Sub() w.optNone.Checked = True)
+        ProgramHost.UI(Sub() w.btnFinish.PerformClick())
+        WaitDone(oDone)
+        Return ProfileNode(0, sName)
+    End Function
+
+    ' Deletes every profile under the root through the program's Delete Profile command.
+    Sub DeleteProfiles(ByVal iRoot As Integer)
+        Do
+            Dim oNode As TreeNode = ProgramHost.UI(Function() gfrm_main.trvProfiles.Nodes(iRoot).FirstNode)
+            If oNode Is Nothing Then Return
+            DeleteProfile(oNode)
+        Loop
+    End Sub
+
+    ' Profile > Delete Profile on the node, answered Yes.
+    Sub DeleteProfile(ByVal oNode As TreeNode)
+        Answer(DialogResult.Yes)
+        ProgramHost.UI(Sub() gfrm_main.trvProfiles.SelectedNode = oNode)
+        ProgramHost.UI(Sub() gfrm_main.mnuEditProfDel.PerformClick())
+        ProgramHost.WaitAnswered()
+    End Sub
+End Module
