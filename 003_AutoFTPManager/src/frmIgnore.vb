@@ -404,8 +404,8 @@ Public Class frmIgnore
     End Sub
 
     ''' <summary>
-    ''' Selecting the node under the cursor here is what makes mnuAddSel, drag and BeforeCheck act
-    ''' on the clicked node.
+    ''' Selecting the node under the cursor here is what makes mnuAddSel and drag act on the clicked
+    ''' node.
     ''' </summary>
     Private Sub trvList_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles trvList.MouseDown
         Try
@@ -429,12 +429,12 @@ Public Class frmIgnore
     End Sub
 
     ''' <summary>
-    ''' The test uses SelectedNode, not e.Node, and relies on MouseDown having already selected the
-    ''' clicked node. Nodes without a checkbox can never be checked.
+    ''' The test uses the node being checked (a check box click may come before MouseDown selects
+    ''' it). Nodes without a checkbox can never be checked.
     ''' </summary>
     Private Sub trvList_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles trvList.BeforeCheck
         Try
-            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(Me.trvList.SelectedNode) Then
+            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(e.Node) Then
                 e.Cancel = True
             End If
         Catch objException As Exception
@@ -978,7 +978,7 @@ Public Class frmIgnore
     ''' </summary>
     Private Sub trvLocalList_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles trvLocalList.BeforeCheck
         Try
-            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(Me.trvLocalList.SelectedNode) Then
+            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(e.Node) Then
                 e.Cancel = True
             End If
         Catch objException As Exception

@@ -477,10 +477,10 @@ Public Class frmInclude
 
     Private Sub trvList_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles trvList.BeforeCheck
         Try
-            ' This tests SelectedNode, not e.Node, and trvList_MouseDown sets SelectedNode to the
-            ' node under the pointer. Nodes whose checkbox was removed, the roots and folders,
-            ' cannot be checked.
-            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(Me.trvList.SelectedNode) Then
+            ' This tests the node being checked, which a check box click may reach before
+            ' trvList_MouseDown selects it. Nodes whose checkbox was removed, the roots and
+            ' folders, cannot be checked.
+            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(e.Node) Then
                 e.Cancel = True
             End If
         Catch eEx As Exception
@@ -1016,9 +1016,8 @@ Public Class frmInclude
 
     Private Sub trvLocalList_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles trvLocalList.BeforeCheck
         Try
-            ' Same rule as trvList_BeforeCheck, relying on trvLocalList_MouseDown to select the
-            ' clicked node.
-            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(Me.trvLocalList.SelectedNode) Then
+            ' Same rule as trvList_BeforeCheck.
+            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(e.Node) Then
                 e.Cancel = True
             End If
         Catch eEx As Exception

@@ -87,6 +87,27 @@ Friend Module ProfileSupport
         Loop
     End Function
 
+    ' Clicks a button of a tool bar of the form (its ButtonClick handler).
+    Sub ClickToolBar(ByVal f As Form, ByVal oToolBar As ToolBar, ByVal iButton As Integer)
+        ProgramHost.UI(Sub() ProgramHost.CallPrivate(f, oToolBar.Name & "_ButtonClick", oToolBar, New ToolBarButtonClickEventArgs(oToolBar.Buttons(iButton))))
+    End Sub
+
+    ' Waits for the tree node that the function finds, ticks it without selecting it (a click on
+    ' its check box) and clicks Add of the ignore or include form.
+    Sub CheckAndAdd(ByVal f As Form, ByVal oFind As Func(Of TreeNode))
+        Dim oNode As TreeNode = Nothing
+        Dim dtEnd As Date = Date.Now.AddSeconds(30)
+        While oNode Is Nothing
+            If Date.Now > dtEnd Then Throw New TimeoutException("The entry is not listed")
+            Thread.Sleep(100)
+            oNode = ProgramHost.UI(oFind)
+        End While
+        ProgramHost.UI(Sub() oNode.Checked = True)
+        Assert.True(ProgramHost.UI(Function() oNode.Checked))
+        Dim oToolBar As ToolBar = ProgramHost.UI(Function() CType(f.Controls.Find("tlbOperation", True)(0), ToolBar))
+        ClickToolBar(f, oToolBar, 0)
+    End Sub
+
     ' Fills the wizard's server page for the local FTP server.
     Sub FillServerPage(ByVal w As frmNewProfileWizard, ByVal sName As String, ByVal sLocal As String, ByVal sRemote As String)
         ProgramHost.UI(Sub()

@@ -199,4 +199,73 @@ Public Class ProfileTests
         Assert.DoesNotContain("jp del backup", ProgramHost.UI(Function() New clsBackupFileHandling().getBackupList()).Cast(Of String))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    <Fact>
+    Public Sub IgnoreListTakesLocalRemoteAndTypeEntriesIntoTheProfile()
+        Dim sLocal As String = ProgramHost.LocalFolder("ign")
+        File.WriteAllText(Path.Combine(sLocal, "a.txt"), "a")
+        Dim sRemote As String = ProgramHost.RemoteFolder("j-profiles-ign")
+        File.WriteAllText(Path.Combine(ProgramHost.FtpRoot, "j-profiles-ign", "r.txt"), "r")
+        ProgramHost.Start()
+        DeleteProfiles(1)
+        Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuFileNewProfile.PerformClick())
+        Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
+        ProgramHost.UI(Sub() w.OptAutomation.Checked = True)
+        ProgramHost.UI(Sub() w.btnNext.PerformClick())
+        FillServerPage(w, "jp ign", sLocal, sRemote)
+        ProgramHost.UI(Sub() w.btnNext.PerformClick())
+        Dim oListed As Threading.ManualResetEvent = Post(Sub() w.cmdIgnoringList.PerformClick())
+        Dim f As frmIgnore = WaitShown(Of frmIgnore)()
+
+        ' Each view: tick an entry that is not selected (a click on its check box), then Add.
+        CheckAndAdd(f, Function() f.trvLocalList.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "a.txt"))
+        ClickToolBar(f, f.tlbIgnoreType, 0)
+        CheckAndAdd(f, Function() If(f.trvList.Nodes.Count = 0, Nothing, f.trvList.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "r.txt")))
+        ClickToolBar(f, f.tlbIgnoreType, 2)
+        ProgramHost.UI(Sub() f.lstExtension.Items.Cast(Of ListViewItem).First(Function(i) i.Text = ".jpg").Checked = True)
+        ClickToolBar(f, f.tlbOperation, 0)
+        ProgramHost.UI(Sub() f.cmdOK.PerformClick())
+        WaitDone(oListed)
+        ProgramHost.UI(Sub() w.optNone.Checked = True)
+        ProgramHost.UI(Sub() w.btnFinish.PerformClick())
+        WaitDone(oDone)
+
+        ' The lists as the automated transfer reads them: local paths as it maps them from the
+        ' remote ones, remote paths, and types.
+        Dim sName As String = ProgramHost.UI(Function() modProfile.GetProfileNameForDesc("jp ign"))
+        Assert.Equal({sLocal & "\a.txt"}, ProgramHost.UI(Function() GlbGetLocalIgnoreList(sName)))
+        Assert.Equal({sRemote & "/r.txt"}, ProgramHost.UI(Function() GlbGetRemoteIgnoreList(sName)))
+        Assert.Equal({".jpg"}, ProgramHost.UI(Function() GlbGetExtensionIgnoreList(sName)))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub IncludeListOfThePropertiesTakesAFileAndAType()
+        Dim sLocal As String = ProgramHost.LocalFolder("inc")
+        File.WriteAllText(Path.Combine(sLocal, "b.txt"), "b")
+        Dim oNode As TreeNode = NewAutomatedProfile("jp inc", sLocal, "/")
+        ProgramHost.UI(Sub() gfrm_main.trvProfiles.SelectedNode = oNode)
+        Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuEditProfProps.PerformClick())
+        Dim e As frmEditProfileProperties = WaitShown(Of frmEditProfileProperties)()
+        ProgramHost.UI(Sub() e.tbEditProfileProperties.SelectedTab = e.tbActionRules)
+        ProgramHost.UI(Sub() e.rbInclude.Checked = True)
+        Dim oListed As Threading.ManualResetEvent = Post(Sub() e.btnIncludeList.PerformClick())
+        Dim f As frmInclude = WaitShown(Of frmInclude)()
+        ClickToolBar(f, f.tlbIgnoreType, 1)
+        CheckAndAdd(f, Function() f.trvLocalList.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "b.txt"))
+        ClickToolBar(f, f.tlbIgnoreType, 2)
+        ProgramHost.UI(Sub() f.lstExtension.Items.Cast(Of ListViewItem).First(Function(i) i.Text = ".htm").Checked = True)
+        ClickToolBar(f, f.tlbOperation, 0)
+        ProgramHost.UI(Sub() f.cmdOK.PerformClick())
+        WaitDone(oListed)
+        Answer(DialogResult.No)
+        ProgramHost.UI(Sub() e.BeginInvoke(Sub() e.cmdFinish.PerformClick()))
+        WaitDone(oDone)
+
+        Dim p As modProfile.udtProfileRec = StoredProfile("jp inc")
+        Assert.Null(p.m_oIgnoreList)
+        Assert.Equal({sLocal & "\b.txt"}, p.m_oIncludeList.GetLocalFileIncludeList())
+        Assert.Equal({".htm"}, p.m_oIncludeList.GetExtensionIncludeList())
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
