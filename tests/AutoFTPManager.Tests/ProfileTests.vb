@@ -268,4 +268,189 @@ Public Class ProfileTests
         Assert.Equal({".htm"}, p.m_oIncludeList.GetExtensionIncludeList())
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    <Fact>
+    Public Sub TimeZoneSetByHandIsSavedInTheProfile()
+        ProgramHost.Start()
+        DeleteProfiles(1)
+        Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuFileNewProfile.PerformClick())
+        Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
+        ProgramHost.UI(Sub() w.OptAutomation.Checked = True)
+        ProgramHost.UI(Sub() w.btnNext.PerformClick())
+        FillServerPage(w, "jp tz", ProgramHost.LocalFolder("tz"), "/")
+        ProgramHost.UI(Sub() w.btnNext.PerformClick())
+        Dim oSet As Threading.ManualResetEvent = Post(Sub() w.btntimezonesetting.PerformClick())
+        Dim t As frmtimeZoneSetting = WaitShown(Of frmtimeZoneSetting)()
+        ProgramHost.UI(Sub()
+                           t.chkTimeZone.Checked = True
+                           t.optmanually.Checked = True
+                           t.opttzmore.Checked = True
+                           t.dtTimeZoneMore.Value = Date.Today.AddHours(2).AddMinutes(30)
+                           t.btnok.PerformClick()
+                       End Sub)
+        WaitDone(oSet)
+        ProgramHost.UI(Sub() w.optNone.Checked = True)
+        ProgramHost.UI(Sub() w.btnFinish.PerformClick())
+        WaitDone(oDone)
+
+        Dim p As modProfile.udtProfileRec = StoredProfile("jp tz")
+        Assert.Equal(CInt(TimeZonetype.Manual), p.m_iTimeZonetype)
+        Assert.Equal(150, p.m_iTimeZoneDifference)
+
+        ' The properties show it again, and take the automatic detection instead.
+        ProgramHost.UI(Sub() gfrm_main.trvProfiles.SelectedNode = ProfileNode(1, "jp tz"))
+        oDone = Post(Sub() gfrm_main.mnuEditProfProps.PerformClick())
+        Dim e As frmEditProfileProperties = WaitShown(Of frmEditProfileProperties)()
+        ProgramHost.UI(Sub() e.tbEditProfileProperties.SelectedTab = e.tbActionRules)
+        oSet = Post(Sub() e.btntimezonesetting.PerformClick())
+        t = WaitShown(Of frmtimeZoneSetting)()
+        Assert.True(ProgramHost.UI(Function() t.opttzmore.Checked))
+        Assert.Equal(New TimeSpan(2, 30, 0), ProgramHost.UI(Function() t.dtTimeZoneMore.Value.TimeOfDay))
+        ProgramHost.UI(Sub()
+                           t.optauto.Checked = True
+                           t.btnok.PerformClick()
+                       End Sub)
+        WaitDone(oSet)
+        Answer(DialogResult.No)
+        ProgramHost.UI(Sub() e.BeginInvoke(Sub() e.cmdFinish.PerformClick()))
+        WaitDone(oDone)
+        Assert.Equal(CInt(TimeZonetype.Remote), StoredProfile("jp tz").m_iTimeZonetype)
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub TimeZoneDetectionUploadsASmallFileAndMeasuresTheServersOffset()
+        Dim sRemote As String = ProgramHost.RemoteFolder("j-profiles-detect")
+        Dim oRec As New modProfile.udtProfileRec With {.m_sProfileName = "jp detect", .m_sHostName = ProgramHost.FtpHost,
+            .m_sUserName = ProgramHost.FtpUser, .m_sPassWord = ProgramHost.FtpPassword, .m_iServerPort = ProgramHost.FtpPort,
+            .m_iOperTimeout = 60, .m_iDataTimeout = 60}
+        Dim oDetector As New clsTimeBiasDetector
+        Dim sError As String = ProgramHost.UI(
+            Function()
+                Dim oFTP As CSocksFTPEngine = AFMGetRemoteDirectory.modConnectForProfile.ConnectToFTPServer(oRec)
+                oFTP.FTPChangeDirectory(sRemote)
+                Dim s As String = oDetector.getRemoteTimeBias(oFTP, Nothing, "jp detect")
+                oFTP.FTPDisconnect()
+                Return s
+            End Function)
+
+        Assert.Null(sError)
+        Assert.True(oDetector.m_bTimeBiasDetected)
+        ' The server lists its files in UTC.
+        Dim iExpected As Integer = CInt(-TimeZoneInfo.Local.GetUtcOffset(Date.Now).TotalMinutes)
+        Assert.InRange(oDetector.getTimeBiasCalculated(), iExpected - 1, iExpected + 1)
+        Assert.Empty(Directory.GetFiles(Path.Combine(ProgramHost.FtpRoot, "j-profiles-detect")))
+        Assert.False(File.Exists(Path.Combine(Application.StartupPath, "jpdetect.AFM")))
+    End Sub
+
+    ' The record format: one "?"-separated line a profile (encrypted), the record number, then
+    ' fields 1 to 39 in the order of modProfile's description, read back field by field.
+    <Fact>
+    Public Sub ProfileRecordIsWrittenAndReadBackFieldByField()
+        Dim oIgnore As New cIgnoreList
+        oIgnore.Add(New modProfile.udtIgnoreRec With {.m_sName = "x.txt", .m_iType = modProfile.IgnoreType.FILE, .m_sPathOrDesc = "/r/x.txt", .m_bIsLocal = False})
+        oIgnore.Add(New modProfile.udtIgnoreRec With {.m_sName = ".tmp", .m_iType = modProfile.IgnoreType.EXTENSION, .m_sPathOrDesc = "Temp", .m_bIsLocal = True})
+        Dim oInclude As New cIncludeList
+        oInclude.Add(New modProfile.udtIgnoreRec With {.m_sName = "y.txt", .m_iType = modProfile.IgnoreType.FILE, .m_sPathOrDesc = "/l\y.txt", .m_bIsLocal = True})
+        Dim r As New modProfile.udtProfileRec With {.m_sHostName = "record.example", .m_sUserName = "ruser", .m_sPassWord = "rpass",
+            .m_sLocalFolder = "/l", .m_sRemoteFolder = "/r", .m_oIgnoreList = oIgnore, .m_sProxyName = "proxy", .m_iProxyPort = 1081,
+            .m_iServerPort = 2100, .m_iOperTimeout = 95, .m_iDataTimeout = 40, .m_iLoginRetries = 2, .m_bResumeDownload = True,
+            .m_bResumeUpload = False, .m_bSafeTransfer = True, .m_iRfnp = 18, .m_iLfnp = 17, .m_iLfoldernp = 11, .m_iRfoldernp = 15,
+            .m_bInclSubFol = True, .m_bActive = True, .m_bRemoteCache = False, .m_iCacheExpiry = -1, .m_sProfileDesc = "jp record",
+            .m_oIncludeList = oInclude, .m_iLfNewer = 1, .m_iRfNewer = 3, .m_bChangeModificationTimeAfterUpload = True,
+            .m_ilsize = 5, .m_irsize = 7, .m_actionrule = 1, .m_iTimeZonetype = 2, .m_iTimeZoneDifference = -90}
+        Dim sDesc As String = ProgramHost.UI(Function()
+                                                 modProfile.g_bModifyProfile = False
+                                                 Return modProfile.ProfileWrite(r)
+                                             End Function)
+        Assert.Equal("jp record", sDesc)
+
+        Dim sLines() As String = File.ReadAllLines(Path.Combine(Application.StartupPath, "Data", "Profiles.WUM"))
+        Dim iCount As Integer = sLines.Length - 1
+        Assert.Equal(iCount & "?v2.0", ProgramHost.UI(Function() CryptString(sLines(0), False)))
+        Dim sFields() As String = ProgramHost.UI(Function() CryptString(sLines(iCount), False)).Split("?"c)
+        Assert.Equal({iCount.ToString(), "record.example", "ruser", "rpass", "/l", "/r", "x.txt<1</r/x.txt<0>.tmp<3<Temp<1",
+                      " 0", "proxy", " 1081", "0", "", "", "", "0", " 2100", " 95", " 40", " 2", "1", "0", "1", " 18", " 17", " 11", " 15",
+                      "1", "1", "0", "-1", "jp record", "y.txt<1</l\y.txt<1", " 1", " 3", "1", " 5", " 7", " 1", " 2", "-90", ""}, sFields)
+
+        Dim p As modProfile.udtProfileRec = ProgramHost.UI(Function() modProfile.ProfileRead(iCount))
+        Assert.Equal("ruser@record.example", ProgramHost.UI(Function() modProfile.GetProfileList()(iCount)))
+        Assert.Equal({"record.example", "ruser", "rpass", "/l", "/r", "jp record"},
+                     {p.m_sHostName, p.m_sUserName, p.m_sPassWord, p.m_sLocalFolder, p.m_sRemoteFolder, p.m_sProfileDesc})
+        Assert.Equal({2100, 95, 40, 2, 18, 17, 11, 15, -1, 1, 3, 5, 7, 1, 2, -90},
+                     {p.m_iServerPort, p.m_iOperTimeout, p.m_iDataTimeout, p.m_iLoginRetries, p.m_iRfnp, p.m_iLfnp, p.m_iLfoldernp,
+                      p.m_iRfoldernp, p.m_iCacheExpiry, p.m_iLfNewer, p.m_iRfNewer, p.m_ilsize, p.m_irsize, p.m_actionrule,
+                      p.m_iTimeZonetype, p.m_iTimeZoneDifference})
+        Assert.Equal({True, False, True, True, True, False, True},
+                     {p.m_bResumeDownload, p.m_bResumeUpload, p.m_bSafeTransfer, p.m_bInclSubFol, p.m_bActive, p.m_bRemoteCache,
+                      p.m_bChangeModificationTimeAfterUpload})
+        Assert.Equal({"/r/x.txt"}, p.m_oIgnoreList.GetRemoteIgnoreList())
+        Assert.Equal({".tmp"}, p.m_oIgnoreList.GetExtensionIgnoreList())
+        Assert.Equal({"/l\y.txt"}, p.m_oIncludeList.GetLocalFileIncludeList())
+        Assert.Equal("", ProgramHost.TakeErrors())
+        ProgramHost.UI(Sub() modProfile.DeleteProfile(CShort(iCount)))
+    End Sub
+
+    ' The server page's checks show their message and keep the wizard open on the page.
+    <Fact>
+    Public Sub WizardRefusesAnEmptyOrTakenNameAnEmptyHostAndMissingFolders()
+        NewQuickConnectProfile("jp taken", ProgramHost.LocalFolder("taken"), "/")
+        Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuFileQuickConnect.PerformClick())
+        Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
+        Dim sLocal As String = ProgramHost.LocalFolder("val")
+        Dim oCases As New List(Of Tuple(Of Action, AFM_Message.AFM_Messages)) From {
+            Tuple.Create(Of Action, AFM_Message.AFM_Messages)(Sub() w.txtProfileDesc.Text = "", AFM_Message.AFM_Messages.AlertEnterProfileDesc),
+            Tuple.Create(Of Action, AFM_Message.AFM_Messages)(Sub() w.txtProfileDesc.Text = "JP Taken", AFM_Message.AFM_Messages.AlertProfileExists),
+            Tuple.Create(Of Action, AFM_Message.AFM_Messages)(Sub() w.txtHostName.Text = " ", AFM_Message.AFM_Messages.AlertEnterHostName),
+            Tuple.Create(Of Action, AFM_Message.AFM_Messages)(Sub() w.txtLocalFolder.Text = sLocal & "-missing", AFM_Message.AFM_Messages.AlertEnterFolderPath),
+            Tuple.Create(Of Action, AFM_Message.AFM_Messages)(Sub() w.txtRemoteFolder.Text = "pub", AFM_Message.AFM_Messages.EnterRemoteFolderPath)}
+        For Each oCase In oCases
+            FillServerPage(w, "jp valid", sLocal, "/")
+            ProgramHost.UI(oCase.Item1)
+            Dim sMessage As Func(Of String) = Answer()
+            Post(Sub() w.btnFinish.PerformClick())
+            ProgramHost.WaitAnswered()
+            Assert.Equal(MessageText(oCase.Item2), sMessage())
+            Assert.True(ProgramHost.UI(Function() w.Visible AndAlso w.pnlFTPServer.Visible))
+        Next
+        ProgramHost.UI(Sub() w.btnCancel.PerformClick())
+        WaitDone(oDone)
+        Assert.Null(ProfileNode(0, "jp valid"))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' The unregistered copy keeps one automated transfer profile: a second one is refused with
+    ' the limit window, and the wizard turns to a quick connect profile.
+    <Fact>
+    Public Sub UnregisteredCopyRefusesASecondAutomatedProfile()
+        NewAutomatedProfile("jp only", ProgramHost.LocalFolder("only"), "/")
+        Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuFileNewProfile.PerformClick())
+        Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
+        ProgramHost.UI(Sub() w.OptAutomation.Checked = True)
+        Dim oLimit As frmBackUpExceed = Nothing
+        ProgramHost.WhenShown(Of frmBackUpExceed)(Sub(f)
+                                                     oLimit = f
+                                                     f.btnContinue.PerformClick()
+                                                 End Sub)
+        Post(Sub() w.btnNext.PerformClick())
+        ProgramHost.WaitAnswered()
+        Assert.NotNull(oLimit)
+        Assert.True(ProgramHost.UI(Function() w.OptQuickConnect.Checked AndAlso w.pnlWelcome.Visible))
+        ProgramHost.UI(Sub() w.btnCancel.PerformClick())
+        WaitDone(oDone)
+        Assert.Equal(1, ProgramHost.UI(Function() gfrm_main.trvProfiles.Nodes(1).Nodes.Count))
+
+        ' Converting a quick connect profile is refused as well.
+        NewQuickConnectProfile("jp noconv", ProgramHost.LocalFolder("noconv"), "/")
+        ProgramHost.UI(Sub() gfrm_main.trvProfiles.SelectedNode = ProfileNode(0, "jp noconv"))
+        oLimit = Nothing
+        ProgramHost.WhenShown(Of frmBackUpExceed)(Sub(f)
+                                                     oLimit = f
+                                                     f.btnContinue.PerformClick()
+                                                 End Sub)
+        WaitDone(Post(Sub() gfrm_main.MnuConvertAutomationProfile.PerformClick()))
+        Assert.NotNull(oLimit)
+        Assert.Equal(1, ProgramHost.UI(Function() gfrm_main.trvProfiles.Nodes(1).Nodes.Count))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
