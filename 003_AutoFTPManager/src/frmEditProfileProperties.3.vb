@@ -658,7 +658,7 @@ Partial Friend Class frmEditProfileProperties
             objsenderror.ShowDialog()
         End Try
     End Sub
-    Private Sub chkShowAll_CheckStateChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkShowAll.CheckStateChanged
+    Private Sub chkShowAll_CheckStateChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkShowAll.CheckedChanged
         Try
 
 

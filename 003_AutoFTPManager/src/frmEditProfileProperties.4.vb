@@ -212,7 +212,7 @@ Partial Friend Class frmEditProfileProperties
     End Sub
 
 
-    Private Sub chkCacheExpire_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkCacheExpire.CheckStateChanged
+    Private Sub chkCacheExpire_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkCacheExpire.CheckedChanged
         Try
             If chkCacheExpire.Checked Then
                 txtCacheExpire.Enabled = True
@@ -237,7 +237,7 @@ Partial Friend Class frmEditProfileProperties
         End Try
     End Sub
 
-    Private Sub chkDirCache_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkDirCache.CheckStateChanged
+    Private Sub chkDirCache_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkDirCache.CheckedChanged
         If Not chkDirCache.Checked Then
             chkCacheExpire.Checked = False
             chkCacheExpire.Enabled = False
@@ -667,7 +667,7 @@ Partial Friend Class frmEditProfileProperties
     ''' <summary>
     ''' Time-zone settings only matter with the MDTM option, so the button follows it.
     ''' </summary>
-    Private Sub chkMDTM_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkMDTM.CheckStateChanged
+    Private Sub chkMDTM_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkMDTM.CheckedChanged
         btntimezonesetting.Enabled = chkMDTM.Checked
     End Sub
 
@@ -675,7 +675,7 @@ Partial Friend Class frmEditProfileProperties
     ''' Checking fills in the anonymous login unless the user name already is anonymous, so a
     ''' stored anonymous password is kept. Unchecking clears the user name and password.
     ''' </summary>
-    Private Sub chkanonymous_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkanonymous.CheckStateChanged
+    Private Sub chkanonymous_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkanonymous.CheckedChanged
         If chkanonymous.Checked = True Then
             If String.Compare(txtUserName.Text.Trim.ToLower, "anonymous") <> 0 Then
                 txtUserName.Text = "anonymous"
@@ -702,34 +702,19 @@ Partial Friend Class frmEditProfileProperties
     End Sub
 
     ''' <summary>
-    ''' Items 2 and 3 upload local files that the server lacks. Without MDTM the uploads take the
-    ''' server's time, so, once the profile is loaded, the form recommends the time option once, as
-    ''' the "newer" rules do.
+    ''' The rule is read when the profile is saved (GetProfile); choosing another one needs
+    ''' nothing more.
     ''' </summary>
     Private Sub cmbRfnp_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbRfnp.SelectedIndexChanged
-        If bDisplayTime And m_bShowTimeMessage Then
-            If (cmbRfnp.SelectedIndex = 2 Or cmbRfnp.SelectedIndex = 3) And chkMDTM.Checked = False Then
-                ShowCustomMsgBox(AFMCustomMessages.USE_MDTM_FOR_SYNCH_TIME_RULE, Me)
-                bDisplayTime = False
-            End If
-        End If
     End Sub
 
     ''' <summary>
-    ''' The buttons that open a dialog hand the focus to OK when they lose it, so that the focus is
-    ''' not back on the button when the dialog closes, and Tab goes on to OK from the last control
-    ''' of each tab.
+    ''' Nothing is done when these buttons or Cancel lose the focus.
     ''' </summary>
     Private Sub btntimezonesetting_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btntimezonesetting.LostFocus, cmdRemoteBrowse.LostFocus, cmdIgnoringList.LostFocus, btnIncludeList.LostFocus
-        cmdFinish.Focus()
     End Sub
 
-    ''' <summary>
-    ''' Cancel is the last visible control in the tab order; the controls after it lie outside the
-    ''' form, so the focus goes back to the tabs.
-    ''' </summary>
     Private Sub cmdCancel_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCancel.LostFocus
-        tbEditProfileProperties.Focus()
     End Sub
 End Class
 End Namespace

@@ -307,7 +307,7 @@ Partial Public Class frmNewProfileWizard
             newErr.ShowDialog()
         End Try
     End Sub
-    Private Sub chkCacheExpire_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkCacheExpire.CheckStateChanged
+    Private Sub chkCacheExpire_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkCacheExpire.CheckedChanged
         Try
             If chkCacheExpire.Checked Then
                 txtCacheExpire.Enabled = True
@@ -333,7 +333,7 @@ Partial Public Class frmNewProfileWizard
     End Sub
 
 
-    Private Sub chkDirCache_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkDirCache.CheckStateChanged
+    Private Sub chkDirCache_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkDirCache.CheckedChanged
         If chkDirCache.Checked = False Then
             ' Setting Checked to False raises its CheckStateChanged handler, which also clears and
             ' disables the expiry box.

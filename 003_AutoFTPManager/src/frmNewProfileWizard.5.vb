@@ -559,7 +559,7 @@ Partial Public Class frmNewProfileWizard
 	''' <summary>
 	''' Time-zone settings only matter with the MDTM option, so the button follows it.
 	''' </summary>
-	Private Sub chkMDTM_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkMDTM.CheckStateChanged
+	Private Sub chkMDTM_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkMDTM.CheckedChanged
 		If chkMDTM.Checked = True Then
 			Me.btntimezonesetting.Enabled = True
 

@@ -109,6 +109,8 @@ Public Class ProfileTests
         Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuEditProfProps.PerformClick())
         Dim e As frmEditProfileProperties = WaitShown(Of frmEditProfileProperties)()
         Assert.Equal("jp edit", ProgramHost.UI(Function() e.txtProfileDesc.Text))
+        Post(Sub() e.btntestftp.PerformClick())
+        Assert.Equal("Test Connection succeeded ", CloseMsgBox())
         ProgramHost.UI(Sub()
                            e.txtProfileDesc.Text = "jp edited"
                            e.txtRemoteFolder.Text = sRemote
@@ -116,7 +118,12 @@ Public Class ProfileTests
                            e.txtDataTimeout.Text = "77"
                            e.cmbRfnp.SelectedIndex = 1
                            e.cmbLfnp.SelectedIndex = 3
+                           e.chkMDTM.Checked = False
+                           e.txtUserName.Text = "anonymous"
                        End Sub)
+        ' Without MDTM there is no time zone to set; the anonymous user name ticks the box.
+        Assert.False(ProgramHost.UI(Function() e.btntimezonesetting.Enabled))
+        Assert.True(ProgramHost.UI(Function() e.chkanonymous.Checked AndAlso Not e.txtPassword.Enabled))
         ' The changed name and folder ask whether the profile's tasks may go; after the save, the
         ' main window offers to open the file manager.
         Answer(DialogResult.Yes)
@@ -132,6 +139,9 @@ Public Class ProfileTests
         Assert.Equal(5, p.m_iRfnp)
         Assert.Equal(17, p.m_iLfnp)
         Assert.Equal(ProgramHost.FtpPort, p.m_iServerPort)
+        Assert.False(p.m_bChangeModificationTimeAfterUpload)
+        Assert.Equal("anonymous", p.m_sUserName)
+        Assert.Equal(ProgramHost.FtpPassword, p.m_sPassWord)
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 
