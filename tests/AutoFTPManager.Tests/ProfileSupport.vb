@@ -158,6 +158,16 @@ Friend Module ProfileSupport
         Return ProfileNode(0, sName)
     End Function
 
+    ' Fills the Profiles tree and list again from Data\Profiles.WUM, as the main window does when
+    ' it starts (on the UI thread).
+    Sub ReloadProfiles()
+        CType(GetType(frmMain).GetField("_lstProfile", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(gfrm_main), ListView).Items.Clear()
+        gfrm_main.trvProfiles.Nodes(0).Nodes.Clear()
+        ProgramHost.CallPrivate(gfrm_main, "FillQuickConnectList")
+        ProgramHost.CallPrivate(gfrm_main, "FillProfileList")
+        modProfile.BuildProfRedirectHash()
+    End Sub
+
     ' Deletes every profile under the root through the program's Delete Profile command.
     Sub DeleteProfiles(ByVal iRoot As Integer)
         Do

@@ -14,9 +14,11 @@ Public Class ProfileTests
     Public Sub FileNewProfileWritesAnAutomatedProfileShownInTheTree()
         Dim sLocal As String = ProgramHost.LocalFolder("new")
         Dim sRemote As String = ProgramHost.RemoteFolder("j-profiles-new")
-        Dim oNode As TreeNode = NewAutomatedProfile("jp new", sLocal, sRemote)
+        Assert.NotNull(NewAutomatedProfile("jp new", sLocal, sRemote))
 
-        Assert.NotNull(oNode)
+        ' After a restart the tree is filled from the file again.
+        ProgramHost.UI(Sub() ReloadProfiles())
+        Assert.NotNull(ProfileNode(1, "jp new"))
         Dim p As modProfile.udtProfileRec = StoredProfile("jp new")
         Assert.Equal(ProgramHost.FtpHost, p.m_sHostName)
         Assert.Equal(ProgramHost.FtpUser, p.m_sUserName)
@@ -450,7 +452,16 @@ Public Class ProfileTests
         WaitDone(oDone)
         Assert.Equal(1, ProgramHost.UI(Function() gfrm_main.trvProfiles.Nodes(1).Nodes.Count))
 
-        ' Converting a quick connect profile is refused as well.
+        ' Duplicating it, or converting a quick connect profile, is refused as well.
+        ProgramHost.UI(Sub() gfrm_main.trvProfiles.SelectedNode = ProfileNode(1, "jp only"))
+        oLimit = Nothing
+        ProgramHost.WhenShown(Of frmBackUpExceed)(Sub(f)
+                                                     oLimit = f
+                                                     f.btnContinue.PerformClick()
+                                                 End Sub)
+        WaitDone(Post(Sub() gfrm_main.Mnuduplicateprofile.PerformClick()))
+        Assert.NotNull(oLimit)
+
         NewQuickConnectProfile("jp noconv", ProgramHost.LocalFolder("noconv"), "/")
         ProgramHost.UI(Sub() gfrm_main.trvProfiles.SelectedNode = ProfileNode(0, "jp noconv"))
         oLimit = Nothing
@@ -461,6 +472,34 @@ Public Class ProfileTests
         WaitDone(Post(Sub() gfrm_main.MnuConvertAutomationProfile.PerformClick()))
         Assert.NotNull(oLimit)
         Assert.Equal(1, ProgramHost.UI(Function() gfrm_main.trvProfiles.Nodes(1).Nodes.Count))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' Fifty profiles are the most the program keeps: File > New Profile then shows the limit.
+    <Fact>
+    Public Sub FiftyProfilesAreTheLimit()
+        Dim iBefore As Integer = ProgramHost.UI(Function() modProfile.GetProfilesCount())
+        Dim iNodes As Integer = ProgramHost.UI(Function() gfrm_main.trvProfiles.GetNodeCount(True) - 2)
+        ProgramHost.UI(Sub()
+                           modProfile.g_bModifyProfile = False
+                           For i As Integer = iNodes + 1 To 50
+                               modProfile.ProfileWrite(New modProfile.udtProfileRec With {.m_sHostName = "limit" & i & ".example",
+                                   .m_sUserName = "u", .m_sPassWord = "p", .m_sLocalFolder = "/", .m_sRemoteFolder = "/", .m_sProfileDesc = "jp limit " & i})
+                           Next
+                           ReloadProfiles()
+                       End Sub)
+        Try
+            Dim sMessage As Func(Of String) = Answer()
+            WaitDone(Post(Sub() gfrm_main.mnuFileNewProfile.PerformClick()))
+            Assert.Equal(MessageText(AFM_Message.AFM_Messages.AFM_DEMOVERSIONMAXPROFILELIMIT, "50"), sMessage())
+        Finally
+            ProgramHost.UI(Sub()
+                               For i As Integer = modProfile.GetProfilesCount() To iBefore + 1 Step -1
+                                   modProfile.DeleteProfile(CShort(i))
+                               Next
+                               ReloadProfiles()
+                           End Sub)
+        End Try
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 End Class
