@@ -158,6 +158,23 @@ Friend Module ProfileSupport
         Return ProfileNode(0, sName)
     End Function
 
+    ' Closes the windows that a test left open over the main window, the last opened first (a
+    ' failed test must not leave a modal window that keeps the test run from ending).
+    Sub CloseWindows()
+        Dim dtEnd As Date = Date.Now.AddSeconds(20)
+        Do
+            Dim bClosed As Boolean = ProgramHost.UI(
+                Function()
+                    Dim oOpen As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f IsNot gfrm_main)
+                    If oOpen Is Nothing Then Return False
+                    oOpen.BeginInvoke(New MethodInvoker(AddressOf oOpen.Close))
+                    Return True
+                End Function)
+            If Not bClosed OrElse Date.Now > dtEnd Then Return
+            Thread.Sleep(200)
+        Loop
+    End Sub
+
     ' Fills the Profiles tree and list again from Data\Profiles.WUM, as the main window does when
     ' it starts (on the UI thread).
     Sub ReloadProfiles()

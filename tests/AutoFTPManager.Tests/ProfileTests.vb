@@ -6,8 +6,14 @@ Imports AutoFTPManager.AFMProfileFunctions
 ' profile, quick connect, test connection, edit properties, duplicate, convert, delete, remote
 ' folder, ignore and include lists, time zone, Quick Start; then the rules they rest on.
 Public Class ProfileTests
+    Implements IDisposable
+
     Public Sub New()
         ProgramHost.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseWindows()
     End Sub
 
     <Fact>
