@@ -44,11 +44,14 @@ Public Class Desktop
         End Using
     End Function
 
-    ' The first window whose name matches the pattern, waited for up to the given seconds.
+    ' The first window whose name matches the pattern, waited for up to the given seconds. A
+    ' top-level window is taken from this program, not from the one that the in-process tests run
+    ' on the same display; child windows and popup menus carry no process id and are found by name.
     Public Function WaitForWindow(ByVal sNamePattern As String, Optional ByVal iSeconds As Integer = 60) As String
         Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
         Do
-            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """")
+            Dim sFound As String = XDoTool("search --onlyvisible --pid " & Program.Id & " --name """ & sNamePattern & """")
+            If sFound = "" Then sFound = XDoTool("search --onlyvisible --name """ & sNamePattern & """")
             If sFound <> "" Then Return sFound.Split(ControlChars.Lf)(0)
             If Program.HasExited OrElse Date.Now > dtEnd Then Return Nothing
             Thread.Sleep(250)
