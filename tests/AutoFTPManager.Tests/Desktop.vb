@@ -19,6 +19,8 @@ Public Class Desktop
         oStart.EnvironmentVariables("MONO_IOMAP") = "all"
         oStart.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(Folder, "registry")
         oStart.EnvironmentVariables("HOME") = Path.Combine(Folder, "home")
+        ' The copy holds the test run's own home (where the in-process program keeps its settings).
+        If Directory.Exists(Path.Combine(Folder, "home")) Then Directory.Delete(Path.Combine(Folder, "home"), True)
         Directory.CreateDirectory(Path.Combine(Folder, "home"))
         Program = Process.Start(oStart)
         Program.BeginOutputReadLine()
@@ -44,15 +46,14 @@ Public Class Desktop
         End Using
     End Function
 
-    ' The first window whose name matches the pattern, waited for up to the given seconds. A
-    ' top-level window is taken from this program, not from the one that the in-process tests run
-    ' on the same display; child windows and popup menus carry no process id and are found by name.
+    ' The window whose name matches the pattern, waited for up to the given seconds: the last one
+    ' listed (the top one, mapped last), not one of the program that the in-process tests show on
+    ' the same display.
     Public Function WaitForWindow(ByVal sNamePattern As String, Optional ByVal iSeconds As Integer = 60) As String
         Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
         Do
-            Dim sFound As String = XDoTool("search --onlyvisible --pid " & Program.Id & " --name """ & sNamePattern & """")
-            If sFound = "" Then sFound = XDoTool("search --onlyvisible --name """ & sNamePattern & """")
-            If sFound <> "" Then Return sFound.Split(ControlChars.Lf)(0)
+            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """")
+            If sFound <> "" Then Return sFound.Split(ControlChars.Lf).Last()
             If Program.HasExited OrElse Date.Now > dtEnd Then Return Nothing
             Thread.Sleep(250)
         Loop
