@@ -11,6 +11,11 @@ Public Class Desktop
     Public ReadOnly Folder As String
     Public ReadOnly Program As Process
 
+    ' An X window id carries its client's number above bit 21: the clients that had windows before
+    ' the program started (the program that the in-process tests show on the same display) are
+    ' not this program.
+    Private ReadOnly m_oOtherClients As New HashSet(Of Long)
+
     Public Sub New()
         Folder = Path.Combine(Path.GetTempPath(), "afm-" & Guid.NewGuid().ToString("N"))
         CopyFolder(AppDomain.CurrentDomain.BaseDirectory, Folder)
@@ -22,6 +27,9 @@ Public Class Desktop
         ' The copy holds the test run's own home (where the in-process program keeps its settings).
         If Directory.Exists(Path.Combine(Folder, "home")) Then Directory.Delete(Path.Combine(Folder, "home"), True)
         Directory.CreateDirectory(Path.Combine(Folder, "home"))
+        For Each sWindow As String In XDoTool("search --name """"").Split(ControlChars.Lf)
+            If sWindow <> "" Then m_oOtherClients.Add(CLng(sWindow) >> 21)
+        Next
         Program = Process.Start(oStart)
         Program.BeginOutputReadLine()
         Program.BeginErrorReadLine()
@@ -46,14 +54,14 @@ Public Class Desktop
         End Using
     End Function
 
-    ' The window whose name matches the pattern, waited for up to the given seconds: the last one
-    ' listed (the top one, mapped last), not one of the program that the in-process tests show on
-    ' the same display.
+    ' The first window of this program whose name matches the pattern, waited for up to the given
+    ' seconds.
     Public Function WaitForWindow(ByVal sNamePattern As String, Optional ByVal iSeconds As Integer = 60) As String
         Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
         Do
-            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """")
-            If sFound <> "" Then Return sFound.Split(ControlChars.Lf).Last()
+            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """").Split(ControlChars.Lf).FirstOrDefault(
+                Function(s) s <> "" AndAlso Not m_oOtherClients.Contains(CLng(s) >> 21))
+            If sFound IsNot Nothing Then Return sFound
             If Program.HasExited OrElse Date.Now > dtEnd Then Return Nothing
             Thread.Sleep(250)
         Loop
