@@ -10,13 +10,12 @@ Public Class Desktop
 
     Public ReadOnly Folder As String
     Public ReadOnly Program As Process
-
-    ' An X window id carries its client's number above bit 21: the clients that had windows before
-    ' the program started (the program that the in-process tests show on the same display) are
-    ' not this program.
-    Private ReadOnly m_oOtherClients As New HashSet(Of Long)
+    ' The windows that were there before the program started (those of a program that the tests
+    ' run in their own process): Mono's windows carry no process id to tell them apart.
+    Private ReadOnly m_sOtherWindows As String()
 
     Public Sub New()
+        m_sOtherWindows = XDoTool("search --name "".*""").Split(ControlChars.Lf)
         Folder = Path.Combine(Path.GetTempPath(), "afm-" & Guid.NewGuid().ToString("N"))
         CopyFolder(AppDomain.CurrentDomain.BaseDirectory, Folder)
         Dim oStart As New ProcessStartInfo("mono", "AutoFTPManager.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False,
@@ -24,23 +23,24 @@ Public Class Desktop
         oStart.EnvironmentVariables("MONO_IOMAP") = "all"
         oStart.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(Folder, "registry")
         oStart.EnvironmentVariables("HOME") = Path.Combine(Folder, "home")
-        ' The copy holds the test run's own home (where the in-process program keeps its settings).
-        If Directory.Exists(Path.Combine(Folder, "home")) Then Directory.Delete(Path.Combine(Folder, "home"), True)
         Directory.CreateDirectory(Path.Combine(Folder, "home"))
-        For Each sWindow As String In XDoTool("search --name """"").Split(ControlChars.Lf)
-            If sWindow <> "" Then m_oOtherClients.Add(CLng(sWindow) >> 21)
-        Next
         Program = Process.Start(oStart)
         Program.BeginOutputReadLine()
         Program.BeginErrorReadLine()
     End Sub
 
+    ' What the program (also the one that the tests run in their own process) writes beside its exe
+    ' and the tests' home: left out, so that the program starts as a new user's.
+    Private Shared ReadOnly m_sProgramData As String() = {"Data", "ErrorLog", "SynchFile", "backupinfo.bkf", "home"}
+
     Private Shared Sub CopyFolder(ByVal sFrom As String, ByVal sTo As String)
         Directory.CreateDirectory(sTo)
         For Each sFile As String In Directory.GetFiles(sFrom)
+            If Array.IndexOf(m_sProgramData, Path.GetFileName(sFile)) >= 0 Then Continue For
             File.Copy(sFile, Path.Combine(sTo, Path.GetFileName(sFile)))
         Next
         For Each sDir As String In Directory.GetDirectories(sFrom)
+            If Array.IndexOf(m_sProgramData, Path.GetFileName(sDir)) >= 0 Then Continue For
             CopyFolder(sDir, Path.Combine(sTo, Path.GetFileName(sDir)))
         Next
     End Sub
@@ -54,14 +54,14 @@ Public Class Desktop
         End Using
     End Function
 
-    ' The first window of this program whose name matches the pattern, waited for up to the given
-    ' seconds.
+    ' The first window whose name matches the pattern, waited for up to the given seconds.
     Public Function WaitForWindow(ByVal sNamePattern As String, Optional ByVal iSeconds As Integer = 60) As String
         Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
         Do
-            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """").Split(ControlChars.Lf).FirstOrDefault(
-                Function(s) s <> "" AndAlso Not m_oOtherClients.Contains(CLng(s) >> 21))
-            If sFound IsNot Nothing Then Return sFound
+            Dim sFound As String = XDoTool("search --onlyvisible --name """ & sNamePattern & """")
+            For Each sWindow As String In sFound.Split(ControlChars.Lf)
+                If sWindow <> "" AndAlso Array.IndexOf(m_sOtherWindows, sWindow) < 0 Then Return sWindow
+            Next
             If Program.HasExited OrElse Date.Now > dtEnd Then Return Nothing
             Thread.Sleep(250)
         Loop
