@@ -191,14 +191,22 @@ Friend Module ProfileSupport
             Dim oNode As TreeNode = ProgramHost.UI(Function() gfrm_main.trvProfiles.Nodes(iRoot).FirstNode)
             If oNode Is Nothing Then Return
             DeleteProfile(oNode)
+            If ProgramHost.UI(Function() oNode.TreeView IsNot Nothing) Then Throw New InvalidOperationException("The profile " & oNode.Text & " was not deleted")
         Loop
     End Sub
 
-    ' Profile > Delete Profile on the node, answered Yes.
+    ' Profile > Delete Profile on the node: Yes to the question, OK to a refusal.
     Sub DeleteProfile(ByVal oNode As TreeNode)
-        Answer(DialogResult.Yes)
         ProgramHost.UI(Sub() gfrm_main.trvProfiles.SelectedNode = oNode)
-        ProgramHost.UI(Sub() gfrm_main.mnuEditProfDel.PerformClick())
-        ProgramHost.WaitAnswered()
+        Dim oDone As ManualResetEvent = Post(Sub() gfrm_main.mnuEditProfDel.PerformClick())
+        Dim dtEnd As Date = Date.Now.AddSeconds(60)
+        While Not oDone.WaitOne(100)
+            If Date.Now > dtEnd Then Throw New TimeoutException("Delete Profile did not end")
+            ProgramHost.UI(Sub()
+                               For Each m As frmAutoSizeMessage In Application.OpenForms.OfType(Of frmAutoSizeMessage)().Where(Function(f) f.Visible).ToArray()
+                                   If m.btnYes.Visible Then m.btnYes.PerformClick() Else m.btnOk.PerformClick()
+                               Next
+                           End Sub)
+        End While
     End Sub
 End Module

@@ -12,8 +12,14 @@ Public Class ProfileTests
         ProgramHost.Start()
     End Sub
 
+    ' Each test leaves no window open and none of its profiles (their names begin with "jp ").
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseWindows()
+        For Each iRoot As Integer In {0, 1}
+            For Each oNode As TreeNode In ProgramHost.UI(Function() gfrm_main.trvProfiles.Nodes(iRoot).Nodes.Cast(Of TreeNode).Where(Function(n) n.Text.StartsWith("jp ")).ToArray())
+                DeleteProfile(oNode)
+            Next
+        Next
     End Sub
 
     <Fact>
@@ -215,6 +221,11 @@ Public Class ProfileTests
         Assert.DoesNotContain("jp del", ProgramHost.UI(Function() modProfile.GetProfileDescList()))
         Assert.False(File.Exists(sCache))
         Assert.DoesNotContain("jp del backup", ProgramHost.UI(Function() New clsBackupFileHandling().getBackupList()).Cast(Of String))
+
+        ' A quick connect profile also leaves the quick connect list.
+        DeleteProfile(NewQuickConnectProfile("jp delq", ProgramHost.LocalFolder("delq"), "/"))
+        Assert.Null(ProfileNode(0, "jp delq"))
+        Assert.DoesNotContain("jp delq", File.ReadAllLines(Path.Combine(Application.StartupPath, "Data", "QuickConnect.WUM")))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 
