@@ -477,10 +477,10 @@ Public Class frmInclude
 
     Private Sub trvList_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles trvList.BeforeCheck
         Try
-            ' This tests SelectedNode, not e.Node, and trvList_MouseDown sets SelectedNode to the
-            ' node under the pointer. Nodes whose checkbox was removed, the roots and folders,
-            ' cannot be checked.
-            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(Me.trvList.SelectedNode) Then
+            ' This tests the node being checked, which a check box click may reach before
+            ' trvList_MouseDown selects it. Nodes whose checkbox was removed, the roots and
+            ' folders, cannot be checked.
+            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(e.Node) Then
                 e.Cancel = True
             End If
         Catch eEx As Exception
@@ -1016,9 +1016,8 @@ Public Class frmInclude
 
     Private Sub trvLocalList_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles trvLocalList.BeforeCheck
         Try
-            ' Same rule as trvList_BeforeCheck, relying on trvLocalList_MouseDown to select the
-            ' clicked node.
-            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(Me.trvLocalList.SelectedNode) Then
+            ' Same rule as trvList_BeforeCheck.
+            If Not TreeViewExtend.TreeViewExtender.HasCheckBox(e.Node) Then
                 e.Cancel = True
             End If
         Catch eEx As Exception
@@ -1782,9 +1781,9 @@ Public Class frmInclude
     Private Function GetFileName(ByVal sFullPath As String, Optional ByVal sSeparator As String = "\") As String
 
         Try
-            ' CType to Char uses the first character of the separator. "C:\data\a.txt" gives
-            ' "a.txt", and a path ending in "\" gives "".
-            Dim sParts() As String = sFullPath.Split(CType(sSeparator, Char))
+            ' CType to Char uses the first character of the separator; the host's own separator
+            ' also splits. "C:\data\a.txt" gives "a.txt", and a path ending in "\" gives "".
+            Dim sParts() As String = sFullPath.Split(CType(sSeparator, Char), IO.Path.DirectorySeparatorChar)
             Return sParts(UBound(sParts))
         Catch eEx As Exception
             Dim oFrmBug As New frmSendError
