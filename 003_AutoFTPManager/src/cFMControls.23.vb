@@ -246,15 +246,16 @@ Partial Public Class cFMControls
                 GetCompletePath = "My Computer"
                 Exit Function
             End If
-            ' Walks upward from the entry to the nearest one holding ":" or "\", the drive, and
-            ' prefixes each folder with "\". Example: entries "C:\", "Users", "docs" at indexes 1
-            ' to 3 give "C:\Users\docs" for index 3. The drive's trailing "\" is cut so the join
-            ' has a single separator, and index 1 alone yields "C:".
+            ' Walks upward from the entry to the nearest one holding ":" or "\", the drive, or
+            ' starting with "/", a path from this machine's root "/", and prefixes each folder
+            ' with "\". Example: entries "C:\", "Users", "docs" at indexes 1 to 3 give
+            ' "C:\Users\docs" for index 3, and "/", "/tmp", "docs" give "/tmp\docs". The drive's
+            ' trailing "\" is cut so the join has a single separator, and index 1 alone yields "C:".
             For i = iComboindex To 0 Step -1
                 itmTmp = CType(cmbLocal.Items(i), IconComboItem)
                 Dim strTemp As String
                 strTemp = itmTmp.Text
-                If (strTemp.IndexOf(":") >= 0 Or strTemp.IndexOf("\") >= 0) Then
+                If (strTemp.IndexOf(":") >= 0 Or strTemp.IndexOf("\") >= 0 Or strTemp.StartsWith("/")) Then
                     If strTemp.EndsWith("\") Then
                         strTemp = strTemp.Substring(0, strTemp.LastIndexOf("\"))
                     End If
