@@ -386,12 +386,12 @@ Public Class cDownLoader
             Else
                 sBase = sLocalParentDir
             End If
-            ' The base gets a trailing backslash so that "C:\dl" does not accept a sibling such as
+            ' The base gets a trailing separator so that "C:\dl" does not accept a sibling such as
             ' "C:\dl2\x". GetFullPath resolves any ".." segments that come from the listing before
-            ' the prefix test runs.
+            ' the prefix test runs, and gives the host's separator.
             Dim sFullBase As String = Path.GetFullPath(sBase & "\")
-            If Not sFullBase.EndsWith("\") Then
-                sFullBase &= "\"
+            If Not sFullBase.EndsWith(Path.DirectorySeparatorChar) Then
+                sFullBase &= Path.DirectorySeparatorChar
             End If
             Dim sFullPath As String = Path.GetFullPath(sLocalPath)
             Return sFullPath.StartsWith(sFullBase, StringComparison.OrdinalIgnoreCase)

@@ -82,7 +82,13 @@ Namespace Crownwood.Magic.Controls
             Return value
         End Function
 
+        ''' <summary>
+        ''' A page that holds the focus hands it to the tab control first: Mono's tab control,
+        ''' when it moves the focus out of a page being removed, reads its selected page at an
+        ''' index that the removal has already taken away, and throws.
+        ''' </summary>
         Public Sub Remove(ByVal value As TabPage)
+            If value.ContainsFocus Then m_oOwner.Focus()
             m_oPages.Remove(value)
             m_oOwner.CheckSelection()
         End Sub

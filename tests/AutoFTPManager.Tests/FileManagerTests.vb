@@ -1,0 +1,171 @@
+Imports System.IO
+Imports AutoFTPManager
+Imports H = FileManagerHost
+
+' The file manager (cFMControls in a tab of the main window, CSocksFTPEngine and cDownLoader behind
+' it), each job from the main window's toolbar, menus and the file manager's own handlers, against
+' the test FTP server.
+Public Class FileManagerTests
+
+    <Fact>
+    Public Sub OpeningTheFileManagerListsBothFolders()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("open", sLocal, sRemote)
+        Try
+            Assert.Equal({"lsub", "a.txt", "b.txt"}, H.Sorted(H.LocalList(oFM)))
+            Assert.Equal({"rsub", "r.txt", "s.txt"}, H.Sorted(H.RemoteList(oFM)))
+            Assert.Equal(sLocal, H.ComboText(oFM, "cmbLocal"))
+            Assert.Equal("/j-filemgr-open", H.ComboText(oFM, "cmbRemote"))
+            Dim sRow As String = ProgramHost.UI(Function()
+                                                    Dim oItem As ListViewItem = H.RemoteList(oFM).Items(1)
+                                                    Return oItem.SubItems(1).Text & "|" & oItem.SubItems(4).Text.Substring(0, 1) & "|" & (oItem.ImageIndex >= 0)
+                                                End Function)
+            Assert.Equal("8|-|True", sRow)
+            Assert.Equal("", ProgramHost.TakeErrors())
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub FoldersAreEnteredWithEnterAndLeftWithBackForwardAndUp()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("browse", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            H.SelectItems(oFM, oLocal, "lsub")
+            H.Key(oFM, oLocal, Keys.Enter)
+            Assert.Equal({"c.txt"}, H.Names(oLocal))
+            Assert.Equal(Path.Combine(sLocal, "lsub"), H.ComboText(oFM, "cmbLocal").Replace("\", "/"))
+            H.ToolBar("tbBack")
+            Assert.Equal({"lsub", "a.txt", "b.txt"}, H.Sorted(oLocal))
+            H.ToolBar("tbForward")
+            Assert.Equal({"c.txt"}, H.Names(oLocal))
+            H.ToolBar("tbOneLevelUp")
+            Assert.Equal({"lsub", "a.txt", "b.txt"}, H.Sorted(oLocal))
+
+            H.SelectItems(oFM, oRemote, "rsub")
+            H.Key(oFM, oRemote, Keys.Enter)
+            Assert.Equal({"t.txt"}, H.Names(oRemote))
+            Assert.Equal("/j-filemgr-browse/rsub", H.ComboText(oFM, "cmbRemote"))
+            H.Menu(gfrm_main, "mnuViewGoBack")
+            Assert.Equal({"rsub", "r.txt", "s.txt"}, H.Sorted(oRemote))
+            H.Menu(gfrm_main, "mnuViewGoForward")
+            Assert.Equal({"t.txt"}, H.Names(oRemote))
+            H.Menu(gfrm_main, "mnuViewGoOneLevelUp")
+            Assert.Equal({"rsub", "r.txt", "s.txt"}, H.Sorted(oRemote))
+
+            ' Refresh shows what changed on either side.
+            File.WriteAllText(Path.Combine(sRemote, "new.txt"), "n")
+            H.ToolBar("tbRefresh")
+            Assert.Contains("new.txt", H.Names(oRemote))
+            File.WriteAllText(Path.Combine(sLocal, "new.txt"), "n")
+            H.SelectItems(oFM, oLocal)
+            H.Menu(gfrm_main, "mnuViewRefresh")
+            Assert.Contains("new.txt", H.Names(oLocal))
+            Assert.Equal("", ProgramHost.TakeErrors())
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub UploadNowSendsTheSelectedFileAndFolder()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("upload", sLocal, sRemote)
+        Try
+            H.SelectItems(oFM, H.LocalList(oFM), "a.txt", "lsub")
+            H.ToolBar("tbUpload")
+            H.WaitTransfer(oFM)
+            Assert.Equal("local a", File.ReadAllText(Path.Combine(sRemote, "a.txt")))
+            Assert.Equal("local c", File.ReadAllText(Path.Combine(sRemote, "lsub", "c.txt")))
+            Assert.Contains("a.txt", H.Names(H.RemoteList(oFM)))
+            Assert.Equal("", ProgramHost.TakeErrors())
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub DownloadNowFetchesTheSelectedFileAndFolder()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("download", sLocal, sRemote)
+        Try
+            H.SelectItems(oFM, H.RemoteList(oFM), "r.txt", "rsub")
+            H.Menu(gfrm_main, "mnuFileDownload")
+            H.WaitTransfer(oFM)
+            Assert.Equal("remote r", File.ReadAllText(Path.Combine(sLocal, "r.txt")))
+            Assert.Equal("remote t", File.ReadAllText(Path.Combine(sLocal, "rsub", "t.txt")))
+            Assert.Contains("r.txt", H.Names(H.LocalList(oFM)))
+            Assert.Equal("", ProgramHost.TakeErrors())
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub DeleteNowRemovesFilesAndFoldersOnBothSides()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("delete", sLocal, sRemote)
+        Try
+            H.SelectItems(oFM, H.LocalList(oFM), "a.txt", "lsub")
+            H.AnswerMessage("btnYes")
+            H.Menu(oFM, "cmnuDel")
+            ProgramHost.WaitAnswered()
+            H.WaitTransfer(oFM)
+            Assert.False(File.Exists(Path.Combine(sLocal, "a.txt")))
+            Assert.False(Directory.Exists(Path.Combine(sLocal, "lsub")))
+            Assert.Equal({"b.txt"}, H.Names(H.LocalList(oFM)))
+
+            H.SelectItems(oFM, H.RemoteList(oFM), "r.txt", "rsub")
+            H.AnswerMessage("btnYes")
+            H.Key(oFM, H.RemoteList(oFM), Keys.Delete)
+            ProgramHost.WaitAnswered()
+            H.WaitTransfer(oFM)
+            Assert.False(File.Exists(Path.Combine(sRemote, "r.txt")))
+            Assert.False(Directory.Exists(Path.Combine(sRemote, "rsub")))
+            Assert.Equal({"s.txt"}, H.Names(H.RemoteList(oFM)))
+            Assert.Equal("", ProgramHost.TakeErrors())
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub NewFolderAndRenameWorkInPlaceOnBothSides()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("newfolder", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            H.SelectItems(oFM, oLocal)
+            H.Menu(gfrm_main, "mnuFileNewFolder")
+            H.TypeLabel(oLocal, "made here")
+            Assert.True(Directory.Exists(Path.Combine(sLocal, "made here")))
+            H.SelectItems(oFM, oLocal, "a.txt")
+            H.Menu(gfrm_main, "mnuFileRename")
+            H.TypeLabel(oLocal, "renamed.txt")
+            Assert.True(File.Exists(Path.Combine(sLocal, "renamed.txt")))
+            Assert.Contains("renamed.txt", H.Names(oLocal))
+
+            H.SelectItems(oFM, oRemote)
+            H.Menu(oFM, "CMnuRtClicklvItemRemCreateFolder")
+            H.TypeLabel(oRemote, "made there")
+            Assert.True(Directory.Exists(Path.Combine(sRemote, "made there")))
+            Assert.Contains("made there", H.Names(oRemote))
+            H.SelectItems(oFM, oRemote, "r.txt")
+            H.Menu(oFM, "CMnuRtClicklvItemRemRename")
+            H.TypeLabel(oRemote, "renamed.txt")
+            Assert.True(File.Exists(Path.Combine(sRemote, "renamed.txt")))
+            Assert.Contains("renamed.txt", H.Names(oRemote))
+            Assert.Equal("", ProgramHost.TakeErrors())
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+End Class
