@@ -85,9 +85,9 @@ Partial Public Class cFMControls
 				oLvItem = lstFMLocal.Items.Add(objDirIte.Name)
 
 				'<added for multiple delete option>
-				If (m_arLstDeleteLocalFiles.IndexOf(objDirIte.FullName) <> -1) Then
+				If (IndexOfLocalPath(m_arLstDeleteLocalFiles, objDirIte.FullName) <> -1) Then
 					oLvItem.StateImageIndex = 2
-				ElseIf arLstUploadFiles.IndexOf(objDirIte.FullName) <> -1 Then
+				ElseIf IndexOfLocalPath(arLstUploadFiles, objDirIte.FullName) <> -1 Then
 					oLvItem.StateImageIndex = 0
 				End If
 				'</added for multiple delete option>
@@ -124,9 +124,9 @@ Partial Public Class cFMControls
 				oLvItem = lstFMLocal.Items.Add(fInfoIte.Name)
 
 				'<added for multiple delete option>
-				If (m_arLstDeleteLocalFiles.IndexOf(fInfoIte.FullName) <> -1) Then
+				If (IndexOfLocalPath(m_arLstDeleteLocalFiles, fInfoIte.FullName) <> -1) Then
 					oLvItem.StateImageIndex = 2
-				ElseIf arLstUploadFiles.IndexOf("*" & fInfoIte.FullName) <> -1 Then
+				ElseIf IndexOfLocalPath(arLstUploadFiles, "*" & fInfoIte.FullName) <> -1 Then
 					oLvItem.StateImageIndex = 0
 				End If
 				'</added for multiple delete option>
@@ -232,6 +232,18 @@ Partial Public Class cFMControls
 				oFrmSendError.ShowDialog()
 			End If
 		End Try
+	End Function
+
+	''' <summary>
+	''' The index of a local path in a mark list, -1 when it is not there. The marks join paths
+	''' with "\", while this host's file system gives its paths with "/"; both spellings of one
+	''' path match.
+	''' </summary>
+	Private Function IndexOfLocalPath(ByVal arList As ArrayList, ByVal sPath As String) As Integer
+		For i As Integer = 0 To arList.Count - 1
+			If CStr(arList(i)).Replace("/", "\") = sPath.Replace("/", "\") Then Return i
+		Next
+		Return -1
 	End Function
 
 	Private Function ShowLastLevelRemote(ByVal szFullPath As String)

@@ -110,6 +110,12 @@ Public NotInheritable Class FileManagerHost
         Return ProgramHost.UI(Function() oList.Items.Cast(Of ListViewItem).OrderBy(Function(i) If(i.SubItems(2).Text = "File Folder", 0, 1)).ThenBy(Function(i) i.Text, StringComparer.Ordinal).Select(Function(i) i.Text).ToArray())
     End Function
 
+    ' Each item of the list as "name:mark" (its state image: 0 upload, 1 download, 2 delete, -1
+    ' none).
+    Public Shared Function States(ByVal oList As ListView) As String()
+        Return ProgramHost.UI(Function() oList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & ":" & i.StateImageIndex).ToArray())
+    End Function
+
     ' Gives the list the focus as a click on it does, and selects the named items.
     Public Shared Sub SelectItems(ByVal oFM As cFMControls, ByVal oList As ListView, ParamArray sNames() As String)
         ProgramHost.UI(Sub()

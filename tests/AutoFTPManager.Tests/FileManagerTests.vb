@@ -168,4 +168,84 @@ Public Class FileManagerTests
         End Try
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    <Fact>
+    Public Sub StartTransferRunsTheMarkedActions()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("marks", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            H.SelectItems(oFM, oLocal, "a.txt", "lsub")
+            H.ToolBar("tbMarkForUpload")
+            H.SelectItems(oFM, oLocal, "b.txt")
+            H.ToolBar("tbMarkForDelete")
+            H.SelectItems(oFM, oRemote, "r.txt", "rsub")
+            H.ToolBar("tbMarkForDownload")
+            H.SelectItems(oFM, oRemote, "s.txt")
+            H.Menu(oFM, "CMnuRtClicklvItemRemMarkDelete")
+            Assert.Equal({"a.txt:0", "b.txt:2", "lsub:0"}, H.States(oLocal).Where(Function(s) Not s.EndsWith(":-1")).OrderBy(Function(s) s).ToArray())
+            Assert.Equal({"r.txt:1", "rsub:1", "s.txt:2"}, H.States(oRemote).Where(Function(s) Not s.EndsWith(":-1")).OrderBy(Function(s) s).ToArray())
+
+            H.ToolBar("tbApplyActions")
+            H.WaitTransfer(oFM)
+            Assert.Equal("local a", File.ReadAllText(Path.Combine(sRemote, "a.txt")))
+            Assert.Equal("local c", File.ReadAllText(Path.Combine(sRemote, "lsub", "c.txt")))
+            Assert.False(File.Exists(Path.Combine(sLocal, "b.txt")))
+            Assert.Equal("remote r", File.ReadAllText(Path.Combine(sLocal, "r.txt")))
+            Assert.Equal("remote t", File.ReadAllText(Path.Combine(sLocal, "rsub", "t.txt")))
+            Assert.False(File.Exists(Path.Combine(sRemote, "s.txt")))
+            ' The panes show the result, without marks.
+            Assert.Equal({"lsub", "rsub", "a.txt", "r.txt"}, H.Sorted(oLocal))
+            Assert.Equal({"lsub", "rsub", "a.txt", "r.txt"}, H.Sorted(oRemote))
+            Assert.All(H.States(oLocal).Concat(H.States(oRemote)), Sub(s) Assert.EndsWith(":-1", s))
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' Marks: an item carries one mark at a time (the toolbar's mark moves it), marks stay through a
+    ' new listing of the folder,
+    ' Clear Mark takes off the selected items' marks, Clear All Marks every mark, and Start
+    ' Transfer with no mark says so.
+    <Fact>
+    Public Sub MarksAreKeptMovedAndCleared()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("clear", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            Dim Marked = Function(oList As ListView) String.Join(" ", H.States(oList).Where(Function(x) Not x.EndsWith(":-1")).OrderBy(Function(x) x))
+            H.SelectItems(oFM, oLocal, "a.txt", "b.txt", "lsub")
+            H.ToolBar("tbMarkForUpload")
+            H.SelectItems(oFM, oLocal, "b.txt")
+            H.ToolBar("tbMarkForDelete")
+            H.ToolBar("tbRefresh")
+            Assert.Equal("a.txt:0 b.txt:2 lsub:0", Marked(oLocal))
+            H.SelectItems(oFM, oLocal, "a.txt")
+            H.Menu(oFM, "cmnuclearloc")
+            Assert.Equal("b.txt:2 lsub:0", Marked(oLocal))
+
+            H.SelectItems(oFM, oRemote, "r.txt", "rsub")
+            H.Menu(oFM, "CMnuRtClicklvItemRemMarkDownLoad")
+            H.SelectItems(oFM, oRemote, "r.txt", "s.txt")
+            H.ToolBar("tbMarkForDelete")
+            Assert.Equal("r.txt:2 rsub:1 s.txt:2", Marked(oRemote))
+            H.SelectItems(oFM, oRemote, "rsub")
+            H.Menu(oFM, "cMnuclearrem")
+            H.ToolBar("tbRefresh")
+            Assert.Equal("r.txt:2 s.txt:2", Marked(oRemote))
+
+            H.Menu(gfrm_main, "mnuFileClearAllMarks")
+            Assert.Equal("", Marked(oLocal) & Marked(oRemote))
+            Dim oTexts As New List(Of String)
+            H.AnswerMessage("btnOk", oTexts)
+            H.ToolBar("tbApplyActions")
+            ProgramHost.WaitAnswered()
+            Assert.Equal({"a.txt", "b.txt", "lsub"}, Directory.GetFileSystemEntries(sLocal).Select(Function(x) Path.GetFileName(x)).OrderBy(Function(x) x).ToArray())
+            Assert.Equal({"r.txt", "rsub", "s.txt"}, Directory.GetFileSystemEntries(sRemote).Select(Function(x) Path.GetFileName(x)).OrderBy(Function(x) x).ToArray())
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
