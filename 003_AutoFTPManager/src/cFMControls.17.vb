@@ -79,6 +79,10 @@ Partial Public Class cFMControls
 				End While
 			End If
 
+			' The list is drawn once, when the listing is done (EndUpdate below): Mono's list view
+			' lays out all its items again at every Add, which takes minutes for a folder of some
+			' thousand entries.
+			lstFMLocal.BeginUpdate()
 			For Each objDirIte As DirectoryInfo In oCurrentFolder.GetDirectories("*")
 				' Folders with the System attribute are left out of the list.
 				If (objDirIte.Attributes And FileAttributes.System) = FileAttributes.System Then Continue For
@@ -231,6 +235,8 @@ Partial Public Class cFMControls
 				End With
 				oFrmSendError.ShowDialog()
 			End If
+		Finally
+			lstFMLocal.EndUpdate()
 		End Try
 	End Function
 

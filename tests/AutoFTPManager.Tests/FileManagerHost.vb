@@ -76,7 +76,10 @@ Public NotInheritable Class FileManagerHost
     ' A local folder with two files and a sub-folder holding one, and a remote folder alike; a
     ' profile on both, and its file manager opened.
     Public Shared Function OpenOnNewFolders(ByVal sName As String, ByRef sLocal As String, ByRef sRemoteLocal As String) As cFMControls
-        sLocal = ProgramHost.LocalFolder(sName)
+        ' Under a parent of their own, which the tests list when they go up from the profile's
+        ' folder (the temp folder itself changes under other programs).
+        sLocal = Path.Combine(Path.GetTempPath(), "j-filemgr", sName & "-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(sLocal)
         File.WriteAllText(Path.Combine(sLocal, "a.txt"), "local a")
         File.WriteAllText(Path.Combine(sLocal, "b.txt"), "local b")
         Directory.CreateDirectory(Path.Combine(sLocal, "lsub"))
@@ -180,6 +183,15 @@ Public NotInheritable Class FileManagerHost
                            Dim oBox As TextBox = DirectCast(oItems.GetType().GetField("edit_text_box", ALL).GetValue(oItems), TextBox)
                            oBox.Text = sText
                            oItems.GetType().GetMethod("LabelEditFinished", ALL).Invoke(oItems, {oBox, EventArgs.Empty})
+                       End Sub)
+    End Sub
+
+    ' Types a path into the combo (cmbLocal or cmbRemote) and presses Enter.
+    Public Shared Sub TypePath(ByVal oFM As cFMControls, ByVal sCombo As String, ByVal sPath As String)
+        ProgramHost.UI(Sub()
+                           Dim oCombo As ComboBox = DirectCast(Field(oFM, sCombo), ComboBox)
+                           oCombo.Text = sPath
+                           CallPrivate(oFM, sCombo & "_KeyDown", oCombo, New KeyEventArgs(Keys.Enter))
                        End Sub)
     End Sub
 

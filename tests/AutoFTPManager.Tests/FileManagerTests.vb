@@ -248,4 +248,93 @@ Public Class FileManagerTests
         End Try
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    <Fact>
+    Public Sub TypedPathsAreOpenedAndAutomaticNavigationFollowsTheOtherSide()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("navigate", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            Directory.CreateDirectory(Path.Combine(sLocal, "same"))
+            File.WriteAllText(Path.Combine(sLocal, "same", "l.txt"), "l")
+            Directory.CreateDirectory(Path.Combine(sRemote, "same"))
+            File.WriteAllText(Path.Combine(sRemote, "same", "x.txt"), "x")
+            H.ToolBar("tbRefresh")
+            H.SelectItems(oFM, oRemote)
+            H.ToolBar("tbRefresh")
+
+            H.TypePath(oFM, "cmbLocal", Path.Combine(sLocal, "lsub"))
+            Assert.Equal({"c.txt"}, H.Names(oLocal))
+            H.TypePath(oFM, "cmbRemote", "/j-filemgr-navigate/rsub")
+            Assert.Equal({"t.txt"}, H.Names(oRemote))
+            H.TypePath(oFM, "cmbLocal", sLocal)
+            H.TypePath(oFM, "cmbRemote", "/j-filemgr-navigate")
+
+            ' Tools > Automatic Navigation: entering a folder or going up on one side does the
+            ' same on the other, where a folder of that name is.
+            H.Menu(gfrm_main, "mnuToolsAutoNavigation")
+            Try
+                H.SelectItems(oFM, oLocal, "same")
+                H.Key(oFM, oLocal, Keys.Enter)
+                Assert.Equal({"l.txt"}, H.Names(oLocal))
+                Assert.Equal({"x.txt"}, H.Names(oRemote))
+                H.SelectItems(oFM, oLocal)
+                H.ToolBar("tbOneLevelUp")
+                Assert.Contains("same", H.Names(oLocal))
+                Assert.Contains("same", H.Names(oRemote))
+                H.SelectItems(oFM, oRemote, "same")
+                H.Key(oFM, oRemote, Keys.Enter)
+                Assert.Equal({"x.txt"}, H.Names(oRemote))
+                Assert.Equal({"l.txt"}, H.Names(oLocal))
+            Finally
+                H.Menu(gfrm_main, "mnuToolsAutoNavigation")
+            End Try
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' Paths of both sides: marks made in sub-folders reach the same sub-folders on the other side,
+    ' and a mark outside the profile's local folder is refused with the one-time notice.
+    <Fact>
+    Public Sub MarksInSubFoldersMapToTheSameFoldersAndOutsideTheRootAreRefused()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("paths", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            H.SelectItems(oFM, oLocal, "lsub")
+            H.Key(oFM, oLocal, Keys.Enter)
+            H.SelectItems(oFM, oLocal, "c.txt")
+            H.ToolBar("tbMarkForUpload")
+            H.SelectItems(oFM, oRemote, "rsub")
+            H.Key(oFM, oRemote, Keys.Enter)
+            H.SelectItems(oFM, oRemote, "t.txt")
+            H.ToolBar("tbMarkForDownload")
+            H.ToolBar("tbApplyActions")
+            H.WaitTransfer(oFM)
+            Assert.Equal("local c", File.ReadAllText(Path.Combine(sRemote, "lsub", "c.txt")))
+            Assert.Equal("remote t", File.ReadAllText(Path.Combine(sLocal, "rsub", "t.txt")))
+
+            H.SelectItems(oFM, oLocal)
+            H.ToolBar("tbOneLevelUp")
+            H.ToolBar("tbOneLevelUp")
+            Assert.Contains(Path.GetFileName(sLocal), H.Names(oLocal))
+            Dim sNotice As String = Nothing
+            ProgramHost.WhenShown(Of frmOneTimeMsg)(Sub(f)
+                                                        sNotice = f.lblMessage.Text
+                                                        f.optShowAgain.Checked = False
+                                                        f.btnOK.PerformClick()
+                                                    End Sub)
+            H.SelectItems(oFM, oLocal, Path.GetFileName(sLocal))
+            H.ToolBar("tbMarkForUpload")
+            ProgramHost.WaitAnswered()
+            Assert.Contains("inside the local folder of the profile", sNotice)
+            Assert.All(H.States(oLocal), Sub(x) Assert.EndsWith(":-1", x))
+            Assert.False(ProgramHost.UI(Function() gfrm_main.tbMarkForUpload.Enabled))
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
