@@ -347,7 +347,9 @@ Partial Public Class cFMControls
 		If sRemoteFileMask = "" Then sRemoteFileMask = "*.*"
 		If sRemoteFileMask = "*.*" Then
         Else
-            For Each oListViewItem In lstFMRemote.Items
+            ' The items are walked in a copy of the collection, as .NET's enumerator does (Mono's
+            ' walks the list itself, and skips the item after each one removed).
+            For Each oListViewItem In New ArrayList(lstFMRemote.Items)
                 ' The mask is compared as a literal suffix of the name, with no wildcard
                 ' expansion. Directories are always kept.
                 If (oListViewItem.Text.EndsWith(sRemoteFileMask) = False) And (checkfordir(oListViewItem) = False) Then

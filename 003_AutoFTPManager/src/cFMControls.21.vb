@@ -17,7 +17,8 @@ Partial Public Class cFMControls
     ''' True for local files of any source, or for remote items copied under the current profile.
     ''' </summary>
     Private Function areFilesPresentInClipboard() As Boolean
-        Dim iData As IDataObject = Clipboard.GetDataObject()
+        ' Mono gives Nothing for an empty clipboard, where Windows gives an empty data object.
+        Dim iData As IDataObject = If(Clipboard.GetDataObject(), New DataObject)
         If (iData.GetDataPresent(DataFormats.FileDrop)) Then
             Return True
         ElseIf (iData.GetDataPresent("AFM Remote Format " & m_sProfileName)) Then
@@ -27,7 +28,7 @@ Partial Public Class cFMControls
         End If
     End Function
     Private Function areLocalFilesPresentInClipboard() As Boolean
-        Dim iData As IDataObject = Clipboard.GetDataObject()
+        Dim iData As IDataObject = If(Clipboard.GetDataObject(), New DataObject)
         If (iData.GetDataPresent(DataFormats.FileDrop)) Then
             Return True
 
@@ -125,7 +126,7 @@ Partial Public Class cFMControls
     ''' </summary>
     Private Function clearLocalClipboardData()
         Dim iCBDataObj As IDataObject
-        iCBDataObj = Clipboard.GetDataObject()
+        iCBDataObj = If(Clipboard.GetDataObject(), New DataObject)
         If iCBDataObj.GetDataPresent(DataFormats.FileDrop) Then
             iCBDataObj.SetData(DataFormats.FileDrop, "")
         End If
@@ -133,7 +134,7 @@ Partial Public Class cFMControls
     End Function
     Private Function clearRemoteClipboardData()
         Dim iCBDataObj As IDataObject
-        iCBDataObj = Clipboard.GetDataObject()
+        iCBDataObj = If(Clipboard.GetDataObject(), New DataObject)
         If iCBDataObj.GetDataPresent("AFM Remote Format " & m_sProfileName) Then
             iCBDataObj.SetData("AFM Remote Format " & m_sProfileName, "")
         End If
@@ -406,7 +407,7 @@ Exit_Function:
     ''' local files, 1 means remote items of this profile, and -1 means neither.
     ''' </summary>
     Private Function checkFilesInClipboard() As Integer
-        Dim iData As IDataObject = Clipboard.GetDataObject()
+        Dim iData As IDataObject = If(Clipboard.GetDataObject(), New DataObject)
         If (iData.GetDataPresent(DataFormats.FileDrop)) Then
             Return 0
         ElseIf (iData.GetDataPresent("AFM Remote Format " & m_sProfileName)) Then

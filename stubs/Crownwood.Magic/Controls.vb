@@ -83,12 +83,20 @@ Namespace Crownwood.Magic.Controls
         End Function
 
         ''' <summary>
-        ''' A page that holds the focus hands it to the tab control first: Mono's tab control,
-        ''' when it moves the focus out of a page being removed, reads its selected page at an
-        ''' index that the removal has already taken away, and throws.
+        ''' A page that holds the active control of the form (or of a container around the tab
+        ''' control) hands it to the tab control first: Mono's tab control, when it moves the
+        ''' active control out of a page being removed, reads its selected page at an index that
+        ''' the removal has already taken away, and throws.
         ''' </summary>
         Public Sub Remove(ByVal value As TabPage)
-            If value.ContainsFocus Then m_oOwner.Focus()
+            Dim oParent As Control = m_oOwner.Parent
+            Do While oParent IsNot Nothing
+                Dim oContainer As ContainerControl = TryCast(oParent, ContainerControl)
+                If oContainer IsNot Nothing AndAlso oContainer.ActiveControl IsNot Nothing AndAlso value.Contains(oContainer.ActiveControl) Then
+                    oContainer.ActiveControl = m_oOwner
+                End If
+                oParent = oParent.Parent
+            Loop
             m_oPages.Remove(value)
             m_oOwner.CheckSelection()
         End Sub

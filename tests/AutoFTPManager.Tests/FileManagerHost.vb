@@ -119,6 +119,11 @@ Public NotInheritable Class FileManagerHost
         Return ProgramHost.UI(Function() oList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & ":" & i.StateImageIndex).ToArray())
     End Function
 
+    ' The selected names of a list, in name order.
+    Public Shared Function Selected(ByVal oList As ListView) As String()
+        Return ProgramHost.UI(Function() oList.SelectedItems.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(x) x, StringComparer.Ordinal).ToArray())
+    End Function
+
     ' Gives the list the focus as a click on it does, and selects the named items.
     Public Shared Sub SelectItems(ByVal oFM As cFMControls, ByVal oList As ListView, ParamArray sNames() As String)
         ProgramHost.UI(Sub()
@@ -194,6 +199,11 @@ Public NotInheritable Class FileManagerHost
                            CallPrivate(oFM, sCombo & "_KeyDown", oCombo, New KeyEventArgs(Keys.Enter))
                        End Sub)
     End Sub
+
+    ' The main window's status bar: count, size and pane of the file manager's selection.
+    Public Shared Function StatusBar() As String
+        Return ProgramHost.UI(Function() String.Join("|", gfrm_main._statusBar.Panels.Cast(Of StatusBarPanel).Take(3).Select(Function(p) p.Text)))
+    End Function
 
     ' The text that the combo (cmbLocal or cmbRemote) shows.
     Public Shared Function ComboText(ByVal oFM As cFMControls, ByVal sCombo As String) As String

@@ -337,4 +337,193 @@ Public Class FileManagerTests
         End Try
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    ' Properties of a remote file show its name, folder, size, time and Unix permissions (read
+    ' only: the file manager has no permission change); a local item goes to the shell's
+    ' properties, which this machine does not have.
+    <Fact>
+    Public Sub PropertiesShowARemoteFilesDetailsAndPermissions()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("props", sLocal, sRemote)
+        Try
+            Process.Start("chmod", "640 """ & Path.Combine(sRemote, "r.txt") & """").WaitForExit()
+            H.SelectItems(oFM, H.RemoteList(oFM))
+            H.ToolBar("tbRefresh")
+            Dim sShown As String = Nothing
+            ProgramHost.WhenShown(Of frmFileProps)(Sub(f)
+                                                       sShown = f.Text & "|" & f.lblRemotePName.Text & "|" & f.lblRemotePLocation.Text & "|" & f.lblRemotePSize.Text & "|" &
+                                                           String.Concat({f.chkRemoteOR, f.chkRemoteOW, f.chkRemoteOX, f.chkRemoteGR, f.chkRemoteGW, f.chkRemoteGX, f.chkRemoteOtR, f.chkRemoteOtW, f.chkRemoteOtX}.Select(Function(c) If(c.Checked, "1", "0")))
+                                                       f.cmdOK.PerformClick()
+                                                   End Sub)
+            H.SelectItems(oFM, H.RemoteList(oFM), "r.txt")
+            H.Menu(oFM, "cmnupropsrem")
+            ProgramHost.WaitAnswered()
+            Assert.Equal("r.txt properties|r.txt|/j-filemgr-props|0.01 KB (8 bytes)|110100000", sShown)
+
+            H.SelectItems(oFM, H.LocalList(oFM), "a.txt")
+            H.Menu(oFM, "cmnuprops")
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' View modes from the View menu, the toolbar's View button and both lists' context menus;
+    ' sorting by a column header; the status bar's count and size of the selection.
+    <Fact>
+    Public Sub ViewsSortingAndTheStatusBarFollowTheLists()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("views", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            Dim Views = Function() ProgramHost.UI(Function() oLocal.View.ToString() & "|" & oRemote.View.ToString())
+            H.SelectItems(oFM, oLocal)
+            H.Menu(gfrm_main, "mnuViewLarge")
+            Assert.Equal("LargeIcon|Details", Views())
+            Assert.True(ProgramHost.UI(Function() gfrm_main.mnuViewLarge.Checked And Not gfrm_main.mnuViewDetails.Checked))
+            H.SelectItems(oFM, oRemote)
+            H.Menu(gfrm_main, "cmnuFMList")
+            Assert.Equal("LargeIcon|List", Views())
+            H.Menu(oFM, "cmnusmall")
+            Assert.Equal("SmallIcon|List", Views())
+            H.Menu(oFM, "CMViewRemLarge")
+            Assert.Equal("SmallIcon|LargeIcon", Views())
+            H.Menu(oFM, "cmnudetails")
+            H.Menu(oFM, "CMViewRemDet")
+            Assert.Equal("Details|Details", Views())
+            Assert.Equal({"rsub", "r.txt", "s.txt"}, H.Sorted(oRemote))
+
+            File.WriteAllText(Path.Combine(sLocal, "big.txt"), New String("x"c, 3000))
+            H.SelectItems(oFM, oLocal)
+            H.ToolBar("tbRefresh")
+            ProgramHost.UI(Sub() H.CallPrivate(oFM, "lstFMLocal_ColumnClick", oLocal, New ColumnClickEventArgs(0)))
+            Assert.Equal({"a.txt", "b.txt", "big.txt", "lsub"}, H.Names(oLocal))
+            ProgramHost.UI(Sub() H.CallPrivate(oFM, "lstFMLocal_ColumnClick", oLocal, New ColumnClickEventArgs(0)))
+            Assert.Equal({"lsub", "big.txt", "b.txt", "a.txt"}, H.Names(oLocal))
+            File.WriteAllText(Path.Combine(sRemote, "big.txt"), New String("x"c, 3000))
+            H.SelectItems(oFM, oRemote)
+            H.ToolBar("tbRefresh")
+            ProgramHost.UI(Sub() H.CallPrivate(oFM, "lstFMRemote_ColumnClick", oRemote, New ColumnClickEventArgs(1)))
+            Assert.Equal({"big.txt", "rsub"}, H.Names(oRemote).Skip(2))
+
+            ' A click on the list after choosing items shows their count and size.
+            H.SelectItems(oFM, oLocal, "a.txt", "big.txt")
+            ProgramHost.UI(Sub() H.CallPrivate(oFM, "lstFMLocal_MouseUp", oLocal, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)))
+            Assert.Equal("2 object(s) selected|2.93 KB|Local Folder", H.StatusBar())
+            H.SelectItems(oFM, oRemote, "r.txt")
+            ProgramHost.UI(Sub() H.CallPrivate(oFM, "lstFMRemote_MouseUp", oRemote, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)))
+            Assert.Equal("1 object(s) selected|8 bytes|Remote Folder", H.StatusBar())
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' Tools > Filter shows the files of one type in the focused list; Edit > Select All and
+    ' Invert Selection.
+    <Fact>
+    Public Sub FilterSelectAllAndInvertSelection()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("filter", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            File.WriteAllText(Path.Combine(sLocal, "d.log"), "l")
+            File.WriteAllText(Path.Combine(sRemote, "e.log"), "l")
+            H.SelectItems(oFM, oLocal)
+            ProgramHost.WhenShown(Of FileMask)(Sub(f)
+                                                   f.txtExt.Text = "*.log"
+                                                   DirectCast(H.Field(f, "btnOK"), Button).PerformClick()
+                                               End Sub)
+            H.Menu(gfrm_main, "mnuToolsFilter")
+            ProgramHost.WaitAnswered()
+            Assert.Equal({"lsub", "d.log"}, H.Sorted(oLocal))
+            H.SelectItems(oFM, oRemote)
+            H.ToolBar("tbRefresh")
+            ProgramHost.WhenShown(Of FileMask)(Sub(f)
+                                                   f.txtExt.Text = "*.log"
+                                                   DirectCast(H.Field(f, "btnOK"), Button).PerformClick()
+                                               End Sub)
+            H.Menu(gfrm_main, "mnuToolsFilter")
+            ProgramHost.WaitAnswered()
+            Assert.Equal({"rsub", "e.log"}, H.Sorted(oRemote))
+
+            H.SelectItems(oFM, oLocal, "d.log")
+            H.Menu(gfrm_main, "mnuEditInvertSelection")
+            Assert.Equal({"lsub"}, H.Selected(oLocal))
+            H.SelectItems(oFM, oRemote)
+            H.Menu(gfrm_main, "mnuEditSelectAll")
+            Assert.Equal({"e.log", "rsub"}, H.Selected(oRemote))
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' Edit > Copy on one list and Edit > Paste on the other transfers the items.
+    <Fact>
+    Public Sub CopyAndPasteTransferBetweenThePanes()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("paste", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            ' The right-click menu of a list asks the clipboard what Paste may take, also when
+            ' it is empty.
+            ProgramHost.UI(Sub() H.CallPrivate(oFM, "CMnuRtClicklvItemRem_Popup", H.Field(oFM, "CMnuRtClicklvItemRem"), EventArgs.Empty))
+            H.SelectItems(oFM, oLocal, "a.txt", "lsub")
+            H.Menu(gfrm_main, "mnuEditCopy")
+            H.SelectItems(oFM, oRemote)
+            H.Menu(gfrm_main, "mnuEditPaste")
+            H.WaitTransfer(oFM)
+            Assert.Equal("local a", File.ReadAllText(Path.Combine(sRemote, "a.txt")))
+            Assert.Equal("local c", File.ReadAllText(Path.Combine(sRemote, "lsub", "c.txt")))
+
+            H.SelectItems(oFM, oRemote, "r.txt")
+            H.Menu(oFM, "CMnuRtClicklvItemRemCopy")
+            H.SelectItems(oFM, oLocal)
+            H.Menu(oFM, "CMnuRtClicklvItemLocPaste")
+            H.WaitTransfer(oFM)
+            Assert.Equal("remote r", File.ReadAllText(Path.Combine(sLocal, "r.txt")))
+            Assert.Contains("r.txt", H.Names(oLocal))
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' Compare Folder selects, on both sides, the files that the other side lacks or has with
+    ' another time.
+    <Fact>
+    Public Sub CompareFolderSelectsTheFilesThatDiffer()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("compare", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            ' Recent times, which the server lists to the minute (older ones to the day). The
+            ' server lists UTC and the test machine runs on UTC.
+            Dim dtNow As Date = Date.UtcNow
+            Dim dtOld As Date = New Date(dtNow.Year, dtNow.Month, dtNow.Day, dtNow.Hour, dtNow.Minute, 0, DateTimeKind.Utc).AddDays(-2)
+            File.WriteAllText(Path.Combine(sLocal, "same.txt"), "x")
+            File.SetLastWriteTimeUtc(Path.Combine(sLocal, "same.txt"), dtOld)
+            File.WriteAllText(Path.Combine(sRemote, "same.txt"), "x")
+            File.SetLastWriteTimeUtc(Path.Combine(sRemote, "same.txt"), dtOld)
+            File.WriteAllText(Path.Combine(sLocal, "older.txt"), "x")
+            File.SetLastWriteTimeUtc(Path.Combine(sLocal, "older.txt"), dtOld)
+            File.WriteAllText(Path.Combine(sRemote, "older.txt"), "x")
+            File.SetLastWriteTimeUtc(Path.Combine(sRemote, "older.txt"), dtOld.AddDays(-3))
+            Process.Start("chmod", "-R 777 """ & sRemote & """").WaitForExit()
+            H.SelectItems(oFM, oLocal)
+            H.ToolBar("tbRefresh")
+            H.SelectItems(oFM, oRemote)
+            H.ToolBar("tbRefresh")
+            Dim oTexts As New List(Of String)
+            H.AnswerMessage("btnOk", oTexts)
+            H.Menu(oFM, "CMnuRtClickItemremCompDate")
+            ProgramHost.WaitAnswered()
+            Assert.Equal({"a.txt", "b.txt", "older.txt"}, H.Selected(oLocal))
+            Assert.Equal({"older.txt", "r.txt", "s.txt"}, H.Selected(oRemote))
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
