@@ -526,4 +526,181 @@ Public Class FileManagerTests
         End Try
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    ' Dragging the local list's selection onto the remote list uploads it; dragging remote items
+    ' onto the local list downloads them (the drop handlers with the data that the lists' drags
+    ' carry).
+    <Fact>
+    Public Sub DragAndDropTransfersBetweenThePanes()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("drag", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            H.SelectItems(oFM, oLocal, "a.txt", "lsub")
+            ProgramHost.UI(Sub()
+                               Dim oData As DataObject = DirectCast(H.CallPrivate(oFM, "collectItemsToDrag"), DataObject)
+                               H.CallPrivate(oFM, "lstFMRemote_DragDrop", oRemote, New DragEventArgs(oData, 0, 10, 10, DragDropEffects.All, DragDropEffects.Copy))
+                           End Sub)
+            H.WaitTransfer(oFM)
+            Assert.Equal("local a", File.ReadAllText(Path.Combine(sRemote, "a.txt")))
+            Assert.Equal("local c", File.ReadAllText(Path.Combine(sRemote, "lsub", "c.txt")))
+
+            H.SelectItems(oFM, oRemote, "r.txt")
+            ProgramHost.UI(Sub() H.CallPrivate(oFM, "lstFMLocal_DragDrop", oLocal, New DragEventArgs(New DataObject("Remote AFM Format", "From Remote"), 0, 10, 10, DragDropEffects.All, DragDropEffects.Copy)))
+            H.WaitTransfer(oFM)
+            Assert.Equal("remote r", File.ReadAllText(Path.Combine(sLocal, "r.txt")))
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' The overwrite questions: No keeps the server's file, Yes replaces it, Yes to All asks once
+    ' for the rest, Append Date-Time keeps it and uploads beside it; downloading onto a folder
+    ' that exists asks about the folder.
+    <Fact>
+    Public Sub OverwriteQuestionsTakeTheirAnswers()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("overwrite", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            Dim Upload = Sub(sAnswers As String())
+                             File.WriteAllText(Path.Combine(sRemote, "a.txt"), "old a")
+                             File.WriteAllText(Path.Combine(sRemote, "b.txt"), "old b")
+                             For Each f As String In Directory.GetFiles(sRemote, "a*.txt").Where(Function(x) Path.GetFileName(x) <> "a.txt")
+                                 File.Delete(f)
+                             Next
+                             H.SelectItems(oFM, oRemote)
+                             H.ToolBar("tbRefresh")
+                             For Each sAnswer As String In sAnswers
+                                 Dim sButton As String = sAnswer
+                                 ProgramHost.WhenShown(Of frmOverWriteFile)(Sub(f) DirectCast(H.Field(f, sButton), Button).PerformClick())
+                             Next
+                             H.SelectItems(oFM, oLocal, "a.txt", "b.txt")
+                             H.ToolBar("tbUpload")
+                             ProgramHost.WaitAnswered()
+                             H.WaitTransfer(oFM)
+                         End Sub
+            Upload({"btnNo", "btnYes"})
+            Assert.Equal("old a|local b", File.ReadAllText(Path.Combine(sRemote, "a.txt")) & "|" & File.ReadAllText(Path.Combine(sRemote, "b.txt")))
+            Upload({"btnYesToAll"})
+            Assert.Equal("local a|local b", File.ReadAllText(Path.Combine(sRemote, "a.txt")) & "|" & File.ReadAllText(Path.Combine(sRemote, "b.txt")))
+            Upload({"btnadddatetime", "btnCancel"})
+            Assert.Equal("old a|old b", File.ReadAllText(Path.Combine(sRemote, "a.txt")) & "|" & File.ReadAllText(Path.Combine(sRemote, "b.txt")))
+            Dim sBeside As String = Directory.GetFiles(sRemote, "a*.txt").Single(Function(x) Path.GetFileName(x) <> "a.txt")
+            Assert.Equal("local a", File.ReadAllText(sBeside))
+
+            Directory.CreateDirectory(Path.Combine(sLocal, "rsub"))
+            For Each sButton As String In {"btnNo", "btnYes"}
+                Dim sAnswer As String = sButton
+                ProgramHost.WhenShown(Of frmOverWriteFolder)(Sub(f) DirectCast(H.Field(f, sAnswer), Button).PerformClick())
+                H.SelectItems(oFM, oRemote, "rsub")
+                H.ToolBar("tbDownload")
+                ProgramHost.WaitAnswered()
+                H.WaitTransfer(oFM)
+                Assert.Equal(sAnswer = "btnYes", File.Exists(Path.Combine(sLocal, "rsub", "t.txt")))
+            Next
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' Open hands a local file to the system (here the program's fallback, Notepad, found on the
+    ' PATH) and a remote one after downloading it to the temp folder; Open With goes to the
+    ' shell's chooser, which the shell32 stand-in hands to this machine's opener (xdg-open).
+    <Fact>
+    Public Sub OpenAndOpenWithHandTheFileOn()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim sBin As String = Path.Combine(Path.GetTempPath(), "j-filemgr", "bin-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim sLog As String = Path.Combine(sBin, "opened.log")
+        Directory.CreateDirectory(sBin)
+        For Each sCommand As String In {"notepad", "xdg-open"}
+            File.WriteAllText(Path.Combine(sBin, sCommand), "#!/bin/sh" & vbLf & "echo """ & sCommand & " $*"" >> """ & sLog & """" & vbLf)
+            Process.Start("chmod", "+x """ & Path.Combine(sBin, sCommand) & """").WaitForExit()
+        Next
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", sBin & ":" & sPath)
+        Dim oFM As cFMControls = H.OpenOnNewFolders("open", sLocal, sRemote)
+        Try
+            Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
+            Dim Opened = Function(iLines As Integer) As String()
+                             Dim dtEnd As Date = Date.Now.AddSeconds(10)
+                             Do Until (File.Exists(sLog) AndAlso File.ReadAllLines(sLog).Length >= iLines) OrElse Date.Now > dtEnd
+                                 Threading.Thread.Sleep(100)
+                             Loop
+                             Return If(File.Exists(sLog), File.ReadAllLines(sLog), New String() {})
+                         End Function
+            H.SelectItems(oFM, oLocal, "a.txt")
+            H.Menu(gfrm_main, "mnuFileOpen")
+            Assert.Equal("notepad " & Path.Combine(sLocal, "a.txt"), Opened(1).Last().Replace("\", "/"))
+            H.Menu(oFM, "cmnuLOpenWith")
+            Assert.Equal("xdg-open " & Path.Combine(sLocal, "a.txt"), Opened(2).Last())
+
+            H.SelectItems(oFM, oRemote, "r.txt")
+            H.Menu(oFM, "CMnuRtClicklvItemRemOpen")
+            H.WaitTransfer(oFM)
+            Dim sTemp As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "temp", "r.txt")
+            Assert.Equal("remote r", File.ReadAllText(sTemp))
+            Assert.Equal("notepad " & sTemp, Opened(3).Last())
+            H.Menu(oFM, "cmnuROpenWith")
+            Assert.Equal("xdg-open ftp://ftptest:ftptest@127.0.0.1/j-filemgr-open/r.txt", Opened(4).Last())
+        Finally
+            H.Close(oFM)
+            Environment.SetEnvironmentVariable("PATH", sPath)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' A remote file that is gone when it is downloaded is reported in the error list; its
+    ' Retransfer button tries it again.
+    <Fact>
+    Public Sub AMissingRemoteFileIsListedAndRetransferred()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("retransfer", sLocal, sRemote)
+        Try
+            Dim sRow As String = Nothing
+            H.AnswerMessage("btnYes")
+            ProgramHost.WhenShown(Of frmViewLog)(Sub(f)
+                                                     Dim oRow As ListViewItem = f.lvErrorLog.Items(0)
+                                                     sRow = f.lvErrorLog.Items.Count & "|" & oRow.Text & "|" & oRow.SubItems(1).Text & "|" & oRow.SubItems(2).Text
+                                                     File.WriteAllText(Path.Combine(sRemote, "s.txt"), "remote s again")
+                                                     Process.Start("chmod", "666 """ & Path.Combine(sRemote, "s.txt") & """").WaitForExit()
+                                                     f.btnReTransfer.PerformClick()
+                                                 End Sub)
+            H.SelectItems(oFM, H.RemoteList(oFM), "r.txt", "s.txt")
+            File.Delete(Path.Combine(sRemote, "s.txt"))
+            H.Menu(oFM, "cmnudownload")
+            ProgramHost.WaitAnswered()
+            H.WaitTransfer(oFM)
+            Assert.StartsWith("1|/j-filemgr-retransfer/s.txt|Error in download|550", sRow)
+            Assert.Equal("remote r", File.ReadAllText(Path.Combine(sLocal, "r.txt")))
+            Assert.Equal("remote s again", File.ReadAllText(Path.Combine(sLocal, "s.txt")))
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    ' A refused login is reported with the server's answer; the file manager closes and the
+    ' profile's properties open to mend it.
+    <Fact>
+    Public Sub ARefusedLoginIsReported()
+        Dim sLocal As String = Path.Combine(Path.GetTempPath(), "j-filemgr", "login-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(sLocal)
+        Dim sDesc As String = H.NewProfile("jfm login", sLocal, ProgramHost.RemoteFolder("j-filemgr-login"), "wrong password")
+        Dim oTexts As New List(Of String)
+        H.AnswerMessage("btnOk", oTexts)
+        Dim bProperties As Boolean
+        ProgramHost.WhenShown(Of frmEditProfileProperties)(Sub(f)
+                                                               bProperties = True
+                                                               f.cmdCancel.PerformClick()
+                                                           End Sub)
+        H.Open(sDesc)
+        ProgramHost.WaitAnswered()
+        Assert.Contains("530", oTexts.Single())
+        Assert.True(bProperties)
+        Assert.Equal(-1, ProgramHost.UI(Function() CInt(ProgramHost.CallPrivate(gfrm_main, "checkSpecificEarlierFMTab", sDesc))))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
