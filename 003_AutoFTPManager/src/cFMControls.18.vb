@@ -119,12 +119,27 @@ Partial Public Class cFMControls
     End Sub
 
 
+    ''' <summary>
+    ''' Shows or hides the progress window on the thread that made it. The post steps run on the
+    ''' transfer thread, and Mono, unlike Windows, does not hand the showing of a window over to
+    ''' the thread that made it: it waits on the calling thread for ever.
+    ''' </summary>
+    Private Sub SetProgressVisible(ByVal bVisible As Boolean)
+        If m_oFrmProgress.InvokeRequired Then
+            m_oFrmProgress.Invoke(New Action(Of Boolean)(AddressOf SetProgressVisible), bVisible)
+        ElseIf bVisible Then
+            m_oFrmProgress.Show()
+        Else
+            m_oFrmProgress.Hide()
+        End If
+    End Sub
+
     Private Function performPostOperations(Optional ByVal bAborted As Boolean = False)
 Abortpost:
         initPostOperations(bAborted)
         If m_oFrmErrorDirectLog.lvErrorLog.Items.Count > 0 Then
             If m_oFrmProgress.chkAutoClose.Checked = False Then
-                m_oFrmProgress.Hide()
+                SetProgressVisible(False)
             End If
             If ShowMsgBox(AFM_Message.AFM_Messages.msg_OVERWRITE_COMPLETE_Upload, gfrm_main) = MsgBoxResult.Yes Then
                 If m_oFrmErrorDirectLog.ShowDialog(gfrm_main) = Windows.Forms.DialogResult.Yes Then
@@ -149,7 +164,7 @@ Abortpost:
                     m_oFrmProgress.lblOverall.Text = "Preparing for upload operations..."
                     Debug.WriteLine("Retry for Thread: " & Threading.Thread.CurrentThread.Name)
                     m_oFrmProgress.Owner = gfrm_main
-                    m_oFrmProgress.Show()
+                    SetProgressVisible(True)
                     ' This lets the form paint before the upload blocks this thread.
                     Application.DoEvents()
                     ' True skips the overwrite prompts, so each logged item is sent as a plain
@@ -160,7 +175,7 @@ Abortpost:
                     m_oFrmProgress.lblOverall.Text = "Data Transfer Complete"
                     m_oFrmProgress.m_bAbortThread = False
                     If m_oFrmProgress.chkAutoClose.Checked = True Then
-                        m_oFrmProgress.Hide()
+                        SetProgressVisible(False)
                     Else
                         m_oFrmProgress.Text = GetProfileDescForName(m_sProfileName) & ": Operation Complete"
                         m_oFrmProgress.btnCancel.Text = "&Close"
@@ -184,7 +199,7 @@ Next1:
         closeProgressForm()
         If m_oFrmProgress.IsDisposed = False Then
             If m_oFrmProgress.chkAutoClose.Checked = False Then
-                m_oFrmProgress.Show()
+                SetProgressVisible(True)
             End If
         End If
         bIsDataTransferUnderWay = False
@@ -215,7 +230,7 @@ Next1:
             m_oFrmProgress.lblOverall.Text = "Data Transfer Complete"
             m_oFrmProgress.m_bAbortThread = False
             If m_oFrmProgress.chkAutoClose.Checked = True Then
-                m_oFrmProgress.Hide()
+                SetProgressVisible(False)
             Else
                 m_oFrmProgress.Text = GetProfileDescForName(m_sProfileName) & ": Operation Complete"
                 m_oFrmProgress.btnCancel.Text = "&Close"

@@ -76,8 +76,10 @@ Partial Public Class cFMControls
                         System.Diagnostics.Process.Start(GetPathForList() & "\" & Me.lstFMLocal.SelectedItems(0).Text)
 
                     Catch ex As Exception
+                        ' The file goes on the command line in this machine's form and quoted: Mono
+                        ' splits a command line at spaces and drops its backslashes.
                         Try
-                            System.Diagnostics.Process.Start("notepad", GetPathForList() & "\" & Me.lstFMLocal.SelectedItems(0).Text)
+                            System.Diagnostics.Process.Start("notepad", """" & Path.GetFullPath(GetPathForList() & "\" & Me.lstFMLocal.SelectedItems(0).Text) & """")
                         Catch exx As Exception
                             modAFMMessages.ShowMsgBox(127, gfrm_main)
                         End Try
@@ -161,7 +163,7 @@ Partial Public Class cFMControls
                 System.Diagnostics.Process.Start(sLocalPath)
             Catch ex As Exception
                 Try
-                    System.Diagnostics.Process.Start("notepad", sLocalPath)
+                    System.Diagnostics.Process.Start("notepad", """" & sLocalPath & """")
                 Catch exx As Exception
                     ShowMsgBox(127, gfrm_main)
                 End Try
@@ -187,10 +189,10 @@ Partial Public Class cFMControls
     ''' </summary>
     Private Function IsPathInsideFolder(ByVal sPath As String, ByVal sFolder As String) As Boolean
         Dim sFull As String = Path.GetFullPath(sPath)
-        ' The trailing backslash keeps a sibling such as "C:\App\tempX\f" from matching the prefix
-        ' "C:\App\temp". TrimEnd stops the separator from being doubled when the folder already
-        ' ends in one.
-        Dim sBase As String = Path.GetFullPath(sFolder).TrimEnd("\"c) & "\"
+        ' The trailing separator (the host's, as GetFullPath gives it) keeps a sibling such as
+        ' "C:\App\tempX\f" from matching the prefix "C:\App\temp". TrimEnd stops the separator from
+        ' being doubled when the folder already ends in one.
+        Dim sBase As String = Path.GetFullPath(sFolder).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
         ' A path equal to the folder itself, or shorter than it, is rejected, so only entries
         ' inside the folder qualify.
         If sFull.Length <= sBase.Length Then

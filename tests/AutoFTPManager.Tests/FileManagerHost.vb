@@ -180,6 +180,17 @@ Public NotInheritable Class FileManagerHost
                                                      End Sub)
     End Sub
 
+    ' Clicks a button of a window, on the window's own thread (the file manager asks its overwrite
+    ' questions on its transfer thread). The file manager asks its next question in the same
+    ' window, so the window is taken as not answered yet once this answer is handled.
+    Public Shared Sub Click(ByVal oForm As Form, ByVal sButton As String)
+        Dim oButton As Button = DirectCast(Field(oForm, sButton), Button)
+        oForm.BeginInvoke(New MethodInvoker(Sub()
+                                                oButton.PerformClick()
+                                                gfrm_main.BeginInvoke(New MethodInvoker(Sub() oForm.Tag = Nothing))
+                                            End Sub))
+    End Sub
+
     ' Types a new label into the list's in-place editor that BeginEdit opened and ends the edit
     ' as Enter does (Mono's ListView: the editor of its item control, then LabelEditFinished).
     Public Shared Sub TypeLabel(ByVal oList As ListView, ByVal sText As String)

@@ -555,45 +555,57 @@ Public Class FileManagerTests
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 
-    ' The overwrite questions: No keeps the server's file, Yes replaces it, Yes to All asks once
-    ' for the rest, Append Date-Time keeps it and uploads beside it; downloading onto a folder
-    ' that exists asks about the folder.
+    ' The overwrite questions: Skip keeps the server's file, Overwrite replaces it, the answer for
+    ' all asks once for the rest, Append Date keeps it and uploads beside it; downloading onto a
+    ' folder that exists asks about the folder.
     <Fact>
     Public Sub OverwriteQuestionsTakeTheirAnswers()
         Dim sLocal As String = Nothing, sRemote As String = Nothing
         Dim oFM As cFMControls = H.OpenOnNewFolders("overwrite", sLocal, sRemote)
         Try
             Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
-            Dim Upload = Sub(sAnswers As String())
+            ' Each question's answer by the file it names ("" for the answer to all); the
+            ' questions asked are counted.
+            Dim iAsked As Integer
+            Dim Upload = Sub(oAnswers As Dictionary(Of String, String))
                              File.WriteAllText(Path.Combine(sRemote, "a.txt"), "old a")
                              File.WriteAllText(Path.Combine(sRemote, "b.txt"), "old b")
                              For Each f As String In Directory.GetFiles(sRemote, "a*.txt").Where(Function(x) Path.GetFileName(x) <> "a.txt")
                                  File.Delete(f)
                              Next
+                             Process.Start("chmod", "-R 777 """ & sRemote & """").WaitForExit()
                              H.SelectItems(oFM, oRemote)
                              H.ToolBar("tbRefresh")
-                             For Each sAnswer As String In sAnswers
-                                 Dim sButton As String = sAnswer
-                                 ProgramHost.WhenShown(Of frmOverWriteFile)(Sub(f) DirectCast(H.Field(f, sButton), Button).PerformClick())
+                             iAsked = 0
+                             For i As Integer = 1 To oAnswers.Count
+                                 ProgramHost.WhenShown(Of frmOverWriteFile)(Sub(f)
+                                                                                iAsked += 1
+                                                                                Dim sName As String = f.lblFileName.Text.Trim("'"c)
+                                                                                Dim sButton As String = If(oAnswers.ContainsKey(sName), oAnswers(sName), oAnswers(""))
+                                                                                f.chkoverwrite.Checked = oAnswers.ContainsKey("")
+                                                                                H.Click(f, sButton)
+                                                                            End Sub)
                              Next
                              H.SelectItems(oFM, oLocal, "a.txt", "b.txt")
                              H.ToolBar("tbUpload")
                              ProgramHost.WaitAnswered()
                              H.WaitTransfer(oFM)
                          End Sub
-            Upload({"btnNo", "btnYes"})
-            Assert.Equal("old a|local b", File.ReadAllText(Path.Combine(sRemote, "a.txt")) & "|" & File.ReadAllText(Path.Combine(sRemote, "b.txt")))
-            Upload({"btnYesToAll"})
-            Assert.Equal("local a|local b", File.ReadAllText(Path.Combine(sRemote, "a.txt")) & "|" & File.ReadAllText(Path.Combine(sRemote, "b.txt")))
-            Upload({"btnadddatetime", "btnCancel"})
-            Assert.Equal("old a|old b", File.ReadAllText(Path.Combine(sRemote, "a.txt")) & "|" & File.ReadAllText(Path.Combine(sRemote, "b.txt")))
+            Dim Remote = Function() File.ReadAllText(Path.Combine(sRemote, "a.txt")) & "|" & File.ReadAllText(Path.Combine(sRemote, "b.txt"))
+            Upload(New Dictionary(Of String, String) From {{"a.txt", "btnNo"}, {"b.txt", "btnYes"}})
+            Assert.Equal("old a|local b", Remote())
+            Upload(New Dictionary(Of String, String) From {{"", "btnYes"}})
+            Assert.Equal("local a|local b", Remote())
+            Assert.Equal(1, iAsked)
+            Upload(New Dictionary(Of String, String) From {{"a.txt", "btnadddatetime"}, {"b.txt", "btnNo"}})
+            Assert.Equal("old a|old b", Remote())
             Dim sBeside As String = Directory.GetFiles(sRemote, "a*.txt").Single(Function(x) Path.GetFileName(x) <> "a.txt")
             Assert.Equal("local a", File.ReadAllText(sBeside))
 
             Directory.CreateDirectory(Path.Combine(sLocal, "rsub"))
             For Each sButton As String In {"btnNo", "btnYes"}
                 Dim sAnswer As String = sButton
-                ProgramHost.WhenShown(Of frmOverWriteFolder)(Sub(f) DirectCast(H.Field(f, sAnswer), Button).PerformClick())
+                ProgramHost.WhenShown(Of frmOverWriteFolder)(Sub(f) H.Click(f, sAnswer))
                 H.SelectItems(oFM, oRemote, "rsub")
                 H.ToolBar("tbDownload")
                 ProgramHost.WaitAnswered()
@@ -633,7 +645,7 @@ Public Class FileManagerTests
                          End Function
             H.SelectItems(oFM, oLocal, "a.txt")
             H.Menu(gfrm_main, "mnuFileOpen")
-            Assert.Equal("notepad " & Path.Combine(sLocal, "a.txt"), Opened(1).Last().Replace("\", "/"))
+            Assert.Equal("notepad " & Path.Combine(sLocal, "a.txt"), Opened(1).Last())
             H.Menu(oFM, "cmnuLOpenWith")
             Assert.Equal("xdg-open " & Path.Combine(sLocal, "a.txt"), Opened(2).Last())
 
@@ -652,22 +664,27 @@ Public Class FileManagerTests
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 
-    ' A remote file that is gone when it is downloaded is reported in the error list; its
-    ' Retransfer button tries it again.
+    ' A remote file that is gone when it is downloaded, and an upload that the server refuses, are
+    ' reported in the error list; its Retransfer button tries them again.
     <Fact>
-    Public Sub AMissingRemoteFileIsListedAndRetransferred()
+    Public Sub FailedTransfersAreListedAndRetransferred()
         Dim sLocal As String = Nothing, sRemote As String = Nothing
         Dim oFM As cFMControls = H.OpenOnNewFolders("retransfer", sLocal, sRemote)
         Try
             Dim sRow As String = Nothing
-            H.AnswerMessage("btnYes")
-            ProgramHost.WhenShown(Of frmViewLog)(Sub(f)
-                                                     Dim oRow As ListViewItem = f.lvErrorLog.Items(0)
-                                                     sRow = f.lvErrorLog.Items.Count & "|" & oRow.Text & "|" & oRow.SubItems(1).Text & "|" & oRow.SubItems(2).Text
-                                                     File.WriteAllText(Path.Combine(sRemote, "s.txt"), "remote s again")
-                                                     Process.Start("chmod", "666 """ & Path.Combine(sRemote, "s.txt") & """").WaitForExit()
-                                                     f.btnReTransfer.PerformClick()
-                                                 End Sub)
+            Dim Retransfer = Sub(oMend As Action)
+                                 H.AnswerMessage("btnYes")
+                                 ProgramHost.WhenShown(Of frmViewLog)(Sub(f)
+                                                                          Dim oRow As ListViewItem = f.lvErrorLog.Items(0)
+                                                                          sRow = f.lvErrorLog.Items.Count & "|" & oRow.Text.Replace("\", "/") & "|" & oRow.SubItems(1).Text & "|" & oRow.SubItems(2).Text
+                                                                          oMend()
+                                                                          H.Click(f, "btnReTransfer")
+                                                                      End Sub)
+                             End Sub
+            Retransfer(Sub()
+                           File.WriteAllText(Path.Combine(sRemote, "s.txt"), "remote s again")
+                           Process.Start("chmod", "666 """ & Path.Combine(sRemote, "s.txt") & """").WaitForExit()
+                       End Sub)
             H.SelectItems(oFM, H.RemoteList(oFM), "r.txt", "s.txt")
             File.Delete(Path.Combine(sRemote, "s.txt"))
             H.Menu(oFM, "cmnudownload")
@@ -676,6 +693,17 @@ Public Class FileManagerTests
             Assert.StartsWith("1|/j-filemgr-retransfer/s.txt|Error in download|550", sRow)
             Assert.Equal("remote r", File.ReadAllText(Path.Combine(sLocal, "r.txt")))
             Assert.Equal("remote s again", File.ReadAllText(Path.Combine(sLocal, "s.txt")))
+
+            ' The server's user may not write over a file of another owner.
+            File.WriteAllText(Path.Combine(sRemote, "a.txt"), "not theirs")
+            Process.Start("chmod", "644 """ & Path.Combine(sRemote, "a.txt") & """").WaitForExit()
+            Retransfer(Sub() Process.Start("chmod", "666 """ & Path.Combine(sRemote, "a.txt") & """").WaitForExit())
+            H.SelectItems(oFM, H.LocalList(oFM), "a.txt")
+            H.Menu(oFM, "cmnuUpload")
+            ProgramHost.WaitAnswered()
+            H.WaitTransfer(oFM)
+            Assert.Equal("1|" & Path.Combine(sLocal, "a.txt") & "|Error in uploading file|553 Could not create file.", sRow)
+            Assert.Equal("local a", File.ReadAllText(Path.Combine(sRemote, "a.txt")))
         Finally
             H.Close(oFM)
         End Try
