@@ -263,11 +263,12 @@ Namespace AutoFTPManager
         ''edits the status of the given syncr item
         Public Function editSynchStatus(ByVal szProfileFileName As String, ByVal szData As String)
             Try
-                ' FileMode.Truncate needs an existing file; a missing one raises
+                ' FileMode.Open needs an existing file; a missing one raises
                 ' FileNotFoundException.
                 Dim sw As New StreamWriter(New FileStream(Application.StartupPath & "\SynchFile\" & _
-                                        szProfileFileName.Replace("\", "").Replace("/", ""), FileMode.Truncate))
-                ' Write, not WriteLine: the file holds szData exactly as given.
+                                        szProfileFileName.Replace("\", "").Replace("/", ""), FileMode.Open))
+                ' Write, not WriteLine: szData overwrites the start of the first line in place ("listed "
+                ' is as long as "started"), and the items below it stay.
                 sw.Write(szData)
                 sw.Close()
             Catch ex As Exception

@@ -1,0 +1,158 @@
+Imports System.IO
+Imports System.Threading
+Imports AutoFTPManager
+Imports AutoFTPManager.AFMProfileFunctions.modProfile
+
+' A local and a remote folder that differ, and the automated transfer profile that joins them. The
+' unregistered copy lets only the first automated transfer profile of the tree run, so the site
+' takes that profile (it writes it as modProfile does when there is none) and points its record at
+' its own folders, keeping the profile's description.
+Public Class SyncSite
+    Public ReadOnly Local As String
+    Public ReadOnly RemotePath As String
+    Public ReadOnly Remote As String
+    Public Profile As udtProfileRec
+    Public ProfileName As String
+    Public ProfileDesc As String
+
+    Public Sub New(ByVal sName As String)
+        Local = ProgramHost.LocalFolder("j-sync-" & sName)
+        RemotePath = ProgramHost.RemoteFolder("j-sync-" & sName)
+        Remote = ProgramHost.FtpRoot & RemotePath
+        ' The wizard's defaults: upload and download what is missing on the other side, and
+        ' replace the older copy by the newer one.
+        Profile.m_sHostName = ProgramHost.FtpHost
+        Profile.m_sUserName = ProgramHost.FtpUser
+        Profile.m_sPassWord = ProgramHost.FtpPassword
+        Profile.m_sLocalFolder = Local
+        Profile.m_sRemoteFolder = RemotePath
+        Profile.m_oIgnoreList = New cIgnoreList
+        Profile.m_oIncludeList = New cIncludeList
+        Profile.m_iServerPort = ProgramHost.FtpPort
+        Profile.m_iOperTimeout = 60
+        Profile.m_iDataTimeout = 60
+        Profile.m_iLoginRetries = 1
+        Profile.m_iRfnp = 1
+        Profile.m_iLfnp = 3
+        Profile.m_iRfoldernp = 15
+        Profile.m_iLfoldernp = 11
+        Profile.m_bInclSubFol = True
+        Profile.m_iCacheExpiry = -1
+        Profile.m_actionrule = eActionRules.TIME_STAMP
+        Profile.m_iLfNewer = 1
+        Profile.m_iRfNewer = 3
+        Profile.m_iTimeZonetype = -1
+    End Sub
+
+    ' A file of the given text on one side, last written the given days ago.
+    Public Sub LocalFile(ByVal sRelative As String, ByVal sText As String, Optional ByVal dDaysAgo As Double = 0)
+        WriteFile(Path.Combine(Local, sRelative), sText, dDaysAgo)
+    End Sub
+
+    Public Sub RemoteFile(ByVal sRelative As String, ByVal sText As String, Optional ByVal dDaysAgo As Double = 0)
+        WriteFile(Path.Combine(Remote, sRelative), sText, dDaysAgo)
+        Process.Start("chmod", "-R a+rwX """ & Remote & """").WaitForExit()
+    End Sub
+
+    Private Shared Sub WriteFile(ByVal sFile As String, ByVal sText As String, ByVal dDaysAgo As Double)
+        Directory.CreateDirectory(Path.GetDirectoryName(sFile))
+        File.WriteAllText(sFile, sText)
+        File.SetLastWriteTimeUtc(sFile, Date.UtcNow.AddDays(-dDaysAgo))
+    End Sub
+
+    Public Function LocalText(ByVal sRelative As String) As String
+        Dim sFile As String = Path.Combine(Local, sRelative)
+        Return If(File.Exists(sFile), File.ReadAllText(sFile), Nothing)
+    End Function
+
+    Public Function RemoteText(ByVal sRelative As String) As String
+        Dim sFile As String = Path.Combine(Remote, sRelative)
+        Return If(File.Exists(sFile), File.ReadAllText(sFile), Nothing)
+    End Function
+
+    ' Writes the profile record (on the UI thread) and selects its node in the profile tree.
+    Public Sub Save()
+        ProgramHost.Start()
+        ProgramHost.UI(Sub()
+                           Dim oMain As frmMain = ModuleMain.gfrm_main
+                           Dim oRoot As TreeNode = oMain.trvProfiles.Nodes(1)
+                           If oRoot.Nodes.Count = 0 Then
+                               Profile.m_sProfileDesc = "j-sync"
+                               Dim sDesc As String = ProfileWrite(Profile)
+                               oRoot.Nodes.Add(New TreeNode(sDesc, 2, 2))
+                               ProgramHost.CallPrivate(oMain, "AddSubItemsToProfileLV", ProfileList().Items.Add(sDesc, 0))
+                           Else
+                               Profile.m_sProfileDesc = oRoot.Nodes(0).Text
+                               Dim sOld As String = GetProfileNameForDesc(Profile.m_sProfileDesc)
+                               Dim iRecord As Integer = Array.IndexOf(GetProfileList(), sOld)
+                               g_bModifyProfile = True
+                               g_iProfileRecordNumber = iRecord
+                               ProfileModify(CShort(iRecord), Profile)
+                               g_bModifyProfile = False
+                           End If
+                           BuildProfRedirectHash()
+                           ProfileDesc = oRoot.Nodes(0).Text
+                           ProfileName = GetProfileNameForDesc(ProfileDesc)
+                           oMain.trvProfiles.SelectedNode = oRoot.Nodes(0)
+                       End Sub)
+    End Sub
+
+    ' A private field of the program's object (a WithEvents one is kept in "_" & its name).
+    Public Shared Function Field(ByVal oOwner As Object, ByVal sName As String) As Object
+        Dim oFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim oField As Reflection.FieldInfo = If(oOwner.GetType().GetField(sName, oFlags), oOwner.GetType().GetField("_" & sName, oFlags))
+        Return oField.GetValue(oOwner)
+    End Function
+
+    Public Shared Function Field(ByVal sName As String) As Object
+        Return Field(ModuleMain.gfrm_main, sName)
+    End Function
+
+    Public Shared Function ProfileList() As ListView
+        Return DirectCast(Field("lstProfile"), ListView)
+    End Function
+
+    ' The profile's "[Automated Transfer]" or "[Preview Synchronization]" tab controls.
+    Public Function Controls() As cSynchControls
+        Return ProgramHost.UI(Function()
+                                  Dim arControls() As cSynchControls = DirectCast(Field("arSynchControls"), cSynchControls())
+                                  Return arControls(ModuleMain.gfrm_main.getProfileControlsIndex(ProfileName))
+                              End Function)
+    End Function
+
+    ' A button of the profile's tab: btnsynch (Continue File Transfer) or btnStopSynch.
+    Public Function TabButton(ByVal sName As String) As Button
+        Return ProgramHost.UI(Function() DirectCast(Field(Controls(), sName), Button))
+    End Function
+
+    ' The rows of the tab's queue: file, reason, action, status.
+    Public Function Queue() As List(Of String())
+        Return ProgramHost.UI(Function()
+                                  Dim oRows As New List(Of String())
+                                  For Each oItem As ListViewItem In Controls().GetProfileSynchControls().m_olstSynchQueue.Items
+                                      oRows.Add(oItem.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).ToArray())
+                                  Next
+                                  Return oRows
+                              End Function)
+    End Function
+
+    ' The comment column of the profile's row in the main window's profile list.
+    Public Function Comment() As String
+        Return ProgramHost.UI(Function()
+                                  For Each oItem As ListViewItem In ProfileList().Items
+                                      If oItem.Text = ProfileDesc Then Return oItem.SubItems(3).Text
+                                  Next
+                                  Return Nothing
+                              End Function)
+    End Function
+
+    ' Waits until the profile's run has ended (its thread slot is gone) and returns the comment.
+    Public Function WaitEnded(Optional ByVal iSeconds As Integer = 60) As String
+        Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
+        Do
+            Thread.Sleep(200)
+            If Not ProgramHost.UI(Function() ModuleMain.gfrm_main.objMainSynchThread.isProfileOpearting(ProfileName)) Then Return Comment()
+        Loop Until Date.Now > dtEnd
+        Throw New TimeoutException("The automated transfer did not end: " & Comment())
+    End Function
+End Class

@@ -1,0 +1,63 @@
+Imports System.IO
+Imports System.Threading
+Imports AutoFTPManager
+
+' The automated transfer jobs of the main window (issue 8), each through the program's own menu
+' items, toolbar buttons and handlers, against the FTP server of tests/ftpserver.sh.
+Public Class SyncTests
+
+    ' A local and a remote folder that differ in several files and a sub-folder each.
+    Private Shared Function DifferingSite(ByVal sName As String) As SyncSite
+        Dim oSite As New SyncSite(sName)
+        oSite.LocalFile("same.txt", "same", 2)
+        oSite.RemoteFile("same.txt", "same", 2)
+        oSite.LocalFile("up.txt", "local only")
+        oSite.LocalFile("lsub/inner.txt", "local sub-folder")
+        oSite.RemoteFile("down.txt", "remote only")
+        oSite.RemoteFile("rsub/deep.txt", "remote sub-folder")
+        oSite.LocalFile("localnewer.txt", "local newer")
+        oSite.RemoteFile("localnewer.txt", "remote older", 3)
+        oSite.LocalFile("remotenewer.txt", "local older", 3)
+        oSite.RemoteFile("remotenewer.txt", "remote newer")
+        Return oSite
+    End Function
+
+    Private Shared Sub ClickToolbar(ByVal oButton As Func(Of frmMain, ToolBarButton))
+        ProgramHost.UI(Sub() ProgramHost.CallPrivate(ModuleMain.gfrm_main, "toolbar1_ButtonClick", ModuleMain.gfrm_main.ToolBar1, New ToolBarButtonClickEventArgs(oButton(ModuleMain.gfrm_main))))
+    End Sub
+
+    ' Waits for the scan of the profile's tab to end: its Continue button is enabled.
+    Private Shared Sub WaitScanned(ByVal oSite As SyncSite)
+        Dim dtEnd As Date = Date.Now.AddSeconds(60)
+        Do
+            Thread.Sleep(200)
+            If ProgramHost.UI(Function() oSite.TabButton("btnsynch").Enabled) Then Return
+        Loop Until Date.Now > dtEnd
+        Throw New TimeoutException("The scan did not end: " & oSite.Comment() & vbLf & ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub AutomatedTransferFromToolbarMovesTheMissingAndOlderFilesBothWays()
+        Dim oSite As SyncSite = DifferingSite("toolbar")
+        oSite.Save()
+
+        ClickToolbar(Function(f) f.tbSynchronize)
+        WaitScanned(oSite)
+        Dim oQueue As List(Of String()) = oSite.Queue()
+        Assert.Equal(6, oQueue.Count)
+        Assert.Contains(oQueue, Function(r) r(0).EndsWith("up.txt") AndAlso r(2) = "Upload")
+        Assert.Contains(oQueue, Function(r) r(0).EndsWith("down.txt") AndAlso r(2) = "Download")
+
+        ProgramHost.UI(Sub() ProgramHost.CallPrivate(oSite.Controls(), "btnsynch_Click", Nothing, EventArgs.Empty))
+        Assert.Equal("Automated Transfer Completed ", oSite.WaitEnded())
+
+        Assert.Equal("local only", oSite.RemoteText("up.txt"))
+        Assert.Equal("local sub-folder", oSite.RemoteText("lsub/inner.txt"))
+        Assert.Equal("remote only", oSite.LocalText("down.txt"))
+        Assert.Equal("remote sub-folder", oSite.LocalText("rsub/deep.txt"))
+        Assert.Equal("local newer", oSite.RemoteText("localnewer.txt"))
+        Assert.Equal("remote newer", oSite.LocalText("remotenewer.txt"))
+        Assert.All(oSite.Queue(), Sub(r) Assert.EndsWith("completed", r(3)))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+End Class
