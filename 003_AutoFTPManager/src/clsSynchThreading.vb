@@ -78,7 +78,7 @@ Public Class clsSynchThreading
         frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).picProgress.BackColor = Color.Blue
         frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).picProgress.SizeMode = PictureBoxSizeMode.StretchImage
         frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).lblProgress = New System.Windows.Forms.Label
-        frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).lblTextProgress = New System.Windows.Forms.Label
+        frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).lblTextProgress = New cProgressLabel
         frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).lblTextProgress.AutoSize = True
         frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).lblProgress.BorderStyle = BorderStyle.FixedSingle
         frmMain.arUdtSynch(UBound(frmMain.arUdtSynch)).lblProgress.Visible = False
@@ -888,6 +888,27 @@ Public Class clsSynchThreading
         ModuleMain.gfrm_main.DisableStopButton(szprofile)
 
     End Function
+
+    ''' <summary>
+    ''' The percentage label of a profile's row. The transfer threads set its text, and Mono redraws
+    ''' a control safely only on the thread that made it, so the text is handed to that thread.
+    ''' </summary>
+    Private Class cProgressLabel
+        Inherits System.Windows.Forms.Label
+
+        Public Overrides Property Text() As String
+            Get
+                Return MyBase.Text
+            End Get
+            Set(ByVal value As String)
+                If InvokeRequired Then BeginInvoke(New Action(Of String)(AddressOf SetText), value) Else SetText(value)
+            End Set
+        End Property
+
+        Private Sub SetText(ByVal value As String)
+            MyBase.Text = value
+        End Sub
+    End Class
 
 End Class
 End Namespace

@@ -44,7 +44,8 @@ Public Class SyncSite
         Profile.m_iTimeZonetype = -1
     End Sub
 
-    ' A file of the given text on one side, last written the given days ago.
+    ' A file of the given text on one side, last written the given days before the start of the
+    ' current hour (a whole minute, so that two sides written alike compare equal).
     Public Sub LocalFile(ByVal sRelative As String, ByVal sText As String, Optional ByVal dDaysAgo As Double = 0)
         WriteFile(Path.Combine(Local, sRelative), sText, dDaysAgo)
     End Sub
@@ -57,7 +58,8 @@ Public Class SyncSite
     Private Shared Sub WriteFile(ByVal sFile As String, ByVal sText As String, ByVal dDaysAgo As Double)
         Directory.CreateDirectory(Path.GetDirectoryName(sFile))
         File.WriteAllText(sFile, sText)
-        File.SetLastWriteTimeUtc(sFile, Date.UtcNow.AddDays(-dDaysAgo))
+        Dim dtNow As Date = Date.UtcNow
+        File.SetLastWriteTimeUtc(sFile, New Date(dtNow.Year, dtNow.Month, dtNow.Day, dtNow.Hour, 0, 0, DateTimeKind.Utc).AddDays(-dDaysAgo))
     End Sub
 
     Public Function LocalText(ByVal sRelative As String) As String
@@ -70,31 +72,40 @@ Public Class SyncSite
         Return If(File.Exists(sFile), File.ReadAllText(sFile), Nothing)
     End Function
 
-    ' Writes the profile record (on the UI thread) and selects its node in the profile tree.
+    ' Writes the profile as modProfile writes a new one and puts it into the Profiles pane as the
+    ' main window puts a profile that the New Profile wizard wrote. The unregistered copy runs the
+    ' first automated transfer profile only (frmMain.CheckForLimit), so its node goes first; it is
+    ' selected.
     Public Sub Save()
         ProgramHost.Start()
         ProgramHost.UI(Sub()
                            Dim oMain As frmMain = ModuleMain.gfrm_main
-                           Dim oRoot As TreeNode = oMain.trvProfiles.Nodes(1)
-                           If oRoot.Nodes.Count = 0 Then
-                               Profile.m_sProfileDesc = "j-sync"
-                               Dim sDesc As String = ProfileWrite(Profile)
-                               oRoot.Nodes.Add(New TreeNode(sDesc, 2, 2))
-                               ProgramHost.CallPrivate(oMain, "AddSubItemsToProfileLV", ProfileList().Items.Add(sDesc, 0))
-                           Else
-                               Profile.m_sProfileDesc = oRoot.Nodes(0).Text
-                               Dim sOld As String = GetProfileNameForDesc(Profile.m_sProfileDesc)
-                               Dim iRecord As Integer = Array.IndexOf(GetProfileList(), sOld)
-                               g_bModifyProfile = True
-                               g_iProfileRecordNumber = iRecord
-                               ProfileModify(CShort(iRecord), Profile)
-                               g_bModifyProfile = False
-                           End If
+                           Profile.m_sProfileDesc = "j-sync " & RemotePath.Substring(1)
+                           ProfileDesc = ProfileWrite(Profile)
+                           oMain.trvProfiles.Nodes(1).Nodes.Insert(0, New TreeNode(ProfileDesc, 2, 2))
+                           ProgramHost.CallPrivate(oMain, "AddSubItemsToProfileLV", ProfileList().Items.Add(ProfileDesc, 0))
                            BuildProfRedirectHash()
-                           ProfileDesc = oRoot.Nodes(0).Text
                            ProfileName = GetProfileNameForDesc(ProfileDesc)
-                           oMain.trvProfiles.SelectedNode = oRoot.Nodes(0)
+                           oMain.trvProfiles.SelectedNode = oMain.trvProfiles.Nodes(1).Nodes(0)
                        End Sub)
+    End Sub
+
+    ' Starts a command of the main window (a menu item's click, a handler) the way the message loop
+    ' starts it, so that the test can answer its modal windows; the event is set when it returned.
+    Public Shared Function Begin(ByVal oCommand As Action) As ManualResetEvent
+        Dim oDone As New ManualResetEvent(False)
+        ProgramHost.UI(Sub() ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub()
+                                                                                     Try
+                                                                                         oCommand()
+                                                                                     Finally
+                                                                                         oDone.Set()
+                                                                                     End Try
+                                                                                 End Sub)))
+        Return oDone
+    End Function
+
+    Public Shared Sub Run(ByVal oCommand As Action)
+        If Not Begin(oCommand).WaitOne(120000) Then Throw New TimeoutException("The command did not end: " & ProgramHost.TakeErrors())
     End Sub
 
     ' A private field of the program's object (a WithEvents one is kept in "_" & its name).
@@ -133,6 +144,18 @@ Public Class SyncSite
                                       oRows.Add(oItem.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).ToArray())
                                   Next
                                   Return oRows
+                              End Function)
+    End Function
+
+    ' The titles of the main window's tabs that belong to the profile.
+    Public Function Tabs() As List(Of String)
+        Return ProgramHost.UI(Function()
+                                  Dim oTitles As New List(Of String)
+                                  Dim oPages As Crownwood.Magic.Controls.TabPageCollection = ModuleMain.gfrm_main._filler.TabPages
+                                  For i As Integer = 0 To oPages.Count - 1
+                                      If oPages(i).Title.StartsWith(ProfileDesc & " [") Then oTitles.Add(oPages(i).Title)
+                                  Next
+                                  Return oTitles
                               End Function)
     End Function
 

@@ -23,7 +23,16 @@ Public Class SyncTests
     End Function
 
     Private Shared Sub ClickToolbar(ByVal oButton As Func(Of frmMain, ToolBarButton))
-        ProgramHost.UI(Sub() ProgramHost.CallPrivate(ModuleMain.gfrm_main, "toolbar1_ButtonClick", ModuleMain.gfrm_main.ToolBar1, New ToolBarButtonClickEventArgs(oButton(ModuleMain.gfrm_main))))
+        SyncSite.Run(Sub() ProgramHost.CallPrivate(ModuleMain.gfrm_main, "toolbar1_ButtonClick", ModuleMain.gfrm_main.ToolBar1, New ToolBarButtonClickEventArgs(oButton(ModuleMain.gfrm_main))))
+    End Sub
+
+    ' Answers the next message of the program (frmAutoSizeMessage) with its Yes or No button.
+    Private Shared Sub Answer(ByVal bYes As Boolean)
+        ProgramHost.WhenShown(Of frmAutoSizeMessage)(Sub(f) DirectCast(If(bYes, f.btnYes, f.btnNo), Button).PerformClick())
+    End Sub
+
+    Private Shared Sub ContinueTransfer(ByVal oSite As SyncSite)
+        SyncSite.Run(Sub() ProgramHost.CallPrivate(oSite.Controls(), "btnsynch_Click", Nothing, EventArgs.Empty))
     End Sub
 
     ' Waits for the scan of the profile's tab to end: its Continue button is enabled.
@@ -48,7 +57,7 @@ Public Class SyncTests
         Assert.Contains(oQueue, Function(r) r(0).EndsWith("up.txt") AndAlso r(2) = "Upload")
         Assert.Contains(oQueue, Function(r) r(0).EndsWith("down.txt") AndAlso r(2) = "Download")
 
-        ProgramHost.UI(Sub() ProgramHost.CallPrivate(oSite.Controls(), "btnsynch_Click", Nothing, EventArgs.Empty))
+        ContinueTransfer(oSite)
         Assert.Equal("Automated Transfer Completed ", oSite.WaitEnded())
 
         Assert.Equal("local only", oSite.RemoteText("up.txt"))
@@ -58,6 +67,31 @@ Public Class SyncTests
         Assert.Equal("local newer", oSite.RemoteText("localnewer.txt"))
         Assert.Equal("remote newer", oSite.LocalText("remotenewer.txt"))
         Assert.All(oSite.Queue(), Sub(r) Assert.EndsWith("completed", r(3)))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub AutomatedTransferAgainFromTheProfileMenuClosesTheEarlierTabAndScansAfresh()
+        Dim oSite As SyncSite = DifferingSite("again")
+        ' Uploaded copies take the time of their upload, so newer files are left alone here.
+        oSite.Profile.m_iLfNewer = 0
+        oSite.Profile.m_iRfNewer = 0
+        oSite.Save()
+        SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynch.PerformClick())
+        WaitScanned(oSite)
+        ContinueTransfer(oSite)
+        oSite.WaitEnded()
+        oSite.LocalFile("second.txt", "second run")
+
+        ' The earlier tab is closed; its transfer log would be lost, so the user may save it first.
+        Answer(False)
+        SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynch.PerformClick())
+        ProgramHost.WaitAnswered()
+        WaitScanned(oSite)
+        Dim oQueue As List(Of String()) = oSite.Queue()
+        Assert.Single(oQueue)
+        Assert.EndsWith("second.txt", oQueue(0)(0))
+        Assert.Equal({oSite.ProfileDesc & " [Automated Transfer]"}, oSite.Tabs())
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 End Class
