@@ -27,6 +27,20 @@ Namespace Crownwood.Magic.Controls
             End Set
         End Property
 
+        Friend m_bDisposeOnRemove As Boolean
+
+        ''' <summary>
+        ''' The library's page stays a page of its tab control (and its selected page) when it is
+        ''' disposed, until TabPages.Remove takes it out; this page is disposed then.
+        ''' </summary>
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing AndAlso TypeOf Parent Is TabControl AndAlso Not m_bDisposeOnRemove Then
+                m_bDisposeOnRemove = True
+                Return
+            End If
+            MyBase.Dispose(disposing)
+        End Sub
+
         ''' <summary>
         ''' True while this page is the selected page of its tab control; setting True selects it.
         ''' </summary>
@@ -85,6 +99,7 @@ Namespace Crownwood.Magic.Controls
         Public Sub Remove(ByVal value As TabPage)
             m_oPages.Remove(value)
             m_oOwner.CheckSelection()
+            If value.m_bDisposeOnRemove Then value.Dispose()
         End Sub
     End Class
 

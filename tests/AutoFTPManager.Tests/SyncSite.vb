@@ -147,16 +147,21 @@ Public Class SyncSite
                               End Function)
     End Function
 
-    ' The titles of the main window's tabs that belong to the profile.
-    Public Function Tabs() As List(Of String)
+    ' The titles of the main window's tabs.
+    Public Shared Function AllTabs() As List(Of String)
         Return ProgramHost.UI(Function()
                                   Dim oTitles As New List(Of String)
                                   Dim oPages As Crownwood.Magic.Controls.TabPageCollection = ModuleMain.gfrm_main._filler.TabPages
                                   For i As Integer = 0 To oPages.Count - 1
-                                      If oPages(i).Title.StartsWith(ProfileDesc & " [") Then oTitles.Add(oPages(i).Title)
+                                      oTitles.Add(oPages(i).Title)
                                   Next
                                   Return oTitles
                               End Function)
+    End Function
+
+    ' The titles of the main window's tabs that belong to the profile.
+    Public Function Tabs() As List(Of String)
+        Return AllTabs().FindAll(Function(t) t.StartsWith(ProfileDesc & " ["))
     End Function
 
     ' The comment column of the profile's row in the main window's profile list.

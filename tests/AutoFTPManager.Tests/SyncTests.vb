@@ -83,7 +83,9 @@ Public Class SyncTests
         oSite.WaitEnded()
         oSite.LocalFile("second.txt", "second run")
 
-        ' The earlier tab is closed; its transfer log would be lost, so the user may save it first.
+        ' The earlier tab is closed (and no other); its transfer log would be lost, so the user may
+        ' save it first.
+        Dim oOthers As List(Of String) = SyncSite.AllTabs().FindAll(Function(t) Not oSite.Tabs().Contains(t))
         Answer(False)
         SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynch.PerformClick())
         ProgramHost.WaitAnswered()
@@ -92,6 +94,7 @@ Public Class SyncTests
         Assert.Single(oQueue)
         Assert.EndsWith("second.txt", oQueue(0)(0))
         Assert.Equal({oSite.ProfileDesc & " [Automated Transfer]"}, oSite.Tabs())
+        Assert.Equal(oOthers, SyncSite.AllTabs().FindAll(Function(t) Not oSite.Tabs().Contains(t)))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 End Class
