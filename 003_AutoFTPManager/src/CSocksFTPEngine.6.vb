@@ -215,6 +215,12 @@ Partial Public Class CSocksFTPEngine
         Return False
     End Function
 
+    ''' <summary>
+    ''' Lines that came in the same read after a complete reply (a short listing's "226" right
+    ''' behind its "150"); the next ReadLine takes them before reading the socket again.
+    ''' </summary>
+    Private m_sReplyReadAhead As String = ""
+
     Overloads Private Function ReadLine(Optional ByVal bClearMes As Boolean = False) As String
         'read untill reach CR+LF
         'return only one line instead of whole data
@@ -223,18 +229,32 @@ Partial Public Class CSocksFTPEngine
         Dim sBuffer As String
         Dim sReply As String() ' Array retained in case a multiline reply is required
         Dim NL As Char
+        Dim i As Integer
 
         NL = ControlChars.Lf
 
         ReDim bytChar(CONTROL_BYTE_ARRAY_SIZE)
+        sBuffer = m_sReplyReadAhead
+        m_sReplyReadAhead = ""
         ' Reading stops at the first Receive that returns less than a full buffer, so a reply that
         ' exactly fills the buffer makes the loop wait for another Receive.
+        If Not sBuffer.EndsWith(NL) Then
         Do
             Array.Clear(bytChar, 0, CONTROL_BYTE_ARRAY_SIZE)
             iRetrValue = sckControlSock.Receive(bytChar, bytChar.Length, 0)
             sBuffer = sBuffer & System.Text.Encoding.Default.GetString(bytChar, 0, iRetrValue)
             If iRetrValue < bytChar.Length Then Exit Do
         Loop
+        End If
+        ' The first final line ("nnn " and text) ends this reply; the lines after it are kept.
+        sReply = sBuffer.Split(NL)
+        For i = 0 To sReply.Length - 3
+            If sReply(i).Length > 3 AndAlso IsNumeric(sReply(i).Substring(0, 3)) AndAlso sReply(i).Substring(3, 1) = " " Then
+                m_sReplyReadAhead = sBuffer.Substring(String.Join(NL, sReply, 0, i + 1).Length + 1)
+                sBuffer = sBuffer.Substring(0, sBuffer.Length - m_sReplyReadAhead.Length)
+                Exit For
+            End If
+        Next
         ' Splitting on LF leaves a CR on each line and an empty last element when the reply ends
         ' with LF, so with more than two parts the second-to-last element is the last complete
         ' line. For "230-Hi\r\n230 OK\r\n" the parts are "230-Hi\r", "230 OK\r" and "", which
