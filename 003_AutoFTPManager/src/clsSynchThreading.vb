@@ -735,108 +735,111 @@ Public Class clsSynchThreading
     End Sub
 
     ''' <summary>
-    ''' Handlers run synchronously on whichever thread calls these methods. Any handler touching
-    ''' controls must marshal to the UI thread itself.
+    ''' The transfer threads call these methods, and the events are raised on the main window's
+    ''' thread, in the order called, for the handlers there fill controls (Mono's controls are
+    ''' safe only on the thread that made them); the threads do not wait for the handlers.
     ''' </summary>
     Public Sub threadExit(ByVal szProfile As String, Optional ByVal bFromScheduler As Boolean = False)
 
-        RaiseEvent eFinishedSynchronization(szProfile, bFromScheduler)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eFinishedSynchronization(szProfile, bFromScheduler)))
 
     End Sub
 
     Public Sub DataTransferComplete(ByVal szProfile As String, Optional ByVal bFromScheduler As Boolean = False)
 
-        RaiseEvent eDataTransferComplete(szProfile, bFromScheduler)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eDataTransferComplete(szProfile, bFromScheduler)))
 
     End Sub
 
     Public Sub DataTransferError(ByVal szProfile As String, Optional ByVal bFromScheduler As Boolean = False, Optional ByVal szError As String = "")
 
-        RaiseEvent eDataTransferError(szProfile, bFromScheduler, szError)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eDataTransferError(szProfile, bFromScheduler, szError)))
 
     End Sub
 
     Public Sub fileUploaded(ByVal szProfile As String, ByVal szFileName As String)
 
-        RaiseEvent eFileUploaded(szProfile, szFileName)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eFileUploaded(szProfile, szFileName)))
 
     End Sub
 
     Public Sub fileDownloaded(ByVal szProfile As String, ByVal szFileName As String)
 
-        RaiseEvent eFileDownloaded(szProfile, szFileName)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eFileDownloaded(szProfile, szFileName)))
 
     End Sub
 
     Public Sub errorInFileUpload(ByVal szProfile As String, ByVal szFileName As String, ByVal szErrMsg As String)
 
-        RaiseEvent eErrorInFileUpload(szProfile, szFileName, szErrMsg)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eErrorInFileUpload(szProfile, szFileName, szErrMsg)))
 
     End Sub
 
     Public Sub errorInFileDownload(ByVal szProfile As String, ByVal szFileName As String, ByVal szErrMsg As String)
 
-        RaiseEvent eErrorInFileDownload(szProfile, szFileName, szErrMsg)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eErrorInFileDownload(szProfile, szFileName, szErrMsg)))
 
     End Sub
 
     Public Sub deletedRemoteFile(ByVal szProfile As String, ByVal szFileName As String)
 
-        RaiseEvent eDeletedRemoteFile(szProfile, szFileName)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eDeletedRemoteFile(szProfile, szFileName)))
 
     End Sub
 
     Public Sub deletedRemoteFolder(ByVal szProfile As String, ByVal szFolderName As String)
 
-        RaiseEvent eDeletedRemoteFolder(szProfile, szFolderName)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eDeletedRemoteFolder(szProfile, szFolderName)))
 
     End Sub
 
     Public Sub deletedLocalFile(ByVal szProfile As String, ByVal szFileName As String)
 
-        RaiseEvent eDeletedLocalFile(szProfile, szFileName)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eDeletedLocalFile(szProfile, szFileName)))
 
     End Sub
 
     Public Sub deletedLocalFolder(ByVal szProfile As String, ByVal szFolderName As String)
 
-        RaiseEvent eDeletedLocalFolder(szProfile, szFolderName)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eDeletedLocalFolder(szProfile, szFolderName)))
 
     End Sub
 
     Public Sub errorInRemoteDeletion(ByVal szProfile As String, ByVal szFileName As String, ByVal szErrMsg As String)
 
-        RaiseEvent eErrorInRemoteDeletion(szProfile, szFileName, szErrMsg)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eErrorInRemoteDeletion(szProfile, szFileName, szErrMsg)))
 
     End Sub
 
     Public Sub errorInLocalDeletion(ByVal szProfile As String, ByVal szFileName As String, ByVal szErrMsg As String)
 
-        RaiseEvent eErrorInLocalDeletion(szProfile, szFileName, szErrMsg)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eErrorInLocalDeletion(szProfile, szFileName, szErrMsg)))
 
     End Sub
 
     Public Sub scanningDirectory(ByVal szProfile As String, ByVal szRemoteDirectory As String, ByVal bFromScheduler As Boolean, ByVal iPercentage As Integer)
 
-        RaiseEvent eScanningDirectory(szProfile, szRemoteDirectory, bFromScheduler, iPercentage)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eScanningDirectory(szProfile, szRemoteDirectory, bFromScheduler, iPercentage)))
 
     End Sub
 
     Public Function AddItemsToQueue(ByVal szProfile As String, ByVal arLst As ArrayList, ByVal szComment As String, ByVal iOperType As Integer)
 
-        RaiseEvent eAddItemsToQueue(szProfile, arLst, szComment, iOperType)
+        ' The caller clears its list once this returns, so the handler gets a copy.
+        arLst = New ArrayList(arLst)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eAddItemsToQueue(szProfile, arLst, szComment, iOperType)))
 
     End Function
 
     Public Function SubFolderCreated(ByVal szProfile As String, ByVal szSubFolderName As String)
 
-        RaiseEvent eSubFolderCreated(szProfile, szSubFolderName)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eSubFolderCreated(szProfile, szSubFolderName)))
 
     End Function
 
     Public Function ScanningCompleted(ByVal szprofile As String, ByVal m_hsDownloadFile As Hashtable, ByVal iTDownload As Long, ByVal iTUpload As Long, ByVal arLstReplaceUpload As ArrayList, ByVal arLstReplaceDownload As ArrayList, ByVal m_arrDeleteLocal As ArrayList, ByVal m_arrDeleteRemote As ArrayList)
 
-        RaiseEvent eScanningCompleted(szprofile, m_hsDownloadFile, iTDownload, iTUpload, arLstReplaceUpload, arLstReplaceDownload, m_arrDeleteLocal, m_arrDeleteRemote)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() RaiseEvent eScanningCompleted(szprofile, m_hsDownloadFile, iTDownload, iTUpload, arLstReplaceUpload, arLstReplaceDownload, m_arrDeleteLocal, m_arrDeleteRemote)))
 
     End Function
 
@@ -844,7 +847,8 @@ Public Class clsSynchThreading
     ''' The scan results live on the main form. These getters only pass the request through.
     ''' </summary>
     Public Function GetHashofDownloadFile(ByVal szprofile As String) As Hashtable
-        Return ModuleMain.gfrm_main.GetHashofDownloadFile(szprofile)
+        ' Reading it disables the tab's Continue button, so it is read on the main window's thread.
+        Return ModuleMain.gfrm_main.Invoke(New Func(Of Hashtable)(Function() ModuleMain.gfrm_main.GetHashofDownloadFile(szprofile)))
     End Function
 
     Public Function GetTotalDownload(ByVal szprofile As String) As Long
@@ -885,7 +889,7 @@ Public Class clsSynchThreading
 
     Public Function DisableStopButton(ByVal szprofile As String)
 
-        ModuleMain.gfrm_main.DisableStopButton(szprofile)
+        ModuleMain.gfrm_main.BeginInvoke(New MethodInvoker(Sub() ModuleMain.gfrm_main.DisableStopButton(szprofile)))
 
     End Function
 

@@ -97,4 +97,24 @@ Public Class SyncTests
         Assert.Equal(oOthers, SyncSite.AllTabs().FindAll(Function(t) Not oSite.Tabs().Contains(t)))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    <Fact>
+    Public Sub PreviewSynchronizationListsTheTransfersAndMovesNothing()
+        Dim oSite As SyncSite = DifferingSite("preview")
+        oSite.Save()
+
+        ' The Profile menu's Preview Synchronization item (hidden in this version's menus).
+        SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynchPreview.PerformClick())
+        Assert.Equal({oSite.ProfileDesc & " [Preview Synchronization]"}, oSite.Tabs())
+        Assert.Equal("Preview of automated transfer completed", oSite.WaitEnded())
+        Dim oQueue As List(Of String()) = oSite.Queue()
+        Assert.Equal(6, oQueue.Count)
+        Assert.Contains(oQueue, Function(r) r(0).EndsWith("rsub/deep.txt") AndAlso r(1) = "File not found on Local")
+        Assert.Contains(oQueue, Function(r) r(0).EndsWith("localnewer.txt") AndAlso r(1) = "File found, Remote file is older than Local file")
+
+        Assert.Null(oSite.RemoteText("up.txt"))
+        Assert.Null(oSite.LocalText("down.txt"))
+        Assert.Equal("remote older", oSite.RemoteText("localnewer.txt"))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
