@@ -293,11 +293,10 @@ Public Class clsSynchThreading
 
                         End Try
 
-                        ' The mutex is held across Abort, Join and removeThread. removeThread
-                        ' takes no lock of its own, so callers must hold it while the array is
-                        ' rebuilt.
-                        frmMain.oSynchMutex.WaitOne()
-
+                        ' The mutex is taken once the thread has ended, and held across
+                        ' removeThread, which takes no lock of its own, so callers must hold it
+                        ' while the array is rebuilt. (The thread may be waiting for it: Mono does
+                        ' not abort a thread out of a mutex wait.)
                         frmMain.arUdtSynch(y).lTotalLength = -1
 
                         frmMain.arUdtSynch(y).lblProgress.Visible = False
@@ -309,6 +308,7 @@ Public Class clsSynchThreading
                         frmMain.arUdtSynch(y).lblTextProgress = Nothing
                         frmMain.arUdtSynch(y).threadSynch.Abort()
                         frmMain.arUdtSynch(y).threadSynch.Join()
+                        frmMain.oSynchMutex.WaitOne()
                         removeThread(szProfile, False)
 
                         'Implemented for Bug Id = 504

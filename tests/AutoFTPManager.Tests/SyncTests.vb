@@ -117,4 +117,112 @@ Public Class SyncTests
         Assert.Equal("remote older", oSite.RemoteText("localnewer.txt"))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    ' Waits until the condition holds.
+    Private Shared Sub WaitUntil(ByVal oCondition As Func(Of Boolean), ByVal sWhat As String, Optional ByVal iSeconds As Integer = 60)
+        Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
+        Do Until oCondition()
+            If Date.Now > dtEnd Then Throw New TimeoutException(sWhat & vbLf & ProgramHost.TakeErrors())
+            Thread.Sleep(50)
+        Loop
+    End Sub
+
+    ' A file big enough that a transfer of it can be stopped halfway (noise, the given MB).
+    Private Shared Sub BigFile(ByVal sFile As String, ByVal iMB As Integer)
+        Dim abBlock(1024 * 1024 - 1) As Byte
+        Dim oRandom As New Random(8)
+        Using oFile As FileStream = File.Create(sFile)
+            For i As Integer = 1 To iMB
+                oRandom.NextBytes(abBlock)
+                oFile.Write(abBlock, 0, abBlock.Length)
+            Next
+        End Using
+    End Sub
+
+    ' Puts a mark into the first byte of a part sent so far; returns the part's length.
+    Private Shared Function MarkPart(ByVal sPart As String) As Long
+        Using oFile As FileStream = File.Open(sPart, FileMode.Open)
+            Dim iFirst As Integer = oFile.ReadByte()
+            oFile.Position = 0
+            oFile.WriteByte(CByte(iFirst Xor 255))
+            Return oFile.Length
+        End Using
+    End Function
+
+    ' True when the copy holds the original's bytes, but for a marked first byte: the part sent
+    ' before the stop was kept, and only the rest was sent after it.
+    Private Shared Function IsResumedCopy(ByVal sOriginal As String, ByVal sCopy As String) As Boolean
+        Dim abOriginal(65535) As Byte, abCopy(65535) As Byte
+        Using oOriginal As FileStream = File.OpenRead(sOriginal), oCopy As FileStream = File.OpenRead(sCopy)
+            If oOriginal.Length <> oCopy.Length OrElse oOriginal.ReadByte() = oCopy.ReadByte() Then Return False
+            Do
+                Dim iRead As Integer = oOriginal.Read(abOriginal, 0, abOriginal.Length)
+                If iRead = 0 Then Return True
+                If oCopy.Read(abCopy, 0, iRead) <> iRead OrElse Not abOriginal.Take(iRead).SequenceEqual(abCopy.Take(iRead)) Then Return False
+            Loop
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub StopFromTheEditMenuEndsTheUploadAndTheNextRunResumesIt()
+        Dim oSite As New SyncSite("stopup")
+        Dim sFile As String = Path.Combine(oSite.Local, "big.bin")
+        BigFile(sFile, 64)
+        oSite.Save()
+        ClickToolbar(Function(f) f.tbSynchronize)
+        WaitScanned(oSite)
+        ContinueTransfer(oSite)
+        ' Safe transfer (on by default) sends the file under a passing name first.
+        Dim sPart As String = Path.Combine(oSite.Remote, "big.bin$SafeTransfer$")
+        WaitUntil(Function() File.Exists(sPart) AndAlso New FileInfo(sPart).Length > 0, "The upload did not start")
+
+        Answer(True)
+        SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsStop.PerformClick())
+        ProgramHost.WaitAnswered()
+        Assert.Equal("Operation Stopped", oSite.WaitEnded())
+        Assert.InRange(MarkPart(sPart), 1, New FileInfo(sFile).Length - 1)
+
+        Answer(False)
+        ClickToolbar(Function(f) f.tbSynchronize)
+        WaitScanned(oSite)
+        ContinueTransfer(oSite)
+        Assert.Equal("Automated Transfer Completed ", oSite.WaitEnded())
+        Assert.True(IsResumedCopy(sFile, Path.Combine(oSite.Remote, "big.bin")))
+        Assert.False(File.Exists(sPart))
+        Assert.Equal("", ProgramHost.TakeErrors())
+        File.Delete(sFile)
+    End Sub
+
+    <Fact>
+    Public Sub StopOnTheTabEndsTheDownloadAndTheNextRunResumesIt()
+        Dim oSite As New SyncSite("stopdown")
+        Dim sFile As String = Path.Combine(oSite.Remote, "big.bin")
+        BigFile(sFile, 192)
+        ' The part left by the stop is newer than the remote file, so it is the size rule (the
+        ' larger remote file replaces the smaller local one) that brings the download back.
+        oSite.Profile.m_actionrule = AFMProfileFunctions.modProfile.eActionRules.SIZE
+        oSite.Profile.m_irsize = 3
+        oSite.Save()
+        ClickToolbar(Function(f) f.tbSynchronize)
+        WaitScanned(oSite)
+        ContinueTransfer(oSite)
+        Dim sPart As String = Path.Combine(oSite.Local, "big.bin")
+        WaitUntil(Function() File.Exists(sPart) AndAlso New FileInfo(sPart).Length > 0, "The download did not start")
+
+        Answer(True)
+        SyncSite.Run(Sub() ProgramHost.CallPrivate(oSite.Controls(), "btnStopSynch_Click", Nothing, EventArgs.Empty))
+        ProgramHost.WaitAnswered()
+        Assert.Equal("Operation Stopped", oSite.WaitEnded())
+        Assert.InRange(MarkPart(sPart), 1, New FileInfo(sFile).Length - 1)
+
+        Answer(False)
+        ClickToolbar(Function(f) f.tbSynchronize)
+        WaitScanned(oSite)
+        ContinueTransfer(oSite)
+        Assert.Equal("Automated Transfer Completed ", oSite.WaitEnded())
+        Assert.True(IsResumedCopy(sFile, sPart))
+        Assert.Equal("", ProgramHost.TakeErrors())
+        File.Delete(sFile)
+        File.Delete(sPart)
+    End Sub
 End Class
