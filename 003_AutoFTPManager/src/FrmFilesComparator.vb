@@ -123,9 +123,7 @@ Public Class FrmFilesComparator
         objProfile = ProfileRead(szProfile)
         m_hDefIcon = getDefaultIcon(False)
 
-        If objProfile.m_bInclSubFol Then
-            m_threadCompare = New System.Threading.Thread(AddressOf ExamineLocalAndRemoteContents)
-        End If
+        m_threadCompare = New System.Threading.Thread(AddressOf ExamineLocalAndRemoteContents)
         wrapLabel(lblLName, szLTitle & objProfile.m_sLocalFolder)
         wrapLabel(lblRName, szRTitle & objProfile.m_sRemoteFolder)
         lblLDate.Text = lblLName.Text
@@ -607,7 +605,7 @@ Public Class FrmFilesComparator
                     ' "C:\Data\sub" gives "c:\data\sub\deep", which starts with "c:\data\sub", so
                     ' it is skipped.
                     If szPath.ToLower <> lv.Items(m).SubItems(1).Text.ToLower _
-                    And (szPath & "\" & szName).ToLower.StartsWith(lv.Items(m).SubItems(1).Text.ToLower & "\" & lv.Items(m).SubItems(0).Text.ToLower) Then
+                    And (szPath & IO.Path.DirectorySeparatorChar & szName).ToLower.StartsWith(lv.Items(m).SubItems(1).Text.ToLower & IO.Path.DirectorySeparatorChar & lv.Items(m).SubItems(0).Text.ToLower) Then
                         Exit Function
                     End If
                 Else
@@ -634,7 +632,7 @@ Public Class FrmFilesComparator
                     Else
                         ' A file inside an already listed folder is skipped. With "sub" listed at
                         ' "C:\Data", the file "x.txt" at "C:\Data\sub" is not added.
-                        If (szPath & "\" & szName).ToLower.StartsWith(lv.Items(m).SubItems(1).Text.ToLower & "\" & lv.Items(m).SubItems(0).Text.ToLower) Then
+                        If (szPath & IO.Path.DirectorySeparatorChar & szName).ToLower.StartsWith(lv.Items(m).SubItems(1).Text.ToLower & IO.Path.DirectorySeparatorChar & lv.Items(m).SubItems(0).Text.ToLower) Then
                             Exit Function
                         End If
                     End If

@@ -225,4 +225,44 @@ Public Class SyncTests
         File.Delete(sFile)
         File.Delete(sPart)
     End Sub
+
+    ' Rows of a list of the Compare Files window: name, folder, and "icon" when the row shows a
+    ' file's icon (a folder's is the first image).
+    Private Shared Function Rows(ByVal oForm As FrmFilesComparator, ByVal sList As String) As List(Of String)
+        Return ProgramHost.UI(Function()
+                                  Dim oRows As New List(Of String)
+                                  For Each oItem As ListViewItem In DirectCast(SyncSite.Field(oForm, sList), ListView).Items
+                                      oRows.Add(oItem.Text & "|" & oItem.SubItems(1).Text.Trim() & If(oItem.ImageIndex > 0, "|icon", ""))
+                                  Next
+                                  oRows.Sort()
+                                  Return oRows
+                              End Function)
+    End Function
+
+    <Fact>
+    Public Sub CompareFilesShowsWhatIsOnOneSideOnlyAndWhatDiffers()
+        Dim oSite As SyncSite = DifferingSite("compare")
+        oSite.LocalFile("size.txt", "short", 2)
+        oSite.RemoteFile("size.txt", "longer text", 2)
+        ' A profile without sub-folders (the comparison walks them all the same).
+        oSite.Profile.m_bInclSubFol = False
+        oSite.Save()
+
+        ' Tools' Compare Files (Ctrl+M; the item is hidden in this version's menus).
+        Dim oForm As FrmFilesComparator = Nothing
+        ProgramHost.WhenShown(Of FrmFilesComparator)(Sub(f) oForm = f)
+        Dim oDone As ManualResetEvent = SyncSite.Begin(Sub() ModuleMain.gfrm_main.mnuToolsComparator.PerformClick())
+        ProgramHost.WaitAnswered()
+        WaitUntil(Function() ProgramHost.UI(Function() Not oForm.Label1.Visible), "The comparison did not end")
+
+        Assert.Equal({"lsub|" & oSite.Local, "up.txt|" & oSite.Local & "|icon"}, Rows(oForm, "LvLName"))
+        Assert.Equal({"down.txt|" & oSite.RemotePath & "|icon", "rsub|" & oSite.RemotePath}, Rows(oForm, "lvRname"))
+        Assert.Contains(Path.Combine(oSite.Local, "size.txt") & "|5|icon", Rows(oForm, "lvLsize"))
+        Assert.Contains(oSite.RemotePath & "/size.txt|11|icon", Rows(oForm, "lvRsize"))
+        Assert.Equal({"localnewer.txt", "remotenewer.txt"}, Rows(oForm, "lvLdate").Select(Function(r) Path.GetFileName(r.Substring(0, r.IndexOf("|")))))
+
+        ProgramHost.UI(Sub() oForm.btnok.PerformClick())
+        Assert.True(oDone.WaitOne(30000))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
