@@ -144,7 +144,7 @@ Partial Class FrmFilesComparator
         Me.Tpagedate = New System.Windows.Forms.TabControl
         Me.LnkLblAbort = New System.Windows.Forms.LinkLabel
         Me.Panel1 = New System.Windows.Forms.Panel
-        Me.Label1 = New System.Windows.Forms.Label
+        Me.Label1 = New clsSynchThreading.cProgressLabel
         Me.panlower.SuspendLayout()
         Me.panok.SuspendLayout()
         Me.TpageName.SuspendLayout()

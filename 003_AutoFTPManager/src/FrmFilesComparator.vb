@@ -597,6 +597,12 @@ Public Class FrmFilesComparator
         Dim fNSplit As Integer
         Dim exten As String
         Dim picdef As Icon
+        ' The comparison runs on its own thread; the lists and their images are filled on the
+        ' window's thread (Mono's controls are safe only on the thread that made them).
+        If InvokeRequired Then
+            Dim oList As ListView = lv
+            Return Invoke(New Func(Of Object)(Function() addItemToListView(oList, szName, szPath, bFolder, iCompareByName, bRemote)))
+        End If
         If bFolder = True Then
             For m = 0 To lv.Items.Count - 1
                 If iCompareByName = 1 Then
@@ -1047,6 +1053,7 @@ Public Class FrmFilesComparator
     ''' Hiding Label1 marks the scan as finished for OnClosing.
     ''' </summary>
     Private Function afterEndOfProcess()
+        If InvokeRequired Then Return Invoke(New Func(Of Object)(AddressOf afterEndOfProcess))
         Try
             sortAllListviews()
             LnkLblAbort.Visible = False

@@ -894,10 +894,11 @@ Public Class clsSynchThreading
     End Function
 
     ''' <summary>
-    ''' The percentage label of a profile's row. The transfer threads set its text, and Mono redraws
-    ''' a control safely only on the thread that made it, so the text is handed to that thread.
+    ''' A label whose text a worker thread sets (the percentage of a profile's row, the status of
+    ''' Compare Files). Mono redraws a control safely only on the thread that made it, so the text
+    ''' is handed to that thread.
     ''' </summary>
-    Private Class cProgressLabel
+    Friend Class cProgressLabel
         Inherits System.Windows.Forms.Label
 
         Public Overrides Property Text() As String
