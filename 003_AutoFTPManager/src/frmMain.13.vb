@@ -743,7 +743,7 @@ Partial Public Class frmMain
             ' controls.
             sProfile = GetProfileDescForName(sProfile)
 
-            tSynchTab = New Crownwood.Magic.Controls.TabPage(sProfile & " [Preview Synchronization]")
+            tSynchTab = New Crownwood.Magic.Controls.TabPage(sProfile & " [Preview Automated Transfer]")
             _filler.TabPages.Add(tSynchTab)
             sProfile = GetProfileNameForDesc(sProfile)
             arSynchControls(arSynchControls.Length - 1) = New cSynchControls(sProfile, tSynchTab, True)

@@ -105,7 +105,7 @@ Public Class SyncTests
 
         ' The Profile menu's Preview Synchronization item (hidden in this version's menus).
         SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynchPreview.PerformClick())
-        Assert.Equal({oSite.ProfileDesc & " [Preview Synchronization]"}, oSite.Tabs())
+        Assert.Equal({oSite.ProfileDesc & " [Preview Automated Transfer]"}, oSite.Tabs())
         Assert.Equal("Preview of automated transfer completed", oSite.WaitEnded())
         Dim oQueue As List(Of String()) = oSite.Queue()
         Assert.Equal(6, oQueue.Count)
@@ -115,6 +115,15 @@ Public Class SyncTests
         Assert.Null(oSite.RemoteText("up.txt"))
         Assert.Null(oSite.LocalText("down.txt"))
         Assert.Equal("remote older", oSite.RemoteText("localnewer.txt"))
+
+        ' A second preview replaces the first one's tab.
+        oSite.LocalFile("second.txt", "second")
+        Answer(False)
+        SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynchPreview.PerformClick())
+        ProgramHost.WaitAnswered()
+        oSite.WaitEnded()
+        Assert.Equal({oSite.ProfileDesc & " [Preview Automated Transfer]"}, oSite.Tabs())
+        Assert.Equal(7, oSite.Queue().Count)
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 
@@ -263,6 +272,47 @@ Public Class SyncTests
 
         ProgramHost.UI(Sub() oForm.btnok.PerformClick())
         Assert.True(oDone.WaitOne(30000))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub ShowLogRunsNotepadOnTheProfilesLogAndClearLogAndClearAllLogsDeleteIt()
+        Dim oSite As New SyncSite("logs")
+        oSite.LocalFile("a.txt", "a")
+        oSite.Save()
+        SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynchPreview.PerformClick())
+        oSite.WaitEnded()
+        Dim sLog As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ErrorLog", oSite.ProfileDesc & " error.log")
+        Assert.Contains("Preview of automated transfer operations completed", File.ReadAllText(sLog))
+
+        ' Profile > Show Log runs notepad on the log; a notepad of the test's notes what it is given.
+        Dim sBin As String = ProgramHost.LocalFolder("notepad")
+        File.WriteAllText(Path.Combine(sBin, "notepad"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > """ & sBin & "/file""" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(sBin, "notepad") & """").WaitForExit()
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", sBin & ":" & sPath)
+        Try
+            SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuViewErrorLog.PerformClick())
+            WaitUntil(Function() File.Exists(Path.Combine(sBin, "file")), "notepad did not run")
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+        End Try
+        Assert.Equal(sLog, File.ReadAllText(Path.Combine(sBin, "file")).Replace("\", "/"))
+
+        ' Profile > Clear Log.
+        SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsErrorLogClear.PerformClick())
+        Assert.False(File.Exists(sLog))
+
+        ' Edit > Clear All Logs, once the user agrees.
+        Answer(False)
+        SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynchPreview.PerformClick())
+        ProgramHost.WaitAnswered()
+        oSite.WaitEnded()
+        Assert.True(File.Exists(sLog))
+        Answer(True)
+        SyncSite.Run(Sub() ModuleMain.gfrm_main.MenuItem35.PerformClick())
+        ProgramHost.WaitAnswered()
+        Assert.False(File.Exists(sLog))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 End Class
