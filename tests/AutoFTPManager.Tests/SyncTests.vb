@@ -315,4 +315,53 @@ Public Class SyncTests
         Assert.False(File.Exists(sLog))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    ' Answers the open Save As window (Mono's file dialog) with the given file: its file name box
+    ' (the box that holds the proposed name) takes it, and its Save button is pressed.
+    Private Shared Sub SaveAs(ByVal sFile As String)
+        WaitUntil(Function() ProgramHost.UI(Function()
+                                                For Each oForm As Form In Application.OpenForms
+                                                    If oForm.Visible AndAlso oForm.Text = "Save As" Then
+                                                        Dim oControls As New List(Of Control)
+                                                        Dim oAll As Action(Of Control) = Nothing
+                                                        oAll = Sub(c)
+                                                                   oControls.Add(c)
+                                                                   For Each oChild As Control In c.Controls
+                                                                       oAll(oChild)
+                                                                   Next
+                                                               End Sub
+                                                        oAll(oForm)
+                                                        oControls.OfType(Of ComboBox).First(Function(c) c.Text.EndsWith(".html")).Text = sFile
+                                                        oControls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                                                        Return True
+                                                    End If
+                                                Next
+                                                Return False
+                                            End Function), "The Save As window did not open")
+    End Sub
+
+    <Fact>
+    Public Sub SaveAutomatedTransferLogWritesTheTransferredItemsToAnHtmlFile()
+        Dim oSite As New SyncSite("savelog")
+        oSite.LocalFile("sent.txt", "up")
+        oSite.RemoteFile("fetched.txt", "down")
+        oSite.Save()
+        ClickToolbar(Function(f) f.tbSynchronize)
+        WaitScanned(oSite)
+        ContinueTransfer(oSite)
+        oSite.WaitEnded()
+
+        ' File > Save Automated Transfer Log, with the profile's tab in front.
+        Dim sHtml As String = Path.Combine(ProgramHost.LocalFolder("savelog-html"), "log.html")
+        Dim oDone As ManualResetEvent = SyncSite.Begin(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSaveLog.PerformClick())
+        SaveAs(sHtml)
+        Assert.True(oDone.WaitOne(30000))
+        Dim sLog As String = File.ReadAllText(sHtml)
+        Assert.Contains(oSite.ProfileDesc, sLog)
+        Assert.Contains("sent.txt", sLog)
+        Assert.Contains(oSite.RemotePath & "/fetched.txt", sLog)
+        Assert.Contains("Upload completed", sLog)
+        Assert.Contains("Download completed", sLog)
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
