@@ -447,13 +447,15 @@ Partial Public Class clsSynchronize
             Dim nCounter As Integer
 
             For nCounter = arLstQUF.Count - 1 To 0 Step -1
-                strSubFolderName = CType(arLstQUF(nCounter), String)
+                ' The queue holds local paths with "\" (the host's "/" too), so both sides are
+                ' compared in that form.
+                strSubFolderName = CType(arLstQUF(nCounter), String).Replace("/", "\")
                 ' Removes everything up to the root and one leading "\", then keeps the parent
                 ' folder. For root "C:\Data", "C:\Data\a\b\f.txt" becomes "a\b\f.txt" and "a\b" is
                 ' added. An entry with no "\" left, such as a file directly under the root, adds
                 ' nothing.
-                If strSubFolderName.IndexOf(m_szLocalRootFolder) >= 0 Then
-                    strSubFolderName = strSubFolderName.Substring(strSubFolderName.IndexOf(m_szLocalRootFolder) + m_szLocalRootFolder.Length)
+                If strSubFolderName.IndexOf(m_szLocalRootFolder.Replace("/", "\")) >= 0 Then
+                    strSubFolderName = strSubFolderName.Substring(strSubFolderName.IndexOf(m_szLocalRootFolder.Replace("/", "\")) + m_szLocalRootFolder.Length)
                     If strSubFolderName.StartsWith("\") Then
                         strSubFolderName = strSubFolderName.Substring(strSubFolderName.IndexOf("\") + 1)
                     End If

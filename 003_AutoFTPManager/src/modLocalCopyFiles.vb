@@ -32,9 +32,10 @@ Module modLocalCopyFiles
 
     ''' <summary>
     ''' A class passed ByVal reaches the shell as a pointer to this block. CharSet.Auto must match
-    ''' the DllImport so the strings suit the entry point chosen.
+    ''' the DllImport so the strings suit the entry point chosen. The fields have their natural
+    ''' alignment, the shell's layout in a 64-bit process (only 32-bit Windows packs it to 1).
     ''' </summary>
-    <StructLayout(LayoutKind.Sequential, Pack:=1, CharSet:=CharSet.Auto)> _
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)> _
     Private Class SHFILEOPSTRUCT
         Public hWnd As IntPtr ' must be IntPtr instead of int32 since at 64bit CLR, int32 may overflow
         <MarshalAs(UnmanagedType.U4)> Public wFunc As FO '  memory layout changed at 64bit CLR

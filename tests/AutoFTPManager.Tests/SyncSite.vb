@@ -108,6 +108,51 @@ Public Class SyncSite
         If Not Begin(oCommand).WaitOne(120000) Then Throw New TimeoutException("The command did not end: " & ProgramHost.TakeErrors())
     End Sub
 
+    ' Clicks a button of the main window's toolbar.
+    Public Shared Sub ClickToolbar(ByVal oButton As Func(Of frmMain, ToolBarButton))
+        Run(Sub() ProgramHost.CallPrivate(ModuleMain.gfrm_main, "toolbar1_ButtonClick", ModuleMain.gfrm_main.ToolBar1, New ToolBarButtonClickEventArgs(oButton(ModuleMain.gfrm_main))))
+    End Sub
+
+    ' Answers the next message of the program (frmAutoSizeMessage) with its Yes or No button.
+    Public Shared Sub Answer(ByVal bYes As Boolean)
+        ProgramHost.WhenShown(Of frmAutoSizeMessage)(Sub(f) DirectCast(If(bYes, f.btnYes, f.btnNo), Button).PerformClick())
+    End Sub
+
+    ' Waits until the condition holds.
+    Public Shared Sub WaitUntil(ByVal oCondition As Func(Of Boolean), ByVal sWhat As String, Optional ByVal iSeconds As Integer = 60)
+        Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
+        Do Until oCondition()
+            If Date.Now > dtEnd Then Throw New TimeoutException(sWhat & vbLf & ProgramHost.TakeErrors())
+            Thread.Sleep(50)
+        Loop
+    End Sub
+
+    ' The tab's Continue File Transfer button.
+    Public Sub [Continue]()
+        Run(Sub() ProgramHost.CallPrivate(Controls(), "btnsynch_Click", Nothing, EventArgs.Empty))
+    End Sub
+
+    ' Waits for the scan of the profile's tab to end with something to transfer: its Continue
+    ' button is enabled.
+    Public Sub WaitScanned()
+        WaitUntil(Function() ProgramHost.UI(Function() TabButton("btnsynch").Enabled), "The scan did not end: " & Comment())
+    End Sub
+
+    ' Writes the profile, starts its automated transfer from the toolbar and returns the tab's
+    ' queue once the scan has ended.
+    Public Function Scan() As List(Of String())
+        Save()
+        ClickToolbar(Function(f) f.tbSynchronize)
+        WaitEnded()
+        Return Queue()
+    End Function
+
+    ' Continues the scanned transfer and returns the comment it ended with.
+    Public Function Transfer() As String
+        [Continue]()
+        Return WaitEnded()
+    End Function
+
     ' A private field of the program's object (a WithEvents one is kept in "_" & its name).
     Public Shared Function Field(ByVal oOwner As Object, ByVal sName As String) As Object
         Dim oFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance

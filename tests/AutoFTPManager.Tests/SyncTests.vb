@@ -22,42 +22,19 @@ Public Class SyncTests
         Return oSite
     End Function
 
-    Private Shared Sub ClickToolbar(ByVal oButton As Func(Of frmMain, ToolBarButton))
-        SyncSite.Run(Sub() ProgramHost.CallPrivate(ModuleMain.gfrm_main, "toolbar1_ButtonClick", ModuleMain.gfrm_main.ToolBar1, New ToolBarButtonClickEventArgs(oButton(ModuleMain.gfrm_main))))
-    End Sub
-
-    ' Answers the next message of the program (frmAutoSizeMessage) with its Yes or No button.
-    Private Shared Sub Answer(ByVal bYes As Boolean)
-        ProgramHost.WhenShown(Of frmAutoSizeMessage)(Sub(f) DirectCast(If(bYes, f.btnYes, f.btnNo), Button).PerformClick())
-    End Sub
-
-    Private Shared Sub ContinueTransfer(ByVal oSite As SyncSite)
-        SyncSite.Run(Sub() ProgramHost.CallPrivate(oSite.Controls(), "btnsynch_Click", Nothing, EventArgs.Empty))
-    End Sub
-
-    ' Waits for the scan of the profile's tab to end: its Continue button is enabled.
-    Private Shared Sub WaitScanned(ByVal oSite As SyncSite)
-        Dim dtEnd As Date = Date.Now.AddSeconds(60)
-        Do
-            Thread.Sleep(200)
-            If ProgramHost.UI(Function() oSite.TabButton("btnsynch").Enabled) Then Return
-        Loop Until Date.Now > dtEnd
-        Throw New TimeoutException("The scan did not end: " & oSite.Comment() & vbLf & ProgramHost.TakeErrors())
-    End Sub
-
     <Fact>
     Public Sub AutomatedTransferFromToolbarMovesTheMissingAndOlderFilesBothWays()
         Dim oSite As SyncSite = DifferingSite("toolbar")
         oSite.Save()
 
-        ClickToolbar(Function(f) f.tbSynchronize)
-        WaitScanned(oSite)
+        SyncSite.ClickToolbar(Function(f) f.tbSynchronize)
+        oSite.WaitScanned()
         Dim oQueue As List(Of String()) = oSite.Queue()
         Assert.Equal(6, oQueue.Count)
         Assert.Contains(oQueue, Function(r) r(0).EndsWith("up.txt") AndAlso r(2) = "Upload")
         Assert.Contains(oQueue, Function(r) r(0).EndsWith("down.txt") AndAlso r(2) = "Download")
 
-        ContinueTransfer(oSite)
+        oSite.Continue()
         Assert.Equal("Automated Transfer Completed ", oSite.WaitEnded())
 
         Assert.Equal("local only", oSite.RemoteText("up.txt"))
@@ -78,18 +55,18 @@ Public Class SyncTests
         oSite.Profile.m_iRfNewer = 0
         oSite.Save()
         SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynch.PerformClick())
-        WaitScanned(oSite)
-        ContinueTransfer(oSite)
+        oSite.WaitScanned()
+        oSite.Continue()
         oSite.WaitEnded()
         oSite.LocalFile("second.txt", "second run")
 
         ' The earlier tab is closed (and no other); its transfer log would be lost, so the user may
         ' save it first.
         Dim oOthers As List(Of String) = SyncSite.AllTabs().FindAll(Function(t) Not oSite.Tabs().Contains(t))
-        Answer(False)
+        SyncSite.Answer(False)
         SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynch.PerformClick())
         ProgramHost.WaitAnswered()
-        WaitScanned(oSite)
+        oSite.WaitScanned()
         Dim oQueue As List(Of String()) = oSite.Queue()
         Assert.Single(oQueue)
         Assert.EndsWith("second.txt", oQueue(0)(0))
@@ -118,22 +95,13 @@ Public Class SyncTests
 
         ' A second preview replaces the first one's tab.
         oSite.LocalFile("second.txt", "second")
-        Answer(False)
+        SyncSite.Answer(False)
         SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynchPreview.PerformClick())
         ProgramHost.WaitAnswered()
         oSite.WaitEnded()
         Assert.Equal({oSite.ProfileDesc & " [Preview Automated Transfer]"}, oSite.Tabs())
         Assert.Equal(7, oSite.Queue().Count)
         Assert.Equal("", ProgramHost.TakeErrors())
-    End Sub
-
-    ' Waits until the condition holds.
-    Private Shared Sub WaitUntil(ByVal oCondition As Func(Of Boolean), ByVal sWhat As String, Optional ByVal iSeconds As Integer = 60)
-        Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
-        Do Until oCondition()
-            If Date.Now > dtEnd Then Throw New TimeoutException(sWhat & vbLf & ProgramHost.TakeErrors())
-            Thread.Sleep(50)
-        Loop
     End Sub
 
     ' A file big enough that a transfer of it can be stopped halfway (noise, the given MB).
@@ -178,23 +146,23 @@ Public Class SyncTests
         Dim sFile As String = Path.Combine(oSite.Local, "big.bin")
         BigFile(sFile, 64)
         oSite.Save()
-        ClickToolbar(Function(f) f.tbSynchronize)
-        WaitScanned(oSite)
-        ContinueTransfer(oSite)
+        SyncSite.ClickToolbar(Function(f) f.tbSynchronize)
+        oSite.WaitScanned()
+        oSite.Continue()
         ' Safe transfer (on by default) sends the file under a passing name first.
         Dim sPart As String = Path.Combine(oSite.Remote, "big.bin$SafeTransfer$")
-        WaitUntil(Function() File.Exists(sPart) AndAlso New FileInfo(sPart).Length > 0, "The upload did not start")
+        SyncSite.WaitUntil(Function() File.Exists(sPart) AndAlso New FileInfo(sPart).Length > 0, "The upload did not start")
 
-        Answer(True)
+        SyncSite.Answer(True)
         SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsStop.PerformClick())
         ProgramHost.WaitAnswered()
         Assert.Equal("Operation Stopped", oSite.WaitEnded())
         Assert.InRange(MarkPart(sPart), 1, New FileInfo(sFile).Length - 1)
 
-        Answer(False)
-        ClickToolbar(Function(f) f.tbSynchronize)
-        WaitScanned(oSite)
-        ContinueTransfer(oSite)
+        SyncSite.Answer(False)
+        SyncSite.ClickToolbar(Function(f) f.tbSynchronize)
+        oSite.WaitScanned()
+        oSite.Continue()
         Assert.Equal("Automated Transfer Completed ", oSite.WaitEnded())
         Assert.True(IsResumedCopy(sFile, Path.Combine(oSite.Remote, "big.bin")))
         Assert.False(File.Exists(sPart))
@@ -212,22 +180,22 @@ Public Class SyncTests
         oSite.Profile.m_actionrule = AFMProfileFunctions.modProfile.eActionRules.SIZE
         oSite.Profile.m_irsize = 3
         oSite.Save()
-        ClickToolbar(Function(f) f.tbSynchronize)
-        WaitScanned(oSite)
-        ContinueTransfer(oSite)
+        SyncSite.ClickToolbar(Function(f) f.tbSynchronize)
+        oSite.WaitScanned()
+        oSite.Continue()
         Dim sPart As String = Path.Combine(oSite.Local, "big.bin")
-        WaitUntil(Function() File.Exists(sPart) AndAlso New FileInfo(sPart).Length > 0, "The download did not start")
+        SyncSite.WaitUntil(Function() File.Exists(sPart) AndAlso New FileInfo(sPart).Length > 0, "The download did not start")
 
-        Answer(True)
+        SyncSite.Answer(True)
         SyncSite.Run(Sub() ProgramHost.CallPrivate(oSite.Controls(), "btnStopSynch_Click", Nothing, EventArgs.Empty))
         ProgramHost.WaitAnswered()
         Assert.Equal("Operation Stopped", oSite.WaitEnded())
         Assert.InRange(MarkPart(sPart), 1, New FileInfo(sFile).Length - 1)
 
-        Answer(False)
-        ClickToolbar(Function(f) f.tbSynchronize)
-        WaitScanned(oSite)
-        ContinueTransfer(oSite)
+        SyncSite.Answer(False)
+        SyncSite.ClickToolbar(Function(f) f.tbSynchronize)
+        oSite.WaitScanned()
+        oSite.Continue()
         Assert.Equal("Automated Transfer Completed ", oSite.WaitEnded())
         Assert.True(IsResumedCopy(sFile, sPart))
         Assert.Equal("", ProgramHost.TakeErrors())
@@ -262,7 +230,7 @@ Public Class SyncTests
         ProgramHost.WhenShown(Of FrmFilesComparator)(Sub(f) oForm = f)
         Dim oDone As ManualResetEvent = SyncSite.Begin(Sub() ModuleMain.gfrm_main.mnuToolsComparator.PerformClick())
         ProgramHost.WaitAnswered()
-        WaitUntil(Function() ProgramHost.UI(Function() Not oForm.Label1.Visible), "The comparison did not end")
+        SyncSite.WaitUntil(Function() ProgramHost.UI(Function() Not oForm.Label1.Visible), "The comparison did not end")
 
         Assert.Equal({"lsub|" & oSite.Local, "up.txt|" & oSite.Local & "|icon"}, Rows(oForm, "LvLName"))
         Assert.Equal({"down.txt|" & oSite.RemotePath & "|icon", "rsub|" & oSite.RemotePath}, Rows(oForm, "lvRname"))
@@ -293,7 +261,7 @@ Public Class SyncTests
         Environment.SetEnvironmentVariable("PATH", sBin & ":" & sPath)
         Try
             SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuViewErrorLog.PerformClick())
-            WaitUntil(Function() File.Exists(Path.Combine(sBin, "file")), "notepad did not run")
+            SyncSite.WaitUntil(Function() File.Exists(Path.Combine(sBin, "file")), "notepad did not run")
         Finally
             Environment.SetEnvironmentVariable("PATH", sPath)
         End Try
@@ -304,12 +272,12 @@ Public Class SyncTests
         Assert.False(File.Exists(sLog))
 
         ' Edit > Clear All Logs, once the user agrees.
-        Answer(False)
+        SyncSite.Answer(False)
         SyncSite.Run(Sub() ModuleMain.gfrm_main.mnuFileProfActionsSynchPreview.PerformClick())
         ProgramHost.WaitAnswered()
         oSite.WaitEnded()
         Assert.True(File.Exists(sLog))
-        Answer(True)
+        SyncSite.Answer(True)
         SyncSite.Run(Sub() ModuleMain.gfrm_main.MenuItem35.PerformClick())
         ProgramHost.WaitAnswered()
         Assert.False(File.Exists(sLog))
@@ -319,7 +287,7 @@ Public Class SyncTests
     ' Answers the open Save As window (Mono's file dialog) with the given file: its file name box
     ' (the box that holds the proposed name) takes it, and its Save button is pressed.
     Private Shared Sub SaveAs(ByVal sFile As String)
-        WaitUntil(Function() ProgramHost.UI(Function()
+        SyncSite.WaitUntil(Function() ProgramHost.UI(Function()
                                                 For Each oForm As Form In Application.OpenForms
                                                     If oForm.Visible AndAlso oForm.Text = "Save As" Then
                                                         Dim oControls As New List(Of Control)
@@ -346,9 +314,9 @@ Public Class SyncTests
         oSite.LocalFile("sent.txt", "up")
         oSite.RemoteFile("fetched.txt", "down")
         oSite.Save()
-        ClickToolbar(Function(f) f.tbSynchronize)
-        WaitScanned(oSite)
-        ContinueTransfer(oSite)
+        SyncSite.ClickToolbar(Function(f) f.tbSynchronize)
+        oSite.WaitScanned()
+        oSite.Continue()
         oSite.WaitEnded()
 
         ' File > Save Automated Transfer Log, with the profile's tab in front.
