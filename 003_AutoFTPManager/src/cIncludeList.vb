@@ -83,7 +83,8 @@ Public Class cIncludeList
                             ReDim Preserve GetRemoteIncludeList(UBound(GetRemoteIncludeList) + 1)
                         End If
                     End If
-                    GetRemoteIncludeList(UBound(GetRemoteIncludeList)) = rec.m_sPathOrDesc
+                    ' Set through the array: the name with an argument list calls the function.
+                    GetRemoteIncludeList.SetValue(rec.m_sPathOrDesc, UBound(GetRemoteIncludeList))
                 End If
             Next i
         Else
@@ -108,7 +109,8 @@ Public Class cIncludeList
                             ReDim Preserve GetLocalFileIncludeList(UBound(GetLocalFileIncludeList) + 1)
                         End If
                     End If
-                    GetLocalFileIncludeList(UBound(GetLocalFileIncludeList)) = rec.m_sPathOrDesc
+                    ' Set through the array: the name with an argument list calls the function.
+                    GetLocalFileIncludeList.SetValue(rec.m_sPathOrDesc, UBound(GetLocalFileIncludeList))
                 End If
             Next i
         Else
@@ -134,7 +136,8 @@ Public Class cIncludeList
                             ReDim Preserve GetExtensionIncludeList(UBound(GetExtensionIncludeList) + 1)
                         End If
                     End If
-                    GetExtensionIncludeList(UBound(GetExtensionIncludeList)) = rec.m_sName
+                    ' Set through the array: the name with an argument list calls the function.
+                    GetExtensionIncludeList.SetValue(rec.m_sName, UBound(GetExtensionIncludeList))
                 End If
             Next i
         Else

@@ -446,9 +446,10 @@ Partial Public Class clsSynchronize
 
         Dim szFileName, szLocalFileName As String
 
-        ' Lowercased so that comparisons against the lowercased path ignore case.
+        ' Lowercased so that comparisons against the lowercased path ignore case, and with "\"
+        ' for the host's "/" (the paths below take that form).
         For i = 0 To arLocalIgnoreList.Length - 1
-            arLocalIgnoreList(i) = arLocalIgnoreList(i).ToLower
+            arLocalIgnoreList(i) = arLocalIgnoreList(i).ToLower.Replace("/", "\")
         Next
 
         i = 0
@@ -487,10 +488,10 @@ Partial Public Class clsSynchronize
         i = 0
         Do While i <= arLstReplaceUpload.Count - 1
             ' Replace-upload entries are compared as stored, without the remote-to-local mapping
-            ' used above.
+            ' used above (but for the separator).
             szLocalFileName = CStr(arLstReplaceUpload(i))
 
-            If Array.IndexOf(arLocalIgnoreList, szLocalFileName.ToLower) <> -1 Then
+            If Array.IndexOf(arLocalIgnoreList, szLocalFileName.ToLower.Replace("/", "\")) <> -1 Then
 
                 arLstReplaceUpload.RemoveAt(i)
                 i = i - 1

@@ -419,7 +419,8 @@ Partial Public Class clsSynchronize
             szFileName = szFileName.Replace("/", "\")
         End If
         For i = 0 To szArFileList.Length - 1
-            If (szFileName.ToLower = szArFileList(i).ToLower) Then ''check if the main file is specified to be downloaded
+            ' Compared with "\" for "/" on both sides: a local path may hold the host's "/".
+            If (szFileName.ToLower.Replace("/", "\") = szArFileList(i).ToLower.Replace("/", "\")) Then ''check if the main file is specified to be downloaded
                 Return True
             End If
         Next

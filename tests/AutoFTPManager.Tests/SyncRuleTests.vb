@@ -66,4 +66,75 @@ Public Class SyncRuleTests
         Assert.Equal("both", oSite.RemoteText("both.txt"))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    <Fact>
+    Public Sub UploadAndDeleteAndDownloadAndDeleteMoveTheFilesOnlyOnOneSide()
+        Dim oSite As New SyncSite("move")
+        oSite.Profile.m_iRfnp = 18
+        oSite.Profile.m_iLfnp = 17
+        oSite.LocalFile("moveup.txt", "to the server")
+        oSite.RemoteFile("movedown.txt", "to this machine")
+
+        Assert.Equal({"movedown.txt|File not found on Local|Download and delete remote file",
+                      "moveup.txt|File not found on Remote|Upload and delete local file"}, Rows(oSite, oSite.Scan()))
+        Assert.Equal("Automated Transfer Completed ", oSite.Transfer())
+        Assert.Equal("to the server", oSite.RemoteText("moveup.txt"))
+        Assert.Null(oSite.LocalText("moveup.txt"))
+        Assert.Equal("to this machine", oSite.LocalText("movedown.txt"))
+        Assert.Null(oSite.RemoteText("movedown.txt"))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub IgnoreListKeepsItsFilesAndExtensionsOutOfTheTransfer()
+        Dim oSite As New SyncSite("ignore")
+        oSite.LocalFile("secret.txt", "local, ignored")
+        oSite.LocalFile("keep.txt", "local")
+        oSite.LocalFile("scratch.tmp", "local, ignored by extension")
+        oSite.RemoteFile("private.txt", "remote, ignored")
+        oSite.RemoteFile("fetch.txt", "remote")
+        oSite.RemoteFile("cache.tmp", "remote, ignored by extension")
+        oSite.Profile.m_oIgnoreList.Add(SyncSite.ListEntry("secret.txt", IgnoreType.FILE, oSite.Local & "\secret.txt", True))
+        oSite.Profile.m_oIgnoreList.Add(SyncSite.ListEntry("private.txt", IgnoreType.FILE, oSite.RemotePath & "/private.txt", False))
+        oSite.Profile.m_oIgnoreList.Add(SyncSite.ListEntry(".tmp", IgnoreType.EXTENSION, "TMP File", True))
+
+        Assert.Equal({"fetch.txt|File not found on Local|Download", "keep.txt|File not found on Remote|Upload"}, Rows(oSite, oSite.Scan()))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub IncludeListOfExtensionsTransfersOnlyThoseAndTheFilesNamedInIt()
+        Dim oSite As New SyncSite("include")
+        oSite.LocalFile("page.htm", "local")
+        oSite.LocalFile("notes.txt", "local, not included")
+        oSite.LocalFile("named.txt", "local, named in the list")
+        oSite.RemoteFile("index.htm", "remote")
+        oSite.RemoteFile("readme.txt", "remote, not included")
+        oSite.Profile.m_oIncludeList.Add(SyncSite.ListEntry(".htm", IgnoreType.EXTENSION, "HTML Document", True))
+        oSite.Profile.m_oIncludeList.Add(SyncSite.ListEntry("named.txt", IgnoreType.FILE, oSite.Local & "\named.txt", True))
+
+        Dim oRows As List(Of String) = Rows(oSite, oSite.Scan())
+        Assert.Contains("page.htm|File not found on Remote|Upload", oRows)
+        Assert.Contains("index.htm|File not found on Local|Download", oRows)
+        Assert.Contains("named.txt|File not found on Remote|Upload", oRows)
+        Assert.DoesNotContain(oRows, Function(r) r.StartsWith("notes.txt") OrElse r.StartsWith("readme.txt"))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub TimeZoneOffsetOfTheProfileIsAllowedForWhenComparingTimes()
+        Dim oSite As New SyncSite("timezone")
+        ' The server's clock runs two hours ahead: its copy written at the same moment reads two
+        ' hours later.
+        oSite.LocalFile("same.txt", "same", 1)
+        oSite.RemoteFile("same.txt", "same", 1 - 2 / 24)
+        oSite.LocalFile("older.txt", "older here", 1)
+        oSite.RemoteFile("older.txt", "newer there", 1 - 3 / 24)
+        oSite.Profile.m_bChangeModificationTimeAfterUpload = True
+        oSite.Profile.m_iTimeZonetype = TimeZonetype.User
+        oSite.Profile.m_iTimeZoneDifference = 120
+
+        Assert.Equal({"older.txt|File found, Remote file is newer than Local file|Download"}, Rows(oSite, oSite.Scan()))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class

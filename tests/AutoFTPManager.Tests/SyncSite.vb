@@ -44,6 +44,18 @@ Public Class SyncSite
         Profile.m_iTimeZonetype = -1
     End Sub
 
+    ' An entry of the profile's ignore or include list, as the profile forms make it: a file by
+    ' its full path on its side (on this side the local folder and "\" and the name, as the forms'
+    ' local tree joins them), an extension by its name.
+    Public Shared Function ListEntry(ByVal sName As String, ByVal eType As IgnoreType, ByVal sPathOrDesc As String, ByVal bLocal As Boolean) As udtIgnoreRec
+        Dim oEntry As udtIgnoreRec
+        oEntry.m_sName = sName
+        oEntry.m_iType = eType
+        oEntry.m_sPathOrDesc = sPathOrDesc
+        oEntry.m_bIsLocal = bLocal
+        Return oEntry
+    End Function
+
     ' A file of the given text on one side, last written the given days before the start of the
     ' current hour (a whole minute, so that two sides written alike compare equal).
     Public Sub LocalFile(ByVal sRelative As String, ByVal sText As String, Optional ByVal dDaysAgo As Double = 0)
