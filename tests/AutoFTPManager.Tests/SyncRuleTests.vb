@@ -137,4 +137,59 @@ Public Class SyncRuleTests
         Assert.Equal({"older.txt|File found, Remote file is newer than Local file|Download"}, Rows(oSite, oSite.Scan()))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    ' Answers the per-item question of the transfer (frmCustomMsgbox, shown by the transfer's
+    ' thread, one window asked again for each item) about the given item.
+    Private Shared Sub AnswerItem(ByVal sItem As String, ByVal bYes As Boolean)
+        SyncSite.WaitUntil(Function() ProgramHost.UI(Function()
+                                                         For Each oForm As Form In Application.OpenForms
+                                                             Dim oAsk As frmCustomMsgbox = TryCast(oForm, frmCustomMsgbox)
+                                                             If oAsk IsNot Nothing AndAlso oAsk.Visible AndAlso oAsk.lblItem.Text = sItem Then
+                                                                 DirectCast(If(bYes, oAsk.btnYes, oAsk.btnNo), Button).PerformClick()
+                                                                 Return True
+                                                             End If
+                                                         Next
+                                                         Return False
+                                                     End Function), "Not asked about " & sItem)
+    End Sub
+
+    <Fact>
+    Public Sub ReplaceWithConfirmationAsksForEachFileAndLeavesOutTheRefusedOnes()
+        Dim oSite As New SyncSite("confirm")
+        ' Code 2 of the action table: replace the older remote copy once the user agrees (a
+        ' profile record can hold it; the profile forms offer the codes that do not ask).
+        oSite.Profile.m_iLfNewer = 2
+        oSite.LocalFile("first.txt", "local newer", 0)
+        oSite.RemoteFile("first.txt", "remote older", 3)
+        oSite.LocalFile("second.txt", "local newer", 0)
+        oSite.RemoteFile("second.txt", "remote older", 3)
+        oSite.Save()
+
+        SyncSite.ClickToolbar(Function(f) f.tbSynchronize)
+        AnswerItem(oSite.RemotePath & "/first.txt", False)
+        AnswerItem(oSite.RemotePath & "/second.txt", True)
+        oSite.WaitEnded()
+        Assert.Equal({"second.txt|File found, Remote file is older than Local file|Upload"}, Rows(oSite, oSite.Queue()))
+        Assert.Equal("Automated Transfer Completed ", oSite.Transfer())
+        Assert.Equal("remote older", oSite.RemoteText("first.txt"))
+        Assert.Equal("local newer", oSite.RemoteText("second.txt"))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
+    <Fact>
+    Public Sub UnregisteredCopyRunsTheFirstAutomatedTransferProfileOnly()
+        Dim oSecond As New SyncSite("second")
+        oSecond.LocalFile("waits.txt", "not sent")
+        oSecond.Save()
+        Dim oFirst As New SyncSite("first")
+        oFirst.Save()
+
+        ' The second profile of the pane is chosen: Synchronize does nothing for it.
+        ProgramHost.UI(Sub() ModuleMain.gfrm_main.trvProfiles.SelectedNode = ModuleMain.gfrm_main.trvProfiles.Nodes(1).Nodes(1))
+        SyncSite.ClickToolbar(Function(f) f.tbSynchronize)
+        Assert.Empty(oSecond.Tabs())
+        Assert.False(ProgramHost.UI(Function() ModuleMain.gfrm_main.objMainSynchThread.isProfileOpearting(oSecond.ProfileName)))
+        Assert.Null(oSecond.RemoteText("waits.txt"))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
