@@ -296,7 +296,8 @@ Public Class clsSynchThreading
                         ' The mutex is taken once the thread has ended, and held across
                         ' removeThread, which takes no lock of its own, so callers must hold it
                         ' while the array is rebuilt. (The thread may be waiting for it: Mono does
-                        ' not abort a thread out of a mutex wait.)
+                        ' not abort a thread out of a mutex wait, so the abort may come once it
+                        ' holds the mutex.)
                         frmMain.arUdtSynch(y).lTotalLength = -1
 
                         frmMain.arUdtSynch(y).lblProgress.Visible = False
@@ -308,7 +309,11 @@ Public Class clsSynchThreading
                         frmMain.arUdtSynch(y).lblTextProgress = Nothing
                         frmMain.arUdtSynch(y).threadSynch.Abort()
                         frmMain.arUdtSynch(y).threadSynch.Join()
-                        frmMain.oSynchMutex.WaitOne()
+                        Try
+                            frmMain.oSynchMutex.WaitOne()
+                        Catch ex As AbandonedMutexException
+                            ' The stopped thread ended inside the lock; it is this thread's now.
+                        End Try
                         removeThread(szProfile, False)
 
                         'Implemented for Bug Id = 504
