@@ -123,9 +123,7 @@ Public Class FrmFilesComparator
         objProfile = ProfileRead(szProfile)
         m_hDefIcon = getDefaultIcon(False)
 
-        If objProfile.m_bInclSubFol Then
-            m_threadCompare = New System.Threading.Thread(AddressOf ExamineLocalAndRemoteContents)
-        End If
+        m_threadCompare = New System.Threading.Thread(AddressOf ExamineLocalAndRemoteContents)
         wrapLabel(lblLName, szLTitle & objProfile.m_sLocalFolder)
         wrapLabel(lblRName, szRTitle & objProfile.m_sRemoteFolder)
         lblLDate.Text = lblLName.Text
@@ -599,6 +597,12 @@ Public Class FrmFilesComparator
         Dim fNSplit As Integer
         Dim exten As String
         Dim picdef As Icon
+        ' The comparison runs on its own thread; the lists and their images are filled on the
+        ' window's thread (Mono's controls are safe only on the thread that made them).
+        If InvokeRequired Then
+            Dim oList As ListView = lv
+            Return Invoke(New Func(Of Object)(Function() addItemToListView(oList, szName, szPath, bFolder, iCompareByName, bRemote)))
+        End If
         If bFolder = True Then
             For m = 0 To lv.Items.Count - 1
                 If iCompareByName = 1 Then
@@ -607,7 +611,7 @@ Public Class FrmFilesComparator
                     ' "C:\Data\sub" gives "c:\data\sub\deep", which starts with "c:\data\sub", so
                     ' it is skipped.
                     If szPath.ToLower <> lv.Items(m).SubItems(1).Text.ToLower _
-                    And (szPath & "\" & szName).ToLower.StartsWith(lv.Items(m).SubItems(1).Text.ToLower & "\" & lv.Items(m).SubItems(0).Text.ToLower) Then
+                    And (szPath & IO.Path.DirectorySeparatorChar & szName).ToLower.StartsWith(lv.Items(m).SubItems(1).Text.ToLower & IO.Path.DirectorySeparatorChar & lv.Items(m).SubItems(0).Text.ToLower) Then
                         Exit Function
                     End If
                 Else
@@ -634,7 +638,7 @@ Public Class FrmFilesComparator
                     Else
                         ' A file inside an already listed folder is skipped. With "sub" listed at
                         ' "C:\Data", the file "x.txt" at "C:\Data\sub" is not added.
-                        If (szPath & "\" & szName).ToLower.StartsWith(lv.Items(m).SubItems(1).Text.ToLower & "\" & lv.Items(m).SubItems(0).Text.ToLower) Then
+                        If (szPath & IO.Path.DirectorySeparatorChar & szName).ToLower.StartsWith(lv.Items(m).SubItems(1).Text.ToLower & IO.Path.DirectorySeparatorChar & lv.Items(m).SubItems(0).Text.ToLower) Then
                             Exit Function
                         End If
                     End If
@@ -1049,6 +1053,7 @@ Public Class FrmFilesComparator
     ''' Hiding Label1 marks the scan as finished for OnClosing.
     ''' </summary>
     Private Function afterEndOfProcess()
+        If InvokeRequired Then Return Invoke(New Func(Of Object)(AddressOf afterEndOfProcess))
         Try
             sortAllListviews()
             LnkLblAbort.Visible = False
