@@ -633,7 +633,7 @@ Public Class FileManagerTests
         Next
         Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
         Environment.SetEnvironmentVariable("PATH", sBin & ":" & sPath)
-        Dim oFM As cFMControls = H.OpenOnNewFolders("open", sLocal, sRemote)
+        Dim oFM As cFMControls = H.OpenOnNewFolders("openwith", sLocal, sRemote)
         Try
             Dim oLocal As ListView = H.LocalList(oFM), oRemote As ListView = H.RemoteList(oFM)
             Dim Opened = Function(iLines As Integer) As String()
@@ -656,7 +656,7 @@ Public Class FileManagerTests
             Assert.Equal("remote r", File.ReadAllText(sTemp))
             Assert.Equal("notepad " & sTemp, Opened(3).Last())
             H.Menu(oFM, "cmnuROpenWith")
-            Assert.Equal("xdg-open ftp://ftptest:ftptest@127.0.0.1/j-filemgr-open/r.txt", Opened(4).Last())
+            Assert.Equal("xdg-open ftp://ftptest:ftptest@127.0.0.1/j-filemgr-openwith/r.txt", Opened(4).Last())
         Finally
             H.Close(oFM)
             Environment.SetEnvironmentVariable("PATH", sPath)

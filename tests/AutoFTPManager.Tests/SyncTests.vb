@@ -174,7 +174,7 @@ Public Class SyncTests
     Public Sub StopOnTheTabEndsTheDownloadAndTheNextRunResumesIt()
         Dim oSite As New SyncSite("stopdown")
         Dim sFile As String = Path.Combine(oSite.Remote, "big.bin")
-        BigFile(sFile, 192)
+        BigFile(sFile, 64)
         ' The part left by the stop is newer than the remote file, so it is the size rule (the
         ' larger remote file replaces the smaller local one) that brings the download back.
         oSite.Profile.m_actionrule = AFMProfileFunctions.modProfile.eActionRules.SIZE
