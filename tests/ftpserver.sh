@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # Starts a throw-away vsftpd on 127.0.0.1 for the tests and the tries (needs root): user
 # ${FTP_TEST_USER:-ftptest}, password ${FTP_TEST_PASS:-ftptest}, home ${FTP_TEST_DIR:-/tmp/ftptest},
-# port ${FTP_TEST_PORT:-2121}, passive mode, at most 16 MB/s a transfer (so that a test can stop one
+# port ${FTP_TEST_PORT:-2121}, passive mode, at most 4 MB/s a transfer (so that a test can stop one
 # midway). Does nothing when the port already answers.
 set -euo pipefail
 USER_NAME="${FTP_TEST_USER:-ftptest}"; PASS="${FTP_TEST_PASS:-ftptest}"
@@ -34,7 +34,7 @@ seccomp_sandbox=NO
 secure_chroot_dir=/var/run/vsftpd/empty
 pam_service_name=vsftpd
 use_localtime=NO
-local_max_rate=16000000
+local_max_rate=4000000
 CONF
 vsftpd "$CONF"
 for i in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$PORT") 2>/dev/null && exit 0; sleep 0.1; done
