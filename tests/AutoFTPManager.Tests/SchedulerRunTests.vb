@@ -87,8 +87,13 @@ Public Class SchedulerRunTests
         Using oProgram As New SeededProgram({}, {})
             Dim sMain As String = oProgram.WaitForWindow("^Auto FTP Manager - UNREGISTERED$")
             Assert.NotNull(sMain)
-            Desktop.XDoTool("mousemove --window " & sMain & " 161 8 click 1")
-            Dim sMenu As String = oProgram.WaitForWindow("^Menu PopUp$", 10)
+            ' The Schedule menu; a click that comes before the new window takes input is given again.
+            Dim sMenu As String = Nothing
+            For iTry As Integer = 1 To 3
+                Desktop.XDoTool("mousemove --window " & sMain & " 161 8 click 1")
+                sMenu = oProgram.WaitForWindow("^Menu PopUp$", 10)
+                If sMenu IsNot Nothing Then Exit For
+            Next
             Assert.NotNull(sMenu)
             Desktop.XDoTool("mousemove --window " & sMenu & " 20 10 click 1")
             Assert.NotNull(oProgram.WaitForWindow("^A task needs an automated transfer profile", 10))
