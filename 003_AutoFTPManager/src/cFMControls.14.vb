@@ -428,9 +428,6 @@ Partial Public Class cFMControls
 
 
     Private Sub cmbRemote_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbRemote.SelectedIndexChanged
-        ' A transfer thread's refresh runs on the thread that made the lists (Mono's controls are
-        ' safe only there).
-        If InvokeRequired Then Invoke(New EventHandler(AddressOf cmbRemote_SelectedIndexChanged), sender, e) : Return
         Call m_llblRemoteListHide.Show()
         If cmbRemote.Items.Count = 0 Then
             Call m_llblRemoteListHide.Hide()

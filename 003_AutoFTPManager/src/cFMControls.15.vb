@@ -349,9 +349,6 @@ Partial Public Class cFMControls
     End Sub
 
     Private Sub cmbLocal_SelectedIndexChanged(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs) Handles cmbLocal.SelectedIndexChanged
-        ' A transfer thread's refresh runs on the thread that made the lists (Mono's controls are
-        ' safe only there).
-        If InvokeRequired Then Invoke(New EventHandler(AddressOf cmbLocal_SelectedIndexChanged), sender, e) : Return
         If bdropdown = False Then
             Try
                 Dim szPath As String
