@@ -7,7 +7,8 @@ Imports AutoFTPManager.AFMProfileFunctions
 ' of its own, started as a new user starts it over profiles, tasks and backups written beforehand.
 Public Class SchedulerRunTests
 
-    ' A minute at least 40 seconds ahead (the schedule is first checked a minute after the start).
+    ' A minute at least 40 seconds ahead (the schedule is first checked a minute after the start);
+    ' a task falls due when less than two seconds are left to it.
     Private Shared Function DueMinute() As Date
         Dim dt As Date = Now.AddSeconds(40)
         Return New Date(dt.Year, dt.Month, dt.Day, dt.Hour, dt.Minute, 0).AddMinutes(1)
@@ -34,7 +35,7 @@ Public Class SchedulerRunTests
             Assert.NotNull(oProgram.WaitForWindow("^Auto FTP Manager - UNREGISTERED$"))
             Dim sTask() As String = oProgram.WaitForTask(1, Function(s) s(12) <> "0" AndAlso s(12) <> "1", 150)
             Assert.Equal({"1", "j-sched due", "1", "1", "1"}, sTask.Take(5))
-            Assert.InRange(Stamp(sTask(8)), dtDue, dtDue.AddSeconds(75))
+            Assert.InRange(Stamp(sTask(8)), dtDue.AddSeconds(-2), dtDue.AddSeconds(75))
             Assert.Equal({"NoLaunch", "NoLaunch", "NoLaunch", "2"}, sTask.Skip(9))
             Assert.Contains("Start of log for automated transfer operations", File.ReadAllText(Path.Combine(oProgram.Folder, "ErrorLog", "j-sched due error.log")))
             Assert.Null(oProgram.WaitForWindow("Error Report", 1))
@@ -55,7 +56,7 @@ Public Class SchedulerRunTests
             Assert.NotNull(oProgram.WaitForWindow("^Auto FTP Manager - UNREGISTERED$"))
             Dim sTask() As String = oProgram.WaitForTask(1, Function(s) s(12) <> "0" AndAlso s(12) <> "1", 150)
             Assert.Equal({"1", "jsbak", "2", "1", "1"}, sTask.Take(5))
-            Assert.InRange(Stamp(sTask(8)), dtDue, dtDue.AddSeconds(75))
+            Assert.InRange(Stamp(sTask(8)), dtDue.AddSeconds(-2), dtDue.AddSeconds(75))
             Assert.Equal({"NoLaunch", "NoLaunch", "NoLaunch", "2"}, sTask.Skip(9))
             Dim sLines() As String = File.ReadAllLines(Path.Combine(oProgram.Folder, "backupinfo.bkf"))
             Assert.Equal(sBackup.Length * 2, sLines.Length)
