@@ -473,6 +473,8 @@ Public Class FileManagerTests
             H.Menu(gfrm_main, "mnuEditCopy")
             H.SelectItems(oFM, oRemote)
             H.Menu(gfrm_main, "mnuEditPaste")
+            ' The paste's transfer may start a moment after the click.
+            SyncSite.WaitUntil(Function() File.Exists(Path.Combine(sRemote, "lsub", "c.txt")), "The paste sent nothing")
             H.WaitTransfer(oFM)
             Assert.Equal("local a", File.ReadAllText(Path.Combine(sRemote, "a.txt")))
             Assert.Equal("local c", File.ReadAllText(Path.Combine(sRemote, "lsub", "c.txt")))
@@ -481,6 +483,7 @@ Public Class FileManagerTests
             H.Menu(oFM, "CMnuRtClicklvItemRemCopy")
             H.SelectItems(oFM, oLocal)
             H.Menu(oFM, "CMnuRtClicklvItemLocPaste")
+            SyncSite.WaitUntil(Function() File.Exists(Path.Combine(sLocal, "r.txt")), "The paste fetched nothing")
             H.WaitTransfer(oFM)
             Assert.Equal("remote r", File.ReadAllText(Path.Combine(sLocal, "r.txt")))
             Assert.Contains("r.txt", H.Names(oLocal))
