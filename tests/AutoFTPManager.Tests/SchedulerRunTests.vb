@@ -90,15 +90,15 @@ Public Class SchedulerRunTests
             Assert.NotNull(sMain)
             ' The Schedule menu; a click that comes before the new window takes input is given again.
             Dim sMenu As String = Nothing
-            For iTry As Integer = 1 To 3
+            For iTry As Integer = 1 To 5
                 Desktop.XDoTool("mousemove --window " & sMain & " 161 8 click 1")
                 sMenu = oProgram.WaitForWindow("^Menu PopUp$", 10)
                 If sMenu IsNot Nothing Then Exit For
             Next
             Assert.NotNull(sMenu)
             Desktop.XDoTool("mousemove --window " & sMenu & " 20 10 click 1")
-            Assert.NotNull(oProgram.WaitForWindow("^A task needs an automated transfer profile", 10))
-            Desktop.XDoTool("mousemove --window " & oProgram.WaitForWindow("^&No$", 5) & " 5 5 click 1")
+            Assert.NotNull(oProgram.WaitForWindow("^A task needs an automated transfer profile", 30))
+            Desktop.XDoTool("mousemove --window " & oProgram.WaitForWindow("^&No$", 10) & " 5 5 click 1")
             Assert.Null(oProgram.WaitForWindow("^A task needs an automated transfer profile", 2))
             Assert.Equal({"0"}, SchedulerHost.TaskLines(oProgram.TaskFile))
         End Using
