@@ -32,28 +32,7 @@ Public NotInheritable Class FileManagerHost
     ' unregistered copy opens a file manager on the first automated transfer profile only
     ' (frmMain.CheckForLimit), so its node goes first.
     Public Shared Function NewProfile(ByVal sDesc As String, ByVal sLocal As String, ByVal sRemote As String, Optional ByVal sPassword As String = ProgramHost.FtpPassword) As String
-        ProgramHost.Start()
-        Return ProgramHost.UI(Function()
-                                  Dim oRec As New udtProfileRec
-                                  oRec.m_sProfileDesc = sDesc
-                                  oRec.m_sHostName = ProgramHost.FtpHost
-                                  oRec.m_iServerPort = ProgramHost.FtpPort
-                                  oRec.m_sUserName = ProgramHost.FtpUser
-                                  oRec.m_sPassWord = sPassword
-                                  oRec.m_sLocalFolder = sLocal
-                                  oRec.m_sRemoteFolder = sRemote
-                                  oRec.m_bInclSubFol = True
-                                  oRec.m_iOperTimeout = 60
-                                  oRec.m_iDataTimeout = 60
-                                  oRec.m_iLoginRetries = 1
-                                  oRec.m_oIgnoreList = New cIgnoreList
-                                  oRec.m_oIncludeList = New cIncludeList
-                                  Dim sName As String = ProfileWrite(oRec)
-                                  gfrm_main.trvProfiles.Nodes.Item(1).Nodes.Insert(0, New TreeNode(sName, 2, 2))
-                                  CallPrivate(gfrm_main, "AddSubItemsToProfileLV", DirectCast(Field(gfrm_main, "lstProfile"), ListView).Items.Add(sName, 0))
-                                  BuildProfRedirectHash()
-                                  Return sName
-                              End Function)
+        Return BackupHost.NewProfile(sDesc, sLocal, sRemote, sPassword)
     End Function
 
     ' Selects the profile in the Profiles pane and clicks the File Manager toolbar button; returns
