@@ -13,9 +13,11 @@ Public Class Desktop
     ' The windows on the display before the start (those of the in-process program among them).
     Private ReadOnly m_oOtherWindows As Dictionary(Of String, String)
 
-    Public Sub New()
+    ' oSeed, when given, writes into the copy's folder before the program starts.
+    Public Sub New(Optional ByVal oSeed As Action(Of String) = Nothing)
         Folder = Path.Combine(Path.GetTempPath(), "afm-" & Guid.NewGuid().ToString("N"))
         CopyFolder(AppDomain.CurrentDomain.BaseDirectory, Folder)
+        If oSeed IsNot Nothing Then oSeed(Folder)
         m_oOtherWindows = SetOtherWindowsAside()
         Dim oStart As New ProcessStartInfo("mono", "AutoFTPManager.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False,
             .RedirectStandardOutput = True, .RedirectStandardError = True}

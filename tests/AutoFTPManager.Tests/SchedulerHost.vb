@@ -160,21 +160,18 @@ End Class
 ' whose Data folder already holds the given profiles (written by modProfile.ProfileWrite) and
 ' tasks, and whose backupinfo.bkf holds the given lines.
 Public Class SeededProgram
-    Implements IDisposable
-
-    Public ReadOnly Folder As String
-    Public ReadOnly Program As Process
-    ' The windows already on the display (the in-process program's among them); not this program's.
-    Private ReadOnly m_oOtherWindows As Dictionary(Of String, String)
+    Inherits Desktop
 
     Public Sub New(ByVal udtProfiles() As modProfile.udtProfileRec, ByVal sTasks() As String, Optional ByVal sBackupLines() As String = Nothing)
-        Folder = Path.Combine(Path.GetTempPath(), "afm-" & Guid.NewGuid().ToString("N"))
-        CopyFolder(AppDomain.CurrentDomain.BaseDirectory, Folder)
-        Directory.CreateDirectory(Path.Combine(Folder, "Data"))
+        MyBase.New(Sub(sFolder) Seed(sFolder, udtProfiles, sTasks, sBackupLines))
+    End Sub
+
+    Private Shared Sub Seed(ByVal sFolder As String, ByVal udtProfiles() As modProfile.udtProfileRec, ByVal sTasks() As String, ByVal sBackupLines() As String)
+        Directory.CreateDirectory(Path.Combine(sFolder, "Data"))
         If udtProfiles.Length > 0 Then
             ProgramHost.UI(Sub()
                                Dim sSaved As String = modProfile.g_sProfileFileName
-                               modProfile.g_sProfileFileName = Path.Combine(Folder, "Data", "Profiles.WUM")
+                               modProfile.g_sProfileFileName = Path.Combine(sFolder, "Data", "Profiles.WUM")
                                Try
                                    ' The file made as the program makes it at its start.
                                    modProfile.CheckProfileFileForChange()
@@ -187,18 +184,8 @@ Public Class SeededProgram
                                End Try
                            End Sub)
         End If
-        SchedulerHost.WriteTasks(TaskFile, sTasks)
-        If sBackupLines IsNot Nothing Then File.WriteAllLines(Path.Combine(Folder, "backupinfo.bkf"), sBackupLines)
-        m_oOtherWindows = Desktop.SetOtherWindowsAside()
-        Dim oStart As New ProcessStartInfo("mono", "AutoFTPManager.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False,
-            .RedirectStandardOutput = True, .RedirectStandardError = True}
-        oStart.EnvironmentVariables("MONO_IOMAP") = "all"
-        oStart.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(Folder, "registry")
-        oStart.EnvironmentVariables("HOME") = Path.Combine(Folder, "home")
-        Directory.CreateDirectory(Path.Combine(Folder, "home"))
-        Program = Process.Start(oStart)
-        Program.BeginOutputReadLine()
-        Program.BeginErrorReadLine()
+        SchedulerHost.WriteTasks(Path.Combine(sFolder, "Data", "Task.WUM"), sTasks)
+        If sBackupLines IsNot Nothing Then File.WriteAllLines(Path.Combine(sFolder, "backupinfo.bkf"), sBackupLines)
     End Sub
 
     Public ReadOnly Property TaskFile As String
@@ -206,29 +193,6 @@ Public Class SeededProgram
             Return Path.Combine(Folder, "Data", "Task.WUM")
         End Get
     End Property
-
-    Private Shared Sub CopyFolder(ByVal sFrom As String, ByVal sTo As String)
-        Directory.CreateDirectory(sTo)
-        For Each sFile As String In Directory.GetFiles(sFrom)
-            If Desktop.ProgramWrites.Contains(Path.GetFileName(sFile)) Then Continue For
-            File.Copy(sFile, Path.Combine(sTo, Path.GetFileName(sFile)))
-        Next
-        For Each sDir As String In Directory.GetDirectories(sFrom)
-            If Desktop.ProgramWrites.Contains(Path.GetFileName(sDir)) Then Continue For
-            CopyFolder(sDir, Path.Combine(sTo, Path.GetFileName(sDir)))
-        Next
-    End Sub
-
-    ' The first window of this program whose name matches the pattern, waited for.
-    Public Function WaitForWindow(ByVal sNamePattern As String, Optional ByVal iSeconds As Integer = 60) As String
-        Dim dtEnd As Date = Date.Now.AddSeconds(iSeconds)
-        Do
-            Dim sFound As String = Desktop.XDoTool("search --onlyvisible --name """ & sNamePattern & """").Split(ControlChars.Lf).FirstOrDefault(Function(s) s <> "" AndAlso Not m_oOtherWindows.ContainsKey(s))
-            If sFound IsNot Nothing Then Return sFound
-            If Program.HasExited OrElse Date.Now > dtEnd Then Return Nothing
-            Thread.Sleep(250)
-        Loop
-    End Function
 
     ' Waits until the task file's task iTask (1-based) meets the condition; returns its fields.
     Public Function WaitForTask(ByVal iTask As Integer, ByVal oDone As Func(Of String(), Boolean), ByVal iSeconds As Integer) As String()
@@ -245,10 +209,4 @@ Public Class SeededProgram
             Thread.Sleep(1000)
         Loop
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Not Program.HasExited Then Program.Kill()
-        Program.Dispose()
-        Desktop.PutOtherWindowsBack(m_oOtherWindows)
-    End Sub
 End Class
