@@ -100,8 +100,11 @@ Public Class Desktop
         Next
     End Sub
 
+    ' The program's end is waited for: the X server gives a new program's windows the ids of an
+    ' ended one's, which would be taken for other windows while the old ones still stood.
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Program.HasExited Then Program.Kill()
+        Program.WaitForExit()
         Program.Dispose()
         PutOtherWindowsBack(m_oOtherWindows)
     End Sub

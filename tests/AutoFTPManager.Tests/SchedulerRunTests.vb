@@ -88,6 +88,10 @@ Public Class SchedulerRunTests
         Using oProgram As New SeededProgram({}, {})
             Dim sMain As String = oProgram.WaitForWindow("^Auto FTP Manager - UNREGISTERED$")
             Assert.NotNull(sMain)
+            ' A new user's Quick Start comes at the first paint, as a modal dialog, and is closed
+            ' first: a menu opened just before it would take no click.
+            Assert.NotNull(oProgram.WaitForWindow("^Quick Start$"))
+            oProgram.Click(oProgram.WaitForWindow("^&Cancel$"), 5, 5)
             ' The Schedule menu; a click that comes before the new window takes input is given again.
             Dim sMenu As String = Nothing
             For iTry As Integer = 1 To 5
