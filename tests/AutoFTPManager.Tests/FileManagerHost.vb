@@ -28,13 +28,6 @@ Public NotInheritable Class FileManagerHost
         Return ProgramHost.CallPrivate(o, s, a)
     End Function
 
-    ' Writes the profile and returns its description (the name shown in the Profiles pane). The
-    ' unregistered copy opens a file manager on the first automated transfer profile only
-    ' (frmMain.CheckForLimit), so its node goes first.
-    Public Shared Function NewProfile(ByVal sDesc As String, ByVal sLocal As String, ByVal sRemote As String, Optional ByVal sPassword As String = ProgramHost.FtpPassword) As String
-        Return BackupHost.NewProfile(sDesc, sLocal, sRemote, sPassword)
-    End Function
-
     ' Selects the profile in the Profiles pane and clicks the File Manager toolbar button; returns
     ' the file manager that the main window opened in its new tab.
     Public Shared Function Open(ByVal sDesc As String) As cFMControls
@@ -70,7 +63,9 @@ Public NotInheritable Class FileManagerHost
         Directory.CreateDirectory(Path.Combine(sRemoteLocal, "rsub"))
         File.WriteAllText(Path.Combine(sRemoteLocal, "rsub", "t.txt"), "remote t")
         Process.Start("chmod", "-R 777 """ & sRemoteLocal & """").WaitForExit()
-        Return Open(NewProfile("jfm " & sName, sLocal, sRemote))
+        ' The unregistered copy opens a file manager on the first automated transfer profile only
+        ' (frmMain.CheckForLimit); BackupHost.NewProfile puts the new one first.
+        Return Open(BackupHost.NewProfile("jfm " & sName, sLocal, sRemote))
     End Function
 
     Public Shared Function LocalList(ByVal oFM As cFMControls) As ListView

@@ -719,7 +719,7 @@ Public Class FileManagerTests
     Public Sub ARefusedLoginIsReported()
         Dim sLocal As String = Path.Combine(Path.GetTempPath(), "j-filemgr", "login-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Directory.CreateDirectory(sLocal)
-        Dim sDesc As String = H.NewProfile("jfm login", sLocal, ProgramHost.RemoteFolder("j-filemgr-login"), "wrong password")
+        Dim sDesc As String = BackupHost.NewProfile("jfm login", sLocal, ProgramHost.RemoteFolder("j-filemgr-login"), "wrong password")
         Dim oTexts As New List(Of String)
         H.AnswerMessage("btnOk", oTexts)
         Dim bProperties As Boolean
