@@ -80,7 +80,7 @@ Public Class frmBackupProgress
                 If l_userResponce = MsgBoxResult.Yes Then
                     ' The form closes before the wizard is told the backup finished.
                     bCancel = True
-                    Me.Close()
+                    Me.Dispose()
                     m_oFrmParent.finishedBackup(Nothing)
 
                 Else
@@ -92,7 +92,7 @@ Public Class frmBackupProgress
                 l_userResponce = ShowMsgBox(88, Me)
                 If l_userResponce = MsgBoxResult.Yes Then
                     bCancel = True
-                    Me.Close()
+                    Me.Dispose()
                     m_oFrmParentRestoration.finishedRestoration(Nothing)
                 Else
                     bCancel = False

@@ -262,7 +262,7 @@ Public Class frmBackupWizard
 
                 Me.Cursor = Cursors.Arrow
                 If Not m_oFrmBakupProgress.bCancel Then
-                    m_oFrmBakupProgress.Close()
+                    m_oFrmBakupProgress.Dispose()
                     If objFTP IsNot Nothing Then
                         If objFTP.IsConnected() Then
                             objFTP.FTPDisconnect()
@@ -292,7 +292,7 @@ Public Class frmBackupWizard
                 If m_oFrmBakupProgress.bCancel Then
                     Exit Sub
                 End If
-                m_oFrmBakupProgress.Close()
+                m_oFrmBakupProgress.Dispose()
             End If
             ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.AFM_CONNECT_FAILED, ex.Message, Me)
             ModFnWriteErrorStatmtToErrorLog(objBackupStruct.szProfileName, "Error : " & ex.Message)
@@ -304,7 +304,7 @@ Public Class frmBackupWizard
                 If m_oFrmBakupProgress.bCancel Then
                     Exit Sub
                 End If
-                m_oFrmBakupProgress.Close()
+                m_oFrmBakupProgress.Dispose()
             End If
             Dim objErrFrm As New frmSendError
             With objErrFrm

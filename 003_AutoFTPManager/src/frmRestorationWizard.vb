@@ -188,7 +188,7 @@ Public Class frmRestorationWizard
                 ' wizard.
                 If Not m_oFrmRestoreProgress.bCancel Then
                     m_bCompleted = True
-                    m_oFrmRestoreProgress.Close()
+                    m_oFrmRestoreProgress.Dispose()
                     If objFTP.IsConnected Then
                         objFTP.FTPDisconnect()
                     End If
@@ -212,7 +212,7 @@ Public Class frmRestorationWizard
                 If m_oFrmRestoreProgress.bCancel Then
                     Exit Sub
                 End If
-                m_oFrmRestoreProgress.Close()
+                m_oFrmRestoreProgress.Dispose()
             End If
             ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.AFM_CONNECT_FAILED, ex.Message, Me)
             ModFnWriteErrorStatmtToErrorLog(m_szProfile, "Error : " & ex.Message)
@@ -224,7 +224,7 @@ Public Class frmRestorationWizard
                 If m_oFrmRestoreProgress.bCancel Then
                     Exit Sub
                 End If
-                m_oFrmRestoreProgress.Close()
+                m_oFrmRestoreProgress.Dispose()
             End If
             Dim frmSendError1 As New AutoFTPManager.frmSendError
             With frmSendError1

@@ -35,12 +35,14 @@ Public Class BackupTests
                                                                                 w.txtIdentifier.Text = "first"
                                                                                 w.txtDescription.Text = "a and sub"
                                                                                 w.btnNext.PerformClick()   ' -> summary
+                                                                                Desktop.XDoTool("windowfocus --sync " & w.Handle.ToString())   ' the wizard has the focus, as the user's click gives it
                                                                                 w.btnNext.PerformClick()   ' Finish
                                                                             End Sub))
         BackupHost.Answer()
         BackupHost.Run(Sub() gfrm_main.mnuToolsBackup.PerformClick())
         ProgramHost.WaitAnswered()
         Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Empty(ProgramHost.UI(Function() Application.OpenForms.OfType(Of frmBackupProgress)().ToList()))
         Assert.Equal("The backup has been completed.", BackupHost.TakeMessages())
         Assert.Equal("alpha", File.ReadAllText(Path.Combine(sDest, "first", "a.txt")))
         Assert.Equal("beta", File.ReadAllText(Path.Combine(sDest, "first", "sub", "b.txt")))

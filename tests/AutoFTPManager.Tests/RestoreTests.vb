@@ -22,11 +22,13 @@ Public Class RestoreTests
                                                                                          w.txtRestoreDest.Text = sTo
                                                                                      End If
                                                                                      w.btnRestoreNext.PerformClick()   ' -> summary
+                                                                                     Desktop.XDoTool("windowfocus --sync " & w.Handle.ToString())   ' the wizard has the focus, as the user's click gives it
                                                                                      w.btnRestoreNext.PerformClick()   ' Finish
                                                                                  End Sub))
         BackupHost.Answer()
         BackupHost.Run(Sub() BackupHost.ClickToolbar(gfrm_main.tbBackup))
         ProgramHost.WaitAnswered()
+        Assert.Empty(ProgramHost.UI(Function() Application.OpenForms.OfType(Of frmBackupProgress)().ToList()))
     End Sub
 
     <Fact>
