@@ -566,7 +566,6 @@ Partial Public Class cFMControls
     ''' that column, are skipped.
     ''' </summary>
     Private Function getLocalSelectedSize() As String
-        Me.Cursor = m_BusyCursor
         Dim iIndex As Integer
         Dim lSize As Long
         For iIndex = 0 To Me.lstFMLocal.SelectedItems.Count - 1
@@ -579,7 +578,6 @@ Partial Public Class cFMControls
             End If
         Next
 
-        Me.Cursor = m_NormalCursor
         Return getStringOfSize(lSize)
     End Function
 
@@ -627,7 +625,6 @@ Partial Public Class cFMControls
     End Function
 
     Private Function getRemoteSelectedSize() As String
-        Me.Cursor = m_BusyCursor
         Dim iIndex As Integer
         Dim lSize As Long
         For iIndex = 0 To Me.lstFMRemote.SelectedItems.Count - 1
@@ -640,7 +637,6 @@ Partial Public Class cFMControls
             End If
         Next
 
-        Me.Cursor = m_NormalCursor
         Return getStringOfSize(lSize)
     End Function
 
