@@ -97,7 +97,7 @@ Partial Public Class clsSynchronize
         m_szRemoteRootFolder = udtProfile.m_sRemoteFolder
         szLocalFolder = Nothing
         m_bFromScheduler = bIsFromScheduler
-        If m_szLocalRootFolder.EndsWith("\") Then m_szLocalRootFolder = m_szLocalRootFolder.Substring(0, m_szLocalRootFolder.Length - 1)
+        If m_szLocalRootFolder.EndsWith("\") Or m_szLocalRootFolder.EndsWith("/") Then m_szLocalRootFolder = m_szLocalRootFolder.Substring(0, m_szLocalRootFolder.Length - 1)
         m_bIsPreview = bpreview
     End Sub
     Function actualUpload()

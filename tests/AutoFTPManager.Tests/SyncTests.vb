@@ -48,6 +48,17 @@ Public Class SyncTests
     End Sub
 
     <Fact>
+    Public Sub AutomatedTransferOfALocalFolderTypedWithATrailingSlashKeepsTheNames()
+        Dim oSite As New SyncSite("slash")
+        oSite.LocalFile("sub/x.txt", "in sub")
+        ' The wizard and the properties keep the local folder as typed.
+        oSite.Profile.m_sLocalFolder = oSite.Local & "/"
+        oSite.Scan()
+        oSite.Transfer()
+        Assert.Equal("in sub", oSite.RemoteText("sub/x.txt"))
+    End Sub
+
+    <Fact>
     Public Sub AutomatedTransferAgainFromTheProfileMenuClosesTheEarlierTabAndScansAfresh()
         Dim oSite As SyncSite = DifferingSite("again")
         ' Uploaded copies take the time of their upload, so newer files are left alone here.
