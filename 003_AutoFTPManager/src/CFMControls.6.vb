@@ -132,6 +132,9 @@ Partial Public Class cFMControls
                 End If
             End If
 
+            ' The folder being left, read before the address bar moves to the parent.
+            Dim sCurrentDir As String = GetLastItemFromRemoteAddressbar()
+
             ' lInt is set to 1 only once the server has accepted the move. The listing is rebuilt
             ' only in that case.
             lInt = 0
@@ -164,10 +167,6 @@ Partial Public Class cFMControls
                     End Try
                 End If
             End If
-            Dim sCurrentDir As String
-
-            ' This is read after the address bar update, so it reflects any move made above.
-            sCurrentDir = GetLastItemFromRemoteAddressbar()
 
             If lInt = 1 Then
                 lstFMRemote.Items.Clear()
@@ -540,6 +539,7 @@ Partial Public Class cFMControls
     Private Sub RemoteTB_Filter()
         Try
             Dim lFilter As New FileMask
+            Dim lFilterText As String
             If Cursor Is m_BusyCursor Then
                 Exit Sub
             End If
@@ -553,15 +553,15 @@ Partial Public Class cFMControls
                 End If
 
                 lFilter.ShowDialog(Me)
-                sFilterText = .txtExt.Text
+                lFilterText = .txtExt.Text
             End With
-            If sFilterText = "*.*" Then
+            If lFilterText = "*.*" Then
                 sRemoteFileMask = "*.*"
             Else
                 ' Stripping "*" turns "*.txt" into ".txt". Input of only "*" becomes empty and
                 ' falls back to "*.*".
-                sFilterText = sFilterText.Replace("*", "")
-                sRemoteFileMask = sFilterText
+                lFilterText = lFilterText.Replace("*", "")
+                sRemoteFileMask = lFilterText
                 If sRemoteFileMask = "" Then sRemoteFileMask = "*.*"
             End If
 

@@ -328,7 +328,7 @@ Partial Public Class cFMControls
                     oBrush = Brushes.White
                 End If
                 m_dstring.LineAlignment = StringAlignment.Center
-                e.Graphics.DrawString(cmbLocal.Items.Item(cmbLocal.SelectedIndex).Text, cmbLocal.Font, _
+                e.Graphics.DrawString(cmbLocal.Items.Item(e.Index).Text, cmbLocal.Font, _
                 oBrush, 22, e.Bounds.Top + e.Bounds.Height \ 2, m_dstring)
 
             Catch ex As System.Exception

@@ -195,6 +195,19 @@ Public NotInheritable Class FileManagerHost
         Return ProgramHost.UI(Function() DirectCast(Field(oFM, sCombo), ComboBox).Text)
     End Function
 
+    ' A row of the local address drop-down as the file manager's DrawItem handler draws it, onto a
+    ' bitmap (as PNG in Base64).
+    Public Shared Function LocalComboRow(ByVal oFM As cFMControls, ByVal iIndex As Integer) As String
+        Return ProgramHost.UI(Function()
+                                  Dim oCombo As ComboBox = DirectCast(Field(oFM, "cmbLocal"), ComboBox)
+                                  Using oBitmap As New Drawing.Bitmap(oCombo.Width, oCombo.ItemHeight), g As Drawing.Graphics = Drawing.Graphics.FromImage(oBitmap), oPng As New MemoryStream
+                                      CallPrivate(oFM, "cmbLocal_DrawItem", oCombo, New DrawItemEventArgs(g, oCombo.Font, New Drawing.Rectangle(0, 0, oBitmap.Width, oBitmap.Height), iIndex, DrawItemState.None))
+                                      oBitmap.Save(oPng, Drawing.Imaging.ImageFormat.Png)
+                                      Return Convert.ToBase64String(oPng.ToArray())
+                                  End Using
+                              End Function)
+    End Function
+
     ' Closes the file manager's tab as its close button does.
     Public Shared Sub Close(ByVal oFM As cFMControls)
         ProgramHost.UI(Sub()

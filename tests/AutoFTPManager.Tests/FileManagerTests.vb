@@ -16,6 +16,9 @@ Public Class FileManagerTests
             Assert.Equal({"rsub", "r.txt", "s.txt"}, H.Sorted(H.RemoteList(oFM)))
             Assert.Equal(sLocal, H.ComboText(oFM, "cmbLocal"))
             Assert.Equal("/j-filemgr-open", H.ComboText(oFM, "cmbRemote"))
+            ' Each row of the local address drop-down shows its own folder.
+            Dim iRows As Integer = ProgramHost.UI(Function() DirectCast(H.Field(oFM, "cmbLocal"), ComboBox).Items.Count)
+            Assert.Equal(iRows, Enumerable.Range(0, iRows).Select(Function(i) H.LocalComboRow(oFM, i)).Distinct().Count())
             Dim sRow As String = ProgramHost.UI(Function()
                                                     Dim oItem As ListViewItem = H.RemoteList(oFM).Items(1)
                                                     Return oItem.SubItems(1).Text & "|" & oItem.SubItems(4).Text.Substring(0, 1) & "|" & (oItem.ImageIndex >= 0)
@@ -286,6 +289,10 @@ Public Class FileManagerTests
                 H.Key(oFM, oRemote, Keys.Enter)
                 Assert.Equal({"x.txt"}, H.Names(oRemote))
                 Assert.Equal({"l.txt"}, H.Names(oLocal))
+                H.SelectItems(oFM, oRemote)
+                H.ToolBar("tbOneLevelUp")
+                Assert.Contains("same", H.Names(oRemote))
+                Assert.Contains("same", H.Names(oLocal))
             Finally
                 H.Menu(gfrm_main, "mnuToolsAutoNavigation")
             End Try
@@ -446,6 +453,10 @@ Public Class FileManagerTests
             H.Menu(gfrm_main, "mnuToolsFilter")
             ProgramHost.WaitAnswered()
             Assert.Equal({"rsub", "e.log"}, H.Sorted(oRemote))
+            ' The remote filter leaves the local one as it was.
+            H.SelectItems(oFM, oLocal)
+            H.ToolBar("tbRefresh")
+            Assert.Equal({"lsub", "d.log"}, H.Sorted(oLocal))
 
             H.SelectItems(oFM, oLocal, "d.log")
             H.Menu(gfrm_main, "mnuEditInvertSelection")
