@@ -160,6 +160,9 @@ Partial Public Class cFMControls
                         objFTP.FTPChangeDirectory(lBack)
                         objFTP.FTPChangeDirectory(lCurFolder)
                         AddToRemoteAddressBar(0, lBack)
+                        ' The Windows combo box moves its selection down with the entry that the insert
+                        ' pushes down; Mono's keeps index 0, where the reload below would be no change.
+                        If cmbRemote.SelectedIndex = 0 Then cmbRemote.SelectedIndex = 1
                     Catch lExcp As FtpException
                         ShowCustomMsgBoxWithOneString(AFM_Message.AFM_Messages.MSG_REMEXCP, lExcp.Message, Me)
                         lInt = 0

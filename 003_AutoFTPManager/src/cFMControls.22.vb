@@ -418,8 +418,8 @@ Partial Public Class cFMControls
 
     ''' <summary>
     ''' If the local folder's last segment ends the remote address, the remote pane goes up one
-    ''' level. For example, "C:\web\site" and "/home/site" both end in "site". A trailing "\", as in
-    ''' "C:\", gives no segment, so nothing happens.
+    ''' level. For example, "C:\web\site" (or "/web/site") and "/home/site" both end in "site". A
+    ''' trailing "\", as in "C:\", gives no segment, so nothing happens.
     ''' </summary>
     Private Function checkForRemoteOneLevelUp(ByVal szLocalDir As String)
         If gfrm_main.mnuToolsAutoNavigation.Checked = False Then
@@ -428,7 +428,7 @@ Partial Public Class cFMControls
         If szLocalDir.EndsWith("\") Then
             Exit Function
         End If
-        Dim szFolder As String = szLocalDir.Substring(szLocalDir.LastIndexOf("\") + 1)
+        Dim szFolder As String = szLocalDir.Substring(szLocalDir.LastIndexOfAny("\/".ToCharArray) + 1)
 
         szFolder = szFolder.ToLower
         If Me.GetLastItemFromRemoteAddressbar.ToLower.EndsWith("/" & szFolder) Then
@@ -456,7 +456,7 @@ Partial Public Class cFMControls
         Dim szFolder As String = szRemoteDir.Substring(szRemoteDir.LastIndexOf("/") + 1)
 
         szFolder = szFolder.ToLower
-        If CStr(GetPathForList()).ToLower.EndsWith("\" & szFolder) Then
+        If CStr(GetPathForList()).ToLower.EndsWith("\" & szFolder) Or CStr(GetPathForList()).ToLower.EndsWith("/" & szFolder) Then
             LocalTB_Up()
         End If
     End Function

@@ -448,7 +448,7 @@ Partial Public Class cFMControls
 
             '.. Extract the last trailing string which would be
             '.. like ("folder2")
-            szTmp = szLocalDir.Substring(szLocalDir.LastIndexOf("\") + 1)
+            szTmp = szLocalDir.Substring(szLocalDir.LastIndexOfAny("\/".ToCharArray) + 1)
             'Make this lower case since the remote Dir are all in lower case
             szTmp = szTmp.ToLower
             ' For "C:\data\Folder2" the leaf is "folder2". A remote address ending in "/folder2"
@@ -489,7 +489,7 @@ Partial Public Class cFMControls
             szTmp = szRemoteDir.Substring(szRemoteDir.LastIndexOf("/") + 1)
             'Make this lower case since the remote Dir are all in lower case
             szTmp = szTmp.ToLower
-            If GetPathForList().ToLower.EndsWith("\" & szTmp) Then
+            If GetPathForList().ToLower.EndsWith("\" & szTmp) Or GetPathForList().ToLower.EndsWith("/" & szTmp) Then
                 LocalTB_Back()
             End If
 
@@ -522,7 +522,7 @@ Partial Public Class cFMControls
 
                     '.. Extract the last trailing string which would be
                     '.. like ("folder2")
-                    szTmp = szLocalDir.Substring(szLocalDir.LastIndexOf("\") + 1)
+                    szTmp = szLocalDir.Substring(szLocalDir.LastIndexOfAny("\/".ToCharArray) + 1)
                     'Make this lower case since the remote Dir are all in lower case
                     szTmp = szTmp.ToLower
                     Dim sRecord As String
@@ -574,7 +574,7 @@ Partial Public Class cFMControls
                     sRecord = m_arLstLocalForward(m_arLstLocalForward.Count - 1)
                     ' "My Computer" as the next forward entry has no folder name to compare.
                     If String.Compare(sRecord, "My Computer") = 0 Then Exit Function
-                    sRecord = sRecord.Substring(sRecord.LastIndexOf("\") + 1)
+                    sRecord = sRecord.Substring(sRecord.LastIndexOfAny("\/".ToCharArray) + 1)
                     sRecord = sRecord.ToLower
                     If String.Compare(sRecord, szTmp) = 0 Then
                         LocalTB_Forward()

@@ -49,8 +49,9 @@ Public NotInheritable Class FileManagerHost
     ' profile on both, and its file manager opened.
     Public Shared Function OpenOnNewFolders(ByVal sName As String, ByRef sLocal As String, ByRef sRemoteLocal As String) As cFMControls
         ' Under a parent of their own, which the tests list when they go up from the profile's
-        ' folder (the temp folder itself changes under other programs).
-        sLocal = Path.Combine(Path.GetTempPath(), "j-filemgr", sName & "-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        ' folder (the temp folder itself changes under other programs), and named as the remote
+        ' folder is, which automatic navigation matches.
+        sLocal = Path.Combine(Path.GetTempPath(), "j-filemgr", sName & "-" & Guid.NewGuid().ToString("N").Substring(0, 8), "j-filemgr-" & sName)
         Directory.CreateDirectory(sLocal)
         File.WriteAllText(Path.Combine(sLocal, "a.txt"), "local a")
         File.WriteAllText(Path.Combine(sLocal, "b.txt"), "local b")

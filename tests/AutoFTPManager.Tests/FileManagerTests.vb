@@ -266,17 +266,23 @@ Public Class FileManagerTests
             H.SelectItems(oFM, oRemote)
             H.ToolBar("tbRefresh")
 
-            H.TypePath(oFM, "cmbLocal", Path.Combine(sLocal, "lsub"))
-            Assert.Equal({"c.txt"}, H.Names(oLocal))
-            H.TypePath(oFM, "cmbRemote", "/j-filemgr-navigate/rsub")
-            Assert.Equal({"t.txt"}, H.Names(oRemote))
-            H.TypePath(oFM, "cmbLocal", sLocal)
-            H.TypePath(oFM, "cmbRemote", "/j-filemgr-navigate")
-
             ' Tools > Automatic Navigation: entering a folder or going up on one side does the
             ' same on the other, where a folder of that name is.
             H.Menu(gfrm_main, "mnuToolsAutoNavigation")
             Try
+                ' Up from the folders that the file manager opened on (the local address bar holds
+                ' the whole path, the remote one that path as its only entry).
+                H.ToolBar("tbOneLevelUp")
+                Assert.Contains("j-filemgr-navigate", H.Names(oRemote))
+                Assert.Contains("j-filemgr-navigate", H.Names(oLocal))
+
+                H.TypePath(oFM, "cmbLocal", Path.Combine(sLocal, "lsub"))
+                Assert.Equal({"c.txt"}, H.Names(oLocal))
+                H.TypePath(oFM, "cmbRemote", "/j-filemgr-navigate/rsub")
+                Assert.Equal({"t.txt"}, H.Names(oRemote))
+                H.TypePath(oFM, "cmbLocal", sLocal)
+                H.TypePath(oFM, "cmbRemote", "/j-filemgr-navigate")
+
                 H.SelectItems(oFM, oLocal, "same")
                 H.Key(oFM, oLocal, Keys.Enter)
                 Assert.Equal({"l.txt"}, H.Names(oLocal))
@@ -293,6 +299,11 @@ Public Class FileManagerTests
                 H.ToolBar("tbOneLevelUp")
                 Assert.Contains("same", H.Names(oRemote))
                 Assert.Contains("same", H.Names(oLocal))
+                ' The local side, from the typed path.
+                H.SelectItems(oFM, oLocal)
+                H.ToolBar("tbOneLevelUp")
+                Assert.Contains("j-filemgr-navigate", H.Names(oLocal))
+                Assert.Contains("j-filemgr-navigate", H.Names(oRemote))
             Finally
                 H.Menu(gfrm_main, "mnuToolsAutoNavigation")
             End Try
