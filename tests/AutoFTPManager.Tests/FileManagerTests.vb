@@ -271,7 +271,8 @@ Public Class FileManagerTests
             H.Menu(gfrm_main, "mnuToolsAutoNavigation")
             Try
                 ' Up from the folders that the file manager opened on (the local address bar holds
-                ' the whole path, the remote one that path as its only entry).
+                ' the whole path, the remote one that path as its only entry), on the local side...
+                H.SelectItems(oFM, oLocal)
                 H.ToolBar("tbOneLevelUp")
                 Assert.Contains("j-filemgr-navigate", H.Names(oRemote))
                 Assert.Contains("j-filemgr-navigate", H.Names(oLocal))
@@ -299,11 +300,14 @@ Public Class FileManagerTests
                 H.ToolBar("tbOneLevelUp")
                 Assert.Contains("same", H.Names(oRemote))
                 Assert.Contains("same", H.Names(oLocal))
-                ' The local side, from the typed path.
-                H.SelectItems(oFM, oLocal)
+                ' ... and on the remote side, in the file manager opened again.
+                H.Close(oFM)
+                oFM = H.Open("jfm navigate")
+                oLocal = H.LocalList(oFM) : oRemote = H.RemoteList(oFM)
+                H.SelectItems(oFM, oRemote)
                 H.ToolBar("tbOneLevelUp")
-                Assert.Contains("j-filemgr-navigate", H.Names(oLocal))
                 Assert.Contains("j-filemgr-navigate", H.Names(oRemote))
+                Assert.Contains("j-filemgr-navigate", H.Names(oLocal))
             Finally
                 H.Menu(gfrm_main, "mnuToolsAutoNavigation")
             End Try
