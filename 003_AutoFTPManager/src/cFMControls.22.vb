@@ -456,7 +456,8 @@ Partial Public Class cFMControls
         Dim szFolder As String = szRemoteDir.Substring(szRemoteDir.LastIndexOf("/") + 1)
 
         szFolder = szFolder.ToLower
-        If CStr(GetPathForList()).ToLower.EndsWith("\" & szFolder) Or CStr(GetPathForList()).ToLower.EndsWith("/" & szFolder) Then
+        Dim szLocalPath As String = CStr(GetPathForList()).ToLower
+        If szLocalPath.EndsWith("\" & szFolder) Or szLocalPath.EndsWith("/" & szFolder) Then
             LocalTB_Up()
         End If
     End Function

@@ -489,7 +489,8 @@ Partial Public Class cFMControls
             szTmp = szRemoteDir.Substring(szRemoteDir.LastIndexOf("/") + 1)
             'Make this lower case since the remote Dir are all in lower case
             szTmp = szTmp.ToLower
-            If GetPathForList().ToLower.EndsWith("\" & szTmp) Or GetPathForList().ToLower.EndsWith("/" & szTmp) Then
+            Dim szLocalPath As String = GetPathForList().ToLower
+            If szLocalPath.EndsWith("\" & szTmp) Or szLocalPath.EndsWith("/" & szTmp) Then
                 LocalTB_Back()
             End If
 
