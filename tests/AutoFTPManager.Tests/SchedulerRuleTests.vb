@@ -102,7 +102,8 @@ Public Class SchedulerRuleTests
     End Sub
 
     ' Each schedule type written by the task dialog, read back by the dialog for editing, and
-    ' written again unchanged.
+    ' written again unchanged. At 23:51 to 23:57, so that the custom repeat's start is still ahead
+    ' today: one that has passed is kept at its next run, which the dialog shows and saves anew.
     <Fact>
     Public Sub EachScheduleTypeIsWrittenAndReadBackUnchanged()
         Dim sProfile As String = SchedulerHost.AllowedProfile()
@@ -114,7 +115,7 @@ Public Class SchedulerRuleTests
                 SchedulerHost.AddTask(Sub(f)
                                           f.cmbProfiles.SelectedIndex = f.cmbProfiles.FindStringExact(sProfile)
                                           f.cmbWhen.SelectedIndex = iWhen
-                                          f.DtpTime.Value = Today.AddHours(13).AddMinutes(iWhen + 1)
+                                          f.DtpTime.Value = Today.AddHours(23).AddMinutes(iWhen + 51)
                                           f.dtpOnce.Value = Today.AddDays(3)
                                           If iWhen = 3 Then f.OptFri.Checked = True
                                           If iWhen = 4 Then f.cmbMonthly.SelectedIndex = 12
@@ -140,8 +141,8 @@ Public Class SchedulerRuleTests
                 ProgramHost.WaitAnswered()
             Next
             Assert.Equal("", ProgramHost.TakeErrors())
-            Assert.Equal({"Once at|13:01|" & Today.AddDays(3).ToString("MM/dd/yyyy"), "Hourly|13:02", "Daily|13:03", "Weekly|13:04|True",
-                          "Monthly|13:05|13", "Yearly|13:06|Apr|21", "Custom|13:07|Hour(s)|25"}, sShown)
+            Assert.Equal({"Once at|23:51|" & Today.AddDays(3).ToString("MM/dd/yyyy"), "Hourly|23:52", "Daily|23:53", "Weekly|23:54|True",
+                          "Monthly|23:55|13", "Yearly|23:56|Apr|21", "Custom|23:57|Hour(s)|25"}, sShown)
             Assert.Equal(sWritten, SchedulerHost.TaskLines())
             Dim sTypes() As String = sWritten.Skip(iFirst).Select(Function(s) s.Split("?"c)(4) & ":" & s.Split("?"c).Length).ToArray()
             Assert.Equal({"1:13", "2:10", "3:12", "4:11", "5:11", "6:12", "7:12"}, sTypes)
