@@ -137,7 +137,7 @@ namespace ApplicationShell
                 {
                     // The shutdown itself runs in a separate executable and only starts after the
                     // user confirms.
-                    Process.Start(Global.HANDLE_SHUT_DOWN_STARTED_TRANSFER_EXE_FILE_NAME, "SHUT_DOWN_ARGUMENTS");
+                    Process.Start(Global.HANDLE_SHUT_DOWN_STARTED_TRANSFER_EXE_FILE_NAME, Global.SHUT_DOWN_ARGUMENTS);
                 }
 
                 this.Focus();
