@@ -2,7 +2,7 @@ Imports System.IO
 Imports AutoFTPManager
 Imports AutoFTPManager.AFMProfileFunctions.modProfile
 
-' The rules that an automated transfer (issue 8) follows: the profile's action table, its ignore
+' The rules that an automated transfer follows: the profile's action table, its ignore
 ' and include lists, its time zone offset and the unregistered copy's limits; each through a
 ' transfer started from the main window's toolbar.
 Public Class SyncRuleTests

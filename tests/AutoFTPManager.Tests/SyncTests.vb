@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Threading
 Imports AutoFTPManager
 
-' The automated transfer jobs of the main window (issue 8), each through the program's own menu
+' The automated transfer jobs of the main window, each through the program's own menu
 ' items, toolbar buttons and handlers, against the FTP server of tests/ftpserver.sh.
 Public Class SyncTests
 
