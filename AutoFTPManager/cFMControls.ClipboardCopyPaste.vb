@@ -169,7 +169,7 @@ Partial Public Class cFMControls
 
             ' True cancels the paste. That happens when a drive is among the items or the
             ' clipboard holds remote items, which cannot be uploaded.
-            If New9fillDirectPasteList() = True Then
+            If fillDirectPasteList() = True Then
                 Exit Sub
             End If
 
@@ -241,7 +241,7 @@ Partial Public Class cFMControls
             Next
 
             m_bConnected = True
-            New9performDirectUpload(False)
+            performDirectUpload(False)
             ' Local sources of a cut are removed only after the upload, so a failed upload leaves
             ' them in place.
             If m_bDoNotContinue = False Then checkForLocalMoveToRemote()
@@ -331,7 +331,7 @@ Partial Public Class cFMControls
 
         End If
     End Function
-    Private Function New9fillDirectPasteList() As Boolean
+    Private Function fillDirectPasteList() As Boolean
         Dim iRet As Boolean
         Dim iR As Integer = checkFilesInClipboard()
         If iR = 0 Then
@@ -400,7 +400,7 @@ Partial Public Class cFMControls
 
         End If
 Exit_Function:
-        New9fillDirectPasteList = iRet
+        fillDirectPasteList = iRet
     End Function
     ''' <summary>
     ''' FileDrop is tested first, so when both formats are present the local list wins. 0 means

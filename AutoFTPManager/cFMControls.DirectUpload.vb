@@ -36,7 +36,7 @@ Partial Public Class cFMControls
                 m_oFrmConfirmFileUpload = New frmOverWriteFile
                 m_oFrmConfirmFolderUpload = New frmOverWriteFolder
                 m_arLstConfirmList = New ArrayList
-                New9fillDirectUploadList()
+                fillDirectUploadList()
             End If
             m_oFrmProgress.Text = GetProfileDescForName(m_sProfileName) & ":" & "Uploading items"
             ' There are up to m_iLoginRetries connection attempts. An FtpException is swallowed
@@ -54,9 +54,9 @@ Partial Public Class cFMControls
             Next
             m_bConnected = True
             If m_bDragUpload = False Then
-                New9performDirectUpload()
+                performDirectUpload()
             Else
-                New9performDirectUpload()
+                performDirectUpload()
             End If
             performPostOperations()
             SetSelectedIndexOfRemoteCombo()
@@ -143,7 +143,7 @@ Abortpost:
             End If
             If ShowMsgBox(AFM_Message.AFM_Messages.msg_OVERWRITE_COMPLETE_Upload, gfrm_main) = MsgBoxResult.Yes Then
                 If m_oFrmErrorDirectLog.ShowDialog(gfrm_main) = Windows.Forms.DialogResult.Yes Then
-                    ' This must run before the retry upload, because New9performDirectUpload
+                    ' This must run before the retry upload, because performDirectUpload
                     ' clears the error log as its first step. The log's path column becomes the
                     ' new confirm list.
                     RefillDirectUploadList()
@@ -169,7 +169,7 @@ Abortpost:
                     Application.DoEvents()
                     ' True skips the overwrite prompts, so each logged item is sent as a plain
                     ' upload.
-                    New9performDirectUpload(True)
+                    performDirectUpload(True)
                     m_oFrmProgress.lblFile.Text = ""
                     m_oFrmProgress.prgOverall.Value = 100
                     m_oFrmProgress.lblOverall.Text = "Data Transfer Complete"
@@ -256,7 +256,7 @@ Next1:
         End If
     End Function
 
-    Private Function New9performDirectUpload(Optional ByVal bIsRetry As Boolean = False)
+    Private Function performDirectUpload(Optional ByVal bIsRetry As Boolean = False)
         Dim i As Integer
         Dim iRetValue As Integer
         Dim bIsConnected As Boolean
@@ -266,7 +266,7 @@ Next1:
         Dim iFileType As Integer
         m_oFrmErrorDirectLog.lvErrorLog.Items.Clear()
         ' -1 clears any "apply to all" answer from an earlier run. Answers 3, 4, 6 and 8 stick for
-        ' the rest of this run and are returned by New9confirmTransfer without a prompt.
+        ' the rest of this run and are returned by confirmTransfer without a prompt.
         m_iConfirm = -1
         New9m_iUploadLimit = 0
         m_bDoNotContinue = False
@@ -279,7 +279,7 @@ Next1:
             szDisplayName = szLocalFileName
             modifyOverAllProgressFromTitle(szDisplayName)
             If bIsRetry = False Then
-                iRetValue = New9confirmTransfer(szLocalFileName)
+                iRetValue = confirmTransfer(szLocalFileName)
             ElseIf bIsRetry = True Then
                 iRetValue = 0
             End If
@@ -323,7 +323,7 @@ Next1:
                             Catch exp As FtpException
                             End Try
                             ' A False from the walk ends the whole run, not just this folder.
-                            If New9traverseLocalForDirect(szDisplayName) = False Then
+                            If traverseLocalForDirect(szDisplayName) = False Then
                                 GoTo Abort
                             End If
                         Else
@@ -391,7 +391,7 @@ Abort:
         setUploadProgressTitle(szFileName, "Uploading", getoverallProgress(), getFileProgress())
     End Function
 
-    Private Function New9confirmTransfer(ByVal szFileName As String) As Integer
+    Private Function confirmTransfer(ByVal szFileName As String) As Integer
         Dim bIsLocalDir As Boolean
         Dim i As Integer
         Dim szName As String
@@ -565,7 +565,7 @@ Abort:
 
     End Function
 
-    Private Function New9fillDirectUploadList()
+    Private Function fillDirectUploadList()
         Dim i As Integer
         Dim z As String
         Dim y As String

@@ -533,7 +533,7 @@ Partial Public Class cFMControls
 
                 ' A False result starts the upload with m_bDragUpload still set. Otherwise the
                 ' flag is cleared and nothing is uploaded.
-                If Not New9fillDragUploadList(e) Then
+                If Not fillDragUploadList(e) Then
                     LocalTB_UpLoad()
                     Exit Sub
                 Else

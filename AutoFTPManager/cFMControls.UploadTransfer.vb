@@ -12,7 +12,7 @@ Partial Public Class cFMControls
 	Private WithEvents m_QueueObjFTP As CSocksFTPEngine
 
 	'Checks if any file / folder is dragged and droped to FtpServerControl  
-	Private Function New9fillDragUploadList(ByRef e As DragEventArgs) As Boolean
+	Private Function fillDragUploadList(ByRef e As DragEventArgs) As Boolean
 		' A busy cursor means another operation is running, so the drop is ignored and the list is
 		' left unchanged.
 		If Me.Cursor Is m_BusyCursor Then
@@ -108,7 +108,7 @@ Partial Public Class cFMControls
     'this is used if to just create the directories onthe FTP server 
     'the current remote address will be the address where the folder will be created 
     'and the directory traversed will be created in it
-    Private Function New9traverseLocalForDirect(ByVal szLocalDir As String) As Boolean
+    Private Function traverseLocalForDirect(ByVal szLocalDir As String) As Boolean
         Dim objDirInfo As DirectoryInfo
         Dim objSubDirs As DirectoryInfo
         Dim szNewFolder As String
@@ -152,7 +152,7 @@ Partial Public Class cFMControls
 
                 ' The recursion still runs when the create failed, so files below an existing
                 ' remote folder are still uploaded.
-                New9traverseLocalForDirect(objSubDirs.FullName)
+                traverseLocalForDirect(objSubDirs.FullName)
             Next
 
             'for each file in the current folder
