@@ -281,25 +281,24 @@ Partial Public Class cFMControls
     End Function
     Private Function SetSelectedIndex() As Integer
         Try
-            Dim Clstr As ArrayList
-            Dim zn As Integer
+            Dim arLstDirs As ArrayList
             Dim strpath As String
             Dim blnexit As Boolean
             strpath = GetPathForList()
-            Clstr = New ArrayList
+            arLstDirs = New ArrayList
             If String.Compare(strpath, "My Computer") = 0 Then
                 SetSelectedIndex = 0
                 Exit Function
             End If
-            fillLocalComboInitially(strpath, Clstr)
+            fillLocalComboInitially(strpath, arLstDirs)
             For iCount As Integer = 0 To cmbLocal.Items.Count - 1
                 Dim itmTmp As New vbAccelerator.Components.Controls.IconComboItem
                 itmTmp = CType(cmbLocal.Items(iCount), IconComboItem)
-                ' Looks for the entry equal to the last element collected in Clstr and offsets by
-                ' Clstr.Count - 1. If nothing matches, the function returns 0, which is the "My
+                ' Looks for the entry equal to the last element collected in arLstDirs and offsets by
+                ' arLstDirs.Count - 1. If nothing matches, the function returns 0, which is the "My
                 ' Computer" entry.
-                If (String.Compare(CType(itmTmp.Text, String), CType(Clstr(Clstr.Count - 1), String)) = 0) Then
-                    Return iCount + Clstr.Count - 1
+                If (String.Compare(itmTmp.Text, CType(arLstDirs(arLstDirs.Count - 1), String)) = 0) Then
+                    Return iCount + arLstDirs.Count - 1
                 End If
             Next
         Catch ex As Exception
@@ -321,30 +320,30 @@ Partial Public Class cFMControls
             Dim blndrivedata As Boolean
             Dim strstartName As String
             Dim itmTmp As New vbAccelerator.Components.Controls.IconComboItem
-            Dim zn As Integer
+            Dim iLastEntry As Integer
             Dim strTmp As String
-            zn = -1
+            iLastEntry = -1
             blndrivedata = False
             If m_previousfolderpath.Trim <> "" Then
                 cmbLocal.SelectedIndex = SetSelectedIndex()
                 Exit Function
             End If
 
-            ' Same scan as GetPathOfFolder. zn ends on the last folder entry, or on the last drive
+            ' Same scan as GetPathOfFolder. iLastEntry ends on the last folder entry, or on the last drive
             ' if no folder follows. It stays -1, clearing the selection, when only index 0 exists.
             For j = 1 To cmbLocal.Items.Count - 1
                 itmTmp = CType(cmbLocal.Items(j), IconComboItem)
                 strTmp = itmTmp.Text
                 If (strTmp.EndsWith(":") Or strTmp.EndsWith("\")) And blndrivedata = False Then
                     strstartName = strTmp.Substring(0, strTmp.IndexOf(":") + 1)
-                    zn = j
+                    iLastEntry = j
                 ElseIf (strTmp.EndsWith(":") = False And strTmp.EndsWith("\") = False) Then
                     blndrivedata = True
                     strstartName = strstartName & "\" & strTmp
-                    zn = j
+                    iLastEntry = j
                 End If
             Next
-            cmbLocal.SelectedIndex = zn
+            cmbLocal.SelectedIndex = iLastEntry
         Catch ex As Exception
             Dim frmobj As New frmSendError
             With frmobj
@@ -401,7 +400,7 @@ Partial Public Class cFMControls
         Try
             Dim blndrivedata As Boolean
             Dim itmTmp As New vbAccelerator.Components.Controls.IconComboItem
-            Dim zn As Integer
+            Dim iEntry As Integer
             Dim strTmp As String
             Dim rootstr As String
 
@@ -410,8 +409,8 @@ Partial Public Class cFMControls
             ' While no folder entry has been seen, each drive entry restarts rootstr with its text
             ' up to the colon, so the last drive before the first folder wins. Example: "C:\",
             ' "Users", "docs" gives "C:\Users\docs". Entries that only name drives give "".
-            For zn = 1 To cmbLocal.Items.Count - 1
-                itmTmp = CType(cmbLocal.Items(zn), IconComboItem)
+            For iEntry = 1 To cmbLocal.Items.Count - 1
+                itmTmp = CType(cmbLocal.Items(iEntry), IconComboItem)
                 strTmp = itmTmp.Text
 
                 If (strTmp.EndsWith(":") Or strTmp.EndsWith("\")) And blndrivedata = False Then
@@ -553,18 +552,18 @@ Partial Public Class cFMControls
         End Try
     End Sub
 
-    Dim h As Integer
+    Dim m_iEnterKeyToggle As Integer
     Private Sub cmbLocal_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbLocal.KeyDown
         Try
 
             keycodecount = 1
             If e.KeyCode = System.Windows.Forms.Keys.Enter Then
-                ' h flips on every Enter, so only every other Enter KeyDown is processed. The
-                ' first is handled (h 0 to 1) and the next only resets h to 0.
-                If (h = 1) Then
-                    h = 0
+                ' m_iEnterKeyToggle flips on every Enter, so only every other Enter KeyDown is processed. The
+                ' first is handled (m_iEnterKeyToggle 0 to 1) and the next only resets m_iEnterKeyToggle to 0.
+                If (m_iEnterKeyToggle = 1) Then
+                    m_iEnterKeyToggle = 0
                 Else
-                    h = h + 1
+                    m_iEnterKeyToggle = m_iEnterKeyToggle + 1
                     keycodecount = 0
                     ' Text equal to an entry already listed, including "My Computer", exits
                     ' without rebuilding the combo. Drive roots never count as listed, so typing
