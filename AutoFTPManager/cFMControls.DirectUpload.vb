@@ -467,20 +467,20 @@ Abort:
         ' After RemoveAt the index steps back, so the entry shifted into slot i is examined next.
         Do While i <= m_arLstDirectUpload.Count - 1
             Dim szFilter As String
-            Dim y As String = m_arLstDirectUpload(i)
-            If y.StartsWith(szFileName & "/") = True Then
+            Dim szEntry As String = m_arLstDirectUpload(i)
+            If szEntry.StartsWith(szFileName & "/") = True Then
                 m_arLstDirectUpload.RemoveAt(i)
                 i = i - 1
-            ElseIf y = szFileName Then
-            ElseIf y.StartsWith("*") = True Then
-                y = y.Substring(1)
+            ElseIf szEntry = szFileName Then
+            ElseIf szEntry.StartsWith("*") = True Then
+                szEntry = szEntry.Substring(1)
                 ' Entries marked with "*" are local paths, so the remote folder is mapped to its
                 ' local counterpart. With remote "/pub", local "C:\data" and szFileName
                 ' "/pub/sub", the filter is "C:\data\sub" and "*C:\data\sub\a.txt" is removed. An
                 ' entry equal to szFileName is kept.
                 szFilter = m_szLocalCurDir & "\" & szFileName.Substring(Len(m_szRemoteCurDir) + 1)
                 szFilter = szFilter.Replace("/", "\")
-                If y.StartsWith(szFilter & "\") = True Then
+                If szEntry.StartsWith(szFilter & "\") = True Then
                     m_arLstDirectUpload.RemoveAt(i)
                     i = i - 1
                 End If
@@ -567,26 +567,26 @@ Abort:
 
     Private Function fillDirectUploadList()
         Dim i As Integer
-        Dim z As String
-        Dim y As String
+        Dim szRemotePath As String
+        Dim szLocalPath As String
         ' Selected items are appended to m_arLstConfirmList without clearing it, so directUpload
         ' makes a new list first. Folders are deduplicated, but files are not.
         m_arLstDirectUpload.Clear()
         For i = 0 To lstFMLocal.SelectedItems.Count - 1
             ' The join works whether or not the local path ends in a backslash.
             If GetPathForList.EndsWith("\") = False Then
-                y = GetPathForList() & "\" & lstFMLocal.SelectedItems(i).Text
+                szLocalPath = GetPathForList() & "\" & lstFMLocal.SelectedItems(i).Text
             Else
-                y = GetPathForList() & lstFMLocal.SelectedItems(i).Text
+                szLocalPath = GetPathForList() & lstFMLocal.SelectedItems(i).Text
             End If
-            If Directory.Exists(y) = True Then
-                z = m_szRemoteCurDir & "/" & y.Substring(Len(m_szLocalCurDir) + 1)
-                z = z.Replace("\", "/")
-                If m_arLstConfirmList.IndexOf(y) = -1 Then
-                    m_arLstConfirmList.Add(y)
+            If Directory.Exists(szLocalPath) = True Then
+                szRemotePath = m_szRemoteCurDir & "/" & szLocalPath.Substring(Len(m_szLocalCurDir) + 1)
+                szRemotePath = szRemotePath.Replace("\", "/")
+                If m_arLstConfirmList.IndexOf(szLocalPath) = -1 Then
+                    m_arLstConfirmList.Add(szLocalPath)
                 End If
             Else
-                m_arLstConfirmList.Add(y)
+                m_arLstConfirmList.Add(szLocalPath)
             End If
         Next
     End Function

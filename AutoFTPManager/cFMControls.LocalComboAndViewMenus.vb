@@ -308,7 +308,7 @@ Partial Public Class cFMControls
                 szPath = szPath.Replace("\\", "\")
                 Dim oinfo As DirectoryInfo = New DirectoryInfo(szPath)
 
-                Dim m_dstring As StringFormat = StringFormat.GenericTypographic
+                Dim oStringFormat As StringFormat = StringFormat.GenericTypographic
                 Dim iconWidth As Integer
                 Dim iconHeight As Integer
                 ' Get the Item and main DrawDetails aspects
@@ -327,9 +327,9 @@ Partial Public Class cFMControls
                 If (e.State And 1) = 1 Then
                     oBrush = Brushes.White
                 End If
-                m_dstring.LineAlignment = StringAlignment.Center
+                oStringFormat.LineAlignment = StringAlignment.Center
                 e.Graphics.DrawString(cmbLocal.Items.Item(e.Index).Text, cmbLocal.Font, _
-                oBrush, 22, e.Bounds.Top + e.Bounds.Height \ 2, m_dstring)
+                oBrush, 22, e.Bounds.Top + e.Bounds.Height \ 2, oStringFormat)
 
             Catch ex As System.Exception
                 Dim oSend As New frmSendError
@@ -441,8 +441,6 @@ Partial Public Class cFMControls
     End Sub
 
     Private Sub lstFMLocal_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFMLocal.DoubleClick
-        Dim sICowl As vbAccelerator.Components.Controls.IconComboItem = New vbAccelerator.Components.Controls.IconComboItem
-        Dim iParIdx As vbAccelerator.Components.Controls.IconComboItem = New vbAccelerator.Components.Controls.IconComboItem
         Dim Index As Integer
         Dim j As Integer
         Dim iLoop As Integer
