@@ -109,8 +109,8 @@ Partial Public Class cFMControls
             m_bDragUpload = False
         Catch ex As Exception
             m_bDragUpload = False
-            Dim ogen As New frmSendError
-            With ogen
+            Dim oFrmSendError As New frmSendError
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "LocalTB_UpLoad"
                 .ErrDescriptionForBug = ex.Message
@@ -119,7 +119,7 @@ Partial Public Class cFMControls
                 .Errp = ex.Source
             End With
 
-            ogen.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 
@@ -230,8 +230,8 @@ Partial Public Class cFMControls
                 ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.Message_NoSufficientFileLevelPermissions, ex.Message, gfrm_main)
             Else
                 'For Generic External Dependent Error 
-                Dim ogen As New frmSendError
-                With ogen
+                Dim oFrmSendError As New frmSendError
+                With oFrmSendError
                     .FormNameForBug = "cFMControls"
                     .SubroutineNameForBug = "LocalTB_Mark_UpLoad"
                     .ErrDescriptionForBug = ex.Message
@@ -240,7 +240,7 @@ Partial Public Class cFMControls
                     .Errp = ex.Source
                 End With
 
-                ogen.ShowDialog()
+                oFrmSendError.ShowDialog()
 
             End If
         End Try
@@ -324,8 +324,8 @@ Partial Public Class cFMControls
                     MsgBox(ex.Message)
                 Else
                     'For Generic External Dependent Error 
-                    Dim ogen As New frmSendError
-                    With ogen
+                    Dim oFrmSendError As New frmSendError
+                    With oFrmSendError
                         .FormNameForBug = "cFMControls"
                         .SubroutineNameForBug = "LocalTB_CLearAction"
                         .ErrDescriptionForBug = ex.Message
@@ -334,7 +334,7 @@ Partial Public Class cFMControls
                         .Errp = ex.Source
                     End With
 
-                    ogen.ShowDialog()
+                    oFrmSendError.ShowDialog()
                 End If
 
             End If
@@ -420,8 +420,8 @@ Partial Public Class cFMControls
         Catch ex As Exception
 
             'For Generic External Dependent Error 
-            Dim ogen As New frmSendError
-            With ogen
+            Dim oFrmSendError As New frmSendError
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "LocalTB_Delete"
                 .ErrDescriptionForBug = ex.Message
@@ -430,7 +430,7 @@ Partial Public Class cFMControls
                 .Errp = ex.Source
             End With
 
-            ogen.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 
@@ -504,8 +504,8 @@ Partial Public Class cFMControls
         Catch ex As Exception
 
             'For Generic External Dependent Error 
-            Dim ogen As New frmSendError
-            With ogen
+            Dim oFrmSendError As New frmSendError
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "LocalTB_Mark_Delete"
                 .ErrDescriptionForBug = ex.Message
@@ -514,7 +514,7 @@ Partial Public Class cFMControls
                 .Errp = ex.Source
             End With
 
-            ogen.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 
@@ -567,8 +567,8 @@ Partial Public Class cFMControls
 
         Catch ex As Exception
             'For Generic External Dependent Error 
-            Dim ogen As New frmSendError
-            With ogen
+            Dim oFrmSendError As New frmSendError
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "LocalTB_Filter"
                 .ErrDescriptionForBug = ex.Message
@@ -577,7 +577,7 @@ Partial Public Class cFMControls
                 .Errp = ex.Source
             End With
 
-            ogen.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 
@@ -606,8 +606,8 @@ Partial Public Class cFMControls
         Catch ex As Exception
 
             'For Generic External Dependent Error 
-            Dim ogen As New frmSendError
-            With ogen
+            Dim oFrmSendError As New frmSendError
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "LocalTB_Views_Large"
                 .ErrDescriptionForBug = ex.Message
@@ -616,7 +616,7 @@ Partial Public Class cFMControls
                 .Errp = ex.Source
             End With
 
-            ogen.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 
@@ -640,8 +640,8 @@ Partial Public Class cFMControls
         Catch ex As Exception
 
             'For Generic External Dependent Error 
-            Dim ogen As New frmSendError
-            With ogen
+            Dim oFrmSendError As New frmSendError
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "LocalTB_Views_Small"
                 .ErrDescriptionForBug = ex.Message
@@ -650,7 +650,7 @@ Partial Public Class cFMControls
                 .Errp = ex.Source
             End With
 
-            ogen.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 
@@ -676,8 +676,8 @@ Partial Public Class cFMControls
         Catch ex As Exception
 
             'For Generic External Dependent Error 
-            Dim ogen As New frmSendError
-            With ogen
+            Dim oFrmSendError As New frmSendError
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "LocalTB_Views_List"
                 .ErrDescriptionForBug = ex.Message
@@ -686,7 +686,7 @@ Partial Public Class cFMControls
                 .Errp = ex.Source
             End With
 
-            ogen.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 
@@ -710,8 +710,8 @@ Partial Public Class cFMControls
         Catch ex As Exception
 
             'For Generic External Dependent Error 
-            Dim ogen As New frmSendError
-            With ogen
+            Dim oFrmSendError As New frmSendError
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "LocalTB_Views_Details"
                 .ErrDescriptionForBug = ex.Message
@@ -720,7 +720,7 @@ Partial Public Class cFMControls
                 .Errp = ex.Source
             End With
 
-            ogen.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 
@@ -772,8 +772,8 @@ Partial Public Class cFMControls
 
         Catch ex As Exception
             'For Generic External Dependent Error 
-            Dim ogen As New frmSendError
-            With ogen
+            Dim oFrmSendError As New frmSendError
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "RemoteTB_Back"
                 .ErrDescriptionForBug = ex.Message
@@ -782,7 +782,7 @@ Partial Public Class cFMControls
                 .Errp = ex.Source
             End With
 
-            ogen.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 

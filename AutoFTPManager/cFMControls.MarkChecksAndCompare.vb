@@ -26,9 +26,9 @@ Partial Public Class cFMControls
         Catch ex As Exception
             ' Every reporting catch here shows a modal error dialog and then returns the
             ' function's default value.
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "SetRemoteAddressBarText"
                 .ErrDescriptionForBug = ex.Message
@@ -36,7 +36,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Function
 
@@ -47,9 +47,9 @@ Partial Public Class cFMControls
                 cmbRemote.SelectedIndex = cmbRemote.Items.Count - 1
             End If
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "SetSelectedIndexOfRemoteCombo"
                 .ErrDescriptionForBug = ex.Message
@@ -57,7 +57,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Function
 
@@ -71,9 +71,9 @@ Partial Public Class cFMControls
             cmbRemote_SelectedIndexChanged(cmbRemote, New System.EventArgs())
             bRefreshRemoteListing = False
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "RefreshRemoteListForStartDataTransfer"
                 .ErrDescriptionForBug = ex.Message
@@ -81,7 +81,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Function
 
@@ -100,9 +100,9 @@ Partial Public Class cFMControls
 
             CheckForSelectedItem = False ' no item have been selected
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "CheckForSelectedItem"
                 .ErrDescriptionForBug = ex.Message
@@ -110,7 +110,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
 
     End Function
@@ -134,9 +134,9 @@ Partial Public Class cFMControls
             Next i
             CheckForMarkedItem = False ' no item is marked
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "CheckForMarkedItem"
                 .ErrDescriptionForBug = ex.Message
@@ -144,7 +144,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Function
 
@@ -184,9 +184,9 @@ Partial Public Class cFMControls
             End If
 
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "cmbRemote_KeyDown"
                 .ErrDescriptionForBug = ex.Message
@@ -194,7 +194,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
 
     End Sub
@@ -282,9 +282,9 @@ Partial Public Class cFMControls
                 gfrm_main.tbClearMark.Enabled = False
             End If
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "ChangeButtonOFStartDataTransfer"
                 .ErrDescriptionForBug = ex.Message
@@ -292,7 +292,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Function
 #End Region
@@ -368,9 +368,9 @@ Partial Public Class cFMControls
             End If
 
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "CompareNameLocal_Click"
                 .ErrDescriptionForBug = ex.Message
@@ -378,7 +378,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Function
 
@@ -414,9 +414,9 @@ Partial Public Class cFMControls
             End If
 
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "CompareNameRemote_Click"
                 .ErrDescriptionForBug = ex.Message
@@ -424,7 +424,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Function
 
@@ -506,9 +506,9 @@ Partial Public Class cFMControls
             End If ' Check isQuickConnectProfile
             Return False
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "CompareSimilarFilesForDate"
                 .ErrDescriptionForBug = ex.Message
@@ -516,7 +516,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Function
 
@@ -577,9 +577,9 @@ Partial Public Class cFMControls
             frm_overwrite.Close()
             Return res
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "IsOverwriteLocalFile"
                 .ErrDescriptionForBug = ex.Message
@@ -587,7 +587,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Function
 #End Region
@@ -638,9 +638,9 @@ Partial Public Class cFMControls
                 End If
             End If
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "ChangeStatusOfstartDataTransfer"
                 .ErrDescriptionForBug = ex.Message
@@ -648,7 +648,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 #End Region
@@ -670,9 +670,9 @@ Partial Public Class cFMControls
             bRefreshRemoteListing = False
             cmbLocal_SelectedIndexChanged(cmbLocal, New System.EventArgs())
         Catch ex As Exception
-            Dim cobgForm As New frmSendError
+            Dim oFrmSendError As New frmSendError
 
-            With cobgForm
+            With oFrmSendError
                 .FormNameForBug = "cFMControls"
                 .SubroutineNameForBug = "RefreshFileManager"
                 .ErrDescriptionForBug = ex.Message
@@ -680,7 +680,7 @@ Partial Public Class cFMControls
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
-            cobgForm.ShowDialog()
+            oFrmSendError.ShowDialog()
         End Try
     End Sub
 
