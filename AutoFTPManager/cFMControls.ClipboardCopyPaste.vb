@@ -306,8 +306,8 @@ Partial Public Class cFMControls
 
             ' 2 means the files were cut. The sources are deleted only after the upload has run
             ' and m_bDoNotContinue is still False.
-            Dim iCoC As Integer = isCutOrCopy()
-            If iCoC = 2 Then
+            Dim iCutOrCopy As Integer = isCutOrCopy()
+            If iCutOrCopy = 2 Then
 
                 Dim outList() As String = CType(iCBData.GetData(DataFormats.FileDrop, False), String())
                 Dim ex As Exception
@@ -602,12 +602,12 @@ Exit_Function:
                 Dim szFilePath As String
                 Dim szLocalPath As String
 
-                Dim iCoC As Integer = isCutOrCopy()
+                Dim iCutOrCopy As Integer = isCutOrCopy()
 
                 ' A copy handles only existing files, and a folder in the list raises
                 ' errLocalCopyWithNoFile. A move passes every item, folders included, to
                 ' modFnFileMove.
-                If iCoC = 1 Then
+                If iCutOrCopy = 1 Then
                     outList = CType(iCBData.GetData(DataFormats.FileDrop, False), String())
 
 
@@ -625,7 +625,7 @@ Exit_Function:
                         End If
                     Next
 
-                ElseIf iCoC = 2 Then
+                ElseIf iCutOrCopy = 2 Then
                     outList = CType(iCBData.GetData(DataFormats.FileDrop, False), String())
                     For Each sz As String In outList
                         szFilePath = sz

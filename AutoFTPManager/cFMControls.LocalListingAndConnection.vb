@@ -419,10 +419,10 @@ Partial Public Class cFMControls
 	End Sub
 
 	Private Sub addItemToRemoteCombo(ByVal szPath As String)
-		Dim Nj As Integer
-		For Nj = 0 To cmbRemote.Items.Count - 1
+		Dim iItem As Integer
+		For iItem = 0 To cmbRemote.Items.Count - 1
 			' A path already in the combo is not added twice.
-			If cmbRemote.Items(Nj) = szPath Then Exit Sub
+			If cmbRemote.Items(iItem) = szPath Then Exit Sub
 		Next
 		cmbRemote.Items.Add(szPath)
 	End Sub
