@@ -68,7 +68,7 @@ Partial Public Class cFMControls
             Else
                 ' While the local pane lists drives, its path is "My Computer". There is no real
                 ' folder to join to, so the double-click handler handles the item.
-                If CStr(GetPathForList()) = "My Computer" Then
+                If GetPathForList() = "My Computer" Then
                     lstFMLocal_DoubleClick(lstFMLocal, New System.EventArgs())
                 Else
                     Try
@@ -303,7 +303,7 @@ Partial Public Class cFMControls
                 lstFMLocal_DoubleClick(lstFMLocal, New System.EventArgs())
             Else
 
-                If CStr(GetPathForList()) = "My Computer" Then
+                If GetPathForList() = "My Computer" Then
                     lstFMLocal_DoubleClick(lstFMLocal, New System.EventArgs())
                 Else
                     Try
@@ -339,7 +339,7 @@ Partial Public Class cFMControls
                 gfrm_main.mnuFileOpenWith.Enabled = False
             End If
         Else
-            If CStr(GetPathForList()) = "My Computer" Then
+            If GetPathForList() = "My Computer" Then
                 gfrm_main.mnuFileOpenWith.Enabled = False
             Else
                 If lstFMLocal.SelectedItems.Count <> 0 Then
@@ -394,7 +394,7 @@ Partial Public Class cFMControls
             Exit Function
         End If
 
-        If CStr(GetPathForList()) = "My Computer" Then
+        If GetPathForList() = "My Computer" Then
             Exit Function
         End If
 
@@ -402,7 +402,7 @@ Partial Public Class cFMControls
 
         For iCount = 0 To Me.lstFMLocal.Items.Count - 1
             If Me.lstFMLocal.Items(iCount).Text.ToLower = szFolderName.ToLower Then
-                Dim szPath As String = CStr(GetPathForList()) & "\" & szFolderName
+                Dim szPath As String = GetPathForList() & "\" & szFolderName
                 szPath = szPath.Replace("\\", "\")
                 If Directory.Exists(szPath) Then
                     Me.lstFMLocal.Items(iCount).Selected = True
@@ -446,7 +446,7 @@ Partial Public Class cFMControls
             Exit Function
         End If
 
-        If CStr(GetPathForList()) = "My Computer" Then
+        If GetPathForList() = "My Computer" Then
             Exit Function
         End If
 
@@ -456,7 +456,7 @@ Partial Public Class cFMControls
         Dim szFolder As String = szRemoteDir.Substring(szRemoteDir.LastIndexOf("/") + 1)
 
         szFolder = szFolder.ToLower
-        Dim szLocalPath As String = CStr(GetPathForList()).ToLower
+        Dim szLocalPath As String = GetPathForList().ToLower
         If szLocalPath.EndsWith("\" & szFolder) Or szLocalPath.EndsWith("/" & szFolder) Then
             LocalTB_Up()
         End If
