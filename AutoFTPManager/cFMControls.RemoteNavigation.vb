@@ -302,8 +302,8 @@ Partial Public Class cFMControls
     Private Sub lstFMRemote_DoubleClick(ByVal sender As Object, _
                                         ByVal e As System.EventArgs) Handles lstFMRemote.DoubleClick
         Try
-            Dim y As Integer
-            Dim sRemovePath As String
+            Dim iLastItem As Integer
+            Dim sFolderPath As String
 
             Dim sFolderName As String
             If selitem Is Nothing Then Exit Sub
@@ -377,16 +377,16 @@ Partial Public Class cFMControls
             End If
 
             If checkfordir(selitem) Or IsLinkItem(selitem) = True Then
-                y = cmbRemote.Items.Count - 1
+                iLastItem = cmbRemote.Items.Count - 1
                 bdropdownremote = False
                 ' At the root the name is appended directly, so the path does not start with "//".
                 If GetLastItemFromRemoteAddressbar() = "/" Then
-                    sRemovePath = GetFolderNameFromIndex(y) & selitem.Text
+                    sFolderPath = GetFolderNameFromIndex(iLastItem) & selitem.Text
                 Else
-                    sRemovePath = GetFolderNameFromIndex(y) & "/" & selitem.Text
+                    sFolderPath = GetFolderNameFromIndex(iLastItem) & "/" & selitem.Text
                 End If
-                AddToRemoteAddressBar(y + 1, sRemovePath)
-                cmbRemote.SelectedIndex = y + 1
+                AddToRemoteAddressBar(iLastItem + 1, sFolderPath)
+                cmbRemote.SelectedIndex = iLastItem + 1
                 ' Only the single entry right after the new folder is removed.
                 If cmbRemote.Items.Count > (cmbRemote.SelectedIndex + 1) Then cmbRemote.Items.RemoveAt(cmbRemote.SelectedIndex + 1)
                 If bIsRemoteFocused Then
