@@ -311,7 +311,7 @@ Partial Public Class cFMControls
         '
         'CMnuRtClickItemremSelectAll
         '
-        Me.CMnuRtClickItemremSelectAll.Index = iArrSelItemsUbound
+        Me.CMnuRtClickItemremSelectAll.Index = 20
         Me.CMnuRtClickItemremSelectAll.Text = "&Select All"
         '
         'CMnuRtClicklvItemLocCreateFolder
@@ -420,7 +420,7 @@ Partial Public Class cFMControls
         '
         'CMnuRtClickItemlocSelectAll
         '
-        Me.CMnuRtClickItemlocSelectAll.Index = iArrSelItemsUbound
+        Me.CMnuRtClickItemlocSelectAll.Index = 20
         Me.CMnuRtClickItemlocSelectAll.Text = "&Select All"
         '
         'rtbEventLog

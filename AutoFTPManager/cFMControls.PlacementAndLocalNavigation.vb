@@ -87,11 +87,9 @@ Partial Public Class cFMControls
         pnlFMTop.Controls.Add(lblRemoteHeading)
         lblRemoteHeading.Dock = DockStyle.Top
         lblRemoteHeading.BorderStyle = BorderStyle.FixedSingle
-        ' Both heading labels take their height from this constant, so changing it changes both
-        ' headings, not only the value's other uses.
-        lblRemoteHeading.Height = iArrSelItemsUbound
+        lblRemoteHeading.Height = 20
         lblLocalHeading.BorderStyle = BorderStyle.FixedSingle
-        lblLocalHeading.Height = iArrSelItemsUbound
+        lblLocalHeading.Height = 20
         lstFMLocal.Dock = DockStyle.Fill
         lstFMRemote.Dock = DockStyle.Fill
         lstFMLocal.BorderStyle = BorderStyle.Fixed3D
