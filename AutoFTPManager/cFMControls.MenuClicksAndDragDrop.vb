@@ -28,7 +28,7 @@ Partial Public Class cFMControls
     End Sub
     Private Sub cmnuLRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuLRefresh.Click
 
-        Call FileManagerToolBarClick(14)
+        Call FileManagerToolBarClick(modControlsDecl.ftpControlsCommands.fourtenth)
 
     End Sub
 #Region "Local Menu Item Popup Menu clicks"
@@ -171,7 +171,7 @@ Partial Public Class cFMControls
     End Sub
     Private Sub cmnuRRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuRRefresh.Click
 
-        Call FileManagerToolBarClick(14)
+        Call FileManagerToolBarClick(modControlsDecl.ftpControlsCommands.fourtenth)
 
     End Sub
     Private Sub cmnuprops_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuprops.Click
