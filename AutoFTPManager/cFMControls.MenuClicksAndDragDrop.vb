@@ -28,7 +28,7 @@ Partial Public Class cFMControls
     End Sub
     Private Sub cmnuLRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuLRefresh.Click
 
-        Call FileManagerToolBarClick(14)
+        Call FileManagerToolBarClick(modControlsDecl.ftpControlsCommands.fourtenth)
 
     End Sub
 #Region "Local Menu Item Popup Menu clicks"
@@ -171,7 +171,7 @@ Partial Public Class cFMControls
     End Sub
     Private Sub cmnuRRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuRRefresh.Click
 
-        Call FileManagerToolBarClick(14)
+        Call FileManagerToolBarClick(modControlsDecl.ftpControlsCommands.fourtenth)
 
     End Sub
     Private Sub cmnuprops_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuprops.Click
@@ -533,7 +533,7 @@ Partial Public Class cFMControls
 
                 ' A False result starts the upload with m_bDragUpload still set. Otherwise the
                 ' flag is cleared and nothing is uploaded.
-                If Not New9fillDragUploadList(e) Then
+                If Not fillDragUploadList(e) Then
                     LocalTB_UpLoad()
                     Exit Sub
                 Else

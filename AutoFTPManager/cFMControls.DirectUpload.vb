@@ -36,7 +36,7 @@ Partial Public Class cFMControls
                 m_oFrmConfirmFileUpload = New frmOverWriteFile
                 m_oFrmConfirmFolderUpload = New frmOverWriteFolder
                 m_arLstConfirmList = New ArrayList
-                New9fillDirectUploadList()
+                fillDirectUploadList()
             End If
             m_oFrmProgress.Text = GetProfileDescForName(m_sProfileName) & ":" & "Uploading items"
             ' There are up to m_iLoginRetries connection attempts. An FtpException is swallowed
@@ -54,9 +54,9 @@ Partial Public Class cFMControls
             Next
             m_bConnected = True
             If m_bDragUpload = False Then
-                New9performDirectUpload()
+                performDirectUpload()
             Else
-                New9performDirectUpload()
+                performDirectUpload()
             End If
             performPostOperations()
             SetSelectedIndexOfRemoteCombo()
@@ -143,7 +143,7 @@ Abortpost:
             End If
             If ShowMsgBox(AFM_Message.AFM_Messages.msg_OVERWRITE_COMPLETE_Upload, gfrm_main) = MsgBoxResult.Yes Then
                 If m_oFrmErrorDirectLog.ShowDialog(gfrm_main) = Windows.Forms.DialogResult.Yes Then
-                    ' This must run before the retry upload, because New9performDirectUpload
+                    ' This must run before the retry upload, because performDirectUpload
                     ' clears the error log as its first step. The log's path column becomes the
                     ' new confirm list.
                     RefillDirectUploadList()
@@ -169,7 +169,7 @@ Abortpost:
                     Application.DoEvents()
                     ' True skips the overwrite prompts, so each logged item is sent as a plain
                     ' upload.
-                    New9performDirectUpload(True)
+                    performDirectUpload(True)
                     m_oFrmProgress.lblFile.Text = ""
                     m_oFrmProgress.prgOverall.Value = 100
                     m_oFrmProgress.lblOverall.Text = "Data Transfer Complete"
@@ -256,7 +256,7 @@ Next1:
         End If
     End Function
 
-    Private Function New9performDirectUpload(Optional ByVal bIsRetry As Boolean = False)
+    Private Function performDirectUpload(Optional ByVal bIsRetry As Boolean = False)
         Dim i As Integer
         Dim iRetValue As Integer
         Dim bIsConnected As Boolean
@@ -266,7 +266,7 @@ Next1:
         Dim iFileType As Integer
         m_oFrmErrorDirectLog.lvErrorLog.Items.Clear()
         ' -1 clears any "apply to all" answer from an earlier run. Answers 3, 4, 6 and 8 stick for
-        ' the rest of this run and are returned by New9confirmTransfer without a prompt.
+        ' the rest of this run and are returned by confirmTransfer without a prompt.
         m_iConfirm = -1
         New9m_iUploadLimit = 0
         m_bDoNotContinue = False
@@ -279,7 +279,7 @@ Next1:
             szDisplayName = szLocalFileName
             modifyOverAllProgressFromTitle(szDisplayName)
             If bIsRetry = False Then
-                iRetValue = New9confirmTransfer(szLocalFileName)
+                iRetValue = confirmTransfer(szLocalFileName)
             ElseIf bIsRetry = True Then
                 iRetValue = 0
             End If
@@ -323,7 +323,7 @@ Next1:
                             Catch exp As FtpException
                             End Try
                             ' A False from the walk ends the whole run, not just this folder.
-                            If New9traverseLocalForDirect(szDisplayName) = False Then
+                            If traverseLocalForDirect(szDisplayName) = False Then
                                 GoTo Abort
                             End If
                         Else
@@ -391,7 +391,7 @@ Abort:
         setUploadProgressTitle(szFileName, "Uploading", getoverallProgress(), getFileProgress())
     End Function
 
-    Private Function New9confirmTransfer(ByVal szFileName As String) As Integer
+    Private Function confirmTransfer(ByVal szFileName As String) As Integer
         Dim bIsLocalDir As Boolean
         Dim i As Integer
         Dim szName As String
@@ -467,20 +467,20 @@ Abort:
         ' After RemoveAt the index steps back, so the entry shifted into slot i is examined next.
         Do While i <= m_arLstDirectUpload.Count - 1
             Dim szFilter As String
-            Dim y As String = m_arLstDirectUpload(i)
-            If y.StartsWith(szFileName & "/") = True Then
+            Dim szEntry As String = m_arLstDirectUpload(i)
+            If szEntry.StartsWith(szFileName & "/") = True Then
                 m_arLstDirectUpload.RemoveAt(i)
                 i = i - 1
-            ElseIf y = szFileName Then
-            ElseIf y.StartsWith("*") = True Then
-                y = y.Substring(1)
+            ElseIf szEntry = szFileName Then
+            ElseIf szEntry.StartsWith("*") = True Then
+                szEntry = szEntry.Substring(1)
                 ' Entries marked with "*" are local paths, so the remote folder is mapped to its
                 ' local counterpart. With remote "/pub", local "C:\data" and szFileName
                 ' "/pub/sub", the filter is "C:\data\sub" and "*C:\data\sub\a.txt" is removed. An
                 ' entry equal to szFileName is kept.
                 szFilter = m_szLocalCurDir & "\" & szFileName.Substring(Len(m_szRemoteCurDir) + 1)
                 szFilter = szFilter.Replace("/", "\")
-                If y.StartsWith(szFilter & "\") = True Then
+                If szEntry.StartsWith(szFilter & "\") = True Then
                     m_arLstDirectUpload.RemoveAt(i)
                     i = i - 1
                 End If
@@ -565,28 +565,28 @@ Abort:
 
     End Function
 
-    Private Function New9fillDirectUploadList()
+    Private Function fillDirectUploadList()
         Dim i As Integer
-        Dim z As String
-        Dim y As String
+        Dim szRemotePath As String
+        Dim szLocalPath As String
         ' Selected items are appended to m_arLstConfirmList without clearing it, so directUpload
         ' makes a new list first. Folders are deduplicated, but files are not.
         m_arLstDirectUpload.Clear()
         For i = 0 To lstFMLocal.SelectedItems.Count - 1
             ' The join works whether or not the local path ends in a backslash.
             If GetPathForList.EndsWith("\") = False Then
-                y = GetPathForList() & "\" & lstFMLocal.SelectedItems(i).Text
+                szLocalPath = GetPathForList() & "\" & lstFMLocal.SelectedItems(i).Text
             Else
-                y = GetPathForList() & lstFMLocal.SelectedItems(i).Text
+                szLocalPath = GetPathForList() & lstFMLocal.SelectedItems(i).Text
             End If
-            If Directory.Exists(y) = True Then
-                z = m_szRemoteCurDir & "/" & y.Substring(Len(m_szLocalCurDir) + 1)
-                z = z.Replace("\", "/")
-                If m_arLstConfirmList.IndexOf(y) = -1 Then
-                    m_arLstConfirmList.Add(y)
+            If Directory.Exists(szLocalPath) = True Then
+                szRemotePath = m_szRemoteCurDir & "/" & szLocalPath.Substring(Len(m_szLocalCurDir) + 1)
+                szRemotePath = szRemotePath.Replace("\", "/")
+                If m_arLstConfirmList.IndexOf(szLocalPath) = -1 Then
+                    m_arLstConfirmList.Add(szLocalPath)
                 End If
             Else
-                m_arLstConfirmList.Add(y)
+                m_arLstConfirmList.Add(szLocalPath)
             End If
         Next
     End Function

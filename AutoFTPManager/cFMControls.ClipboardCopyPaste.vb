@@ -169,7 +169,7 @@ Partial Public Class cFMControls
 
             ' True cancels the paste. That happens when a drive is among the items or the
             ' clipboard holds remote items, which cannot be uploaded.
-            If New9fillDirectPasteList() = True Then
+            If fillDirectPasteList() = True Then
                 Exit Sub
             End If
 
@@ -241,7 +241,7 @@ Partial Public Class cFMControls
             Next
 
             m_bConnected = True
-            New9performDirectUpload(False)
+            performDirectUpload(False)
             ' Local sources of a cut are removed only after the upload, so a failed upload leaves
             ' them in place.
             If m_bDoNotContinue = False Then checkForLocalMoveToRemote()
@@ -306,8 +306,8 @@ Partial Public Class cFMControls
 
             ' 2 means the files were cut. The sources are deleted only after the upload has run
             ' and m_bDoNotContinue is still False.
-            Dim iCoC As Integer = isCutOrCopy()
-            If iCoC = 2 Then
+            Dim iCutOrCopy As Integer = isCutOrCopy()
+            If iCutOrCopy = 2 Then
 
                 Dim outList() As String = CType(iCBData.GetData(DataFormats.FileDrop, False), String())
                 Dim ex As Exception
@@ -331,7 +331,7 @@ Partial Public Class cFMControls
 
         End If
     End Function
-    Private Function New9fillDirectPasteList() As Boolean
+    Private Function fillDirectPasteList() As Boolean
         Dim iRet As Boolean
         Dim iR As Integer = checkFilesInClipboard()
         If iR = 0 Then
@@ -400,7 +400,7 @@ Partial Public Class cFMControls
 
         End If
 Exit_Function:
-        New9fillDirectPasteList = iRet
+        fillDirectPasteList = iRet
     End Function
     ''' <summary>
     ''' FileDrop is tested first, so when both formats are present the local list wins. 0 means
@@ -602,12 +602,12 @@ Exit_Function:
                 Dim szFilePath As String
                 Dim szLocalPath As String
 
-                Dim iCoC As Integer = isCutOrCopy()
+                Dim iCutOrCopy As Integer = isCutOrCopy()
 
                 ' A copy handles only existing files, and a folder in the list raises
                 ' errLocalCopyWithNoFile. A move passes every item, folders included, to
                 ' modFnFileMove.
-                If iCoC = 1 Then
+                If iCutOrCopy = 1 Then
                     outList = CType(iCBData.GetData(DataFormats.FileDrop, False), String())
 
 
@@ -625,7 +625,7 @@ Exit_Function:
                         End If
                     Next
 
-                ElseIf iCoC = 2 Then
+                ElseIf iCutOrCopy = 2 Then
                     outList = CType(iCBData.GetData(DataFormats.FileDrop, False), String())
                     For Each sz As String In outList
                         szFilePath = sz
