@@ -19,11 +19,11 @@ Partial Public Class frmMain
     ''' is shown in the error.
     ''' </summary>
     Private Sub FnCleanupThread()
-        Dim s As String
+        Dim sLogonError As String
         Try
-            s = oFrmCleanup.Connect()
-            If (s <> vbNullString) Then
-                Call ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IDS_ERR_INVALID_LOGON, s, Me)
+            sLogonError = oFrmCleanup.Connect()
+            If (sLogonError <> vbNullString) Then
+                Call ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IDS_ERR_INVALID_LOGON, sLogonError, Me)
                 oFrmCleanup.Close()
             Else
                 oFrmCleanup.fnthread()
@@ -622,8 +622,8 @@ Partial Public Class frmMain
     Private Sub mnuHelpTutorial_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpTutorial.Click
         Try
             ' The .swf path is quoted because it contains a space. A failed launch is ignored.
-            Dim tut As String = Application.StartupPath & "\" & "Tutorial" & "\" & "SAFlashPlayer.exe " & """" + Application.StartupPath & "\" & "Tutorial" & "\" & "Tutorial AFM.swf" & """"
-            Shell(tut, AppWinStyle.NormalFocus)
+            Dim sTutorialCommand As String = Application.StartupPath & "\" & "Tutorial" & "\" & "SAFlashPlayer.exe " & """" + Application.StartupPath & "\" & "Tutorial" & "\" & "Tutorial AFM.swf" & """"
+            Shell(sTutorialCommand, AppWinStyle.NormalFocus)
         Catch ex As Exception
 
         End Try

@@ -429,10 +429,10 @@ Partial Public Class frmMain
         'Show Help
         Try
             Me.ToolBar1.Focus()
-            Dim RH As New Windows.Forms.Control()
+            Dim oHelpParent As New Windows.Forms.Control()
 
             ' The help file is looked up relative to the application's startup folder.
-            Help.ShowHelp(RH, Application.StartupPath + "\Help\Auto FTP Manager.chm")
+            Help.ShowHelp(oHelpParent, Application.StartupPath + "\Help\Auto FTP Manager.chm")
 
         Catch ex As Exception
             Dim oSendBug As New frmSendError
@@ -608,7 +608,7 @@ Partial Public Class frmMain
     ''' <remarks></remarks>
     Private Sub mnuFileProfActionsSaveLog_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileProfActionsSaveLog.Click
         Dim oSFD As New SaveFileDialog
-        Dim z_i, i As Integer
+        Dim i As Integer
         Dim sLogFilename As String
         Dim oWriter As StreamWriter
         Dim i_sProfName As String

@@ -260,31 +260,31 @@ Partial Public Class frmMain
 
     Private Sub MnuQuickStart_Click(ByVal sender As Object, ByVal e As System.EventArgs) _
             Handles MnuQuickStart.Click
-        Dim Startf As New frmquickwizard
+        Dim oQuickStartForm As New frmquickwizard
         ' QUICKSTART is written from the checkbox. frmMain_Paint reads it on the next start to
         ' decide whether to show the wizard.
-        If Startf.ShowDialog = Windows.Forms.DialogResult.OK Then
-            If Startf.Chkstartup.Checked = True Then
+        If oQuickStartForm.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If oQuickStartForm.Chkstartup.Checked = True Then
                 SetAppKeyValue(AFMRegData.QUICKSTART, 1)
             Else
                 SetAppKeyValue(AFMRegData.QUICKSTART, 0)
             End If
-            If Startf.Optviewtutorial.Checked = True Then
+            If oQuickStartForm.Optviewtutorial.Checked = True Then
                 Try
-                    Dim ap As String
+                    Dim sTutorialCommand As String
                     ' The .swf path is quoted because its file name contains a space. Any failure
                     ' to start the player is ignored.
-                    ap = Application.StartupPath + "\Tutorial\SAFlashPlayer.exe " + """" + Application.StartupPath
-                    ap = ap + "\Tutorial\Tutorial AFM.swf" + """"
-                    Shell(ap, 1)
+                    sTutorialCommand = Application.StartupPath + "\Tutorial\SAFlashPlayer.exe " + """" + Application.StartupPath
+                    sTutorialCommand = sTutorialCommand + "\Tutorial\Tutorial AFM.swf" + """"
+                    Shell(sTutorialCommand, AppWinStyle.NormalFocus)
                 Catch ex As Exception
 
                 End Try
-            ElseIf Startf.Optnewprofile.Checked = True Then
+            ElseIf oQuickStartForm.Optnewprofile.Checked = True Then
                 AddAutomatedTransferProfile(False)
-            ElseIf Startf.Optnewquickconnect.Checked = True Then
+            ElseIf oQuickStartForm.Optnewquickconnect.Checked = True Then
                 gfrm_main.mnuFileQuickConnect_Click(gfrm_main.mnuFileQuickConnect, New System.EventArgs)
-            ElseIf Startf.OptViewuserguide.Checked = True Then
+            ElseIf oQuickStartForm.OptViewuserguide.Checked = True Then
                 SendKeys.Send("{F1}")
             End If
         End If

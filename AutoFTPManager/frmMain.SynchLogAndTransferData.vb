@@ -47,10 +47,10 @@ Partial Public Class frmMain
         Dim sTmpHtml As String
         Dim iserverupload As Integer
         Dim iserverdelete As Integer
-        Dim ilccnt As Integer
+        Dim iCopiedCount As Integer
         Dim iFolderType As Integer
         Dim llistview As ListView
-        Dim llSublioop As Integer
+        Dim iRow As Integer
         Dim swSynchFile As System.IO.StreamWriter
         Dim udtProfileRec As udtProfileRec
         Dim llLocalDeleted As Integer
@@ -116,7 +116,7 @@ Partial Public Class frmMain
         End If
         succesContains = False
         iserverupload = 0
-        ilccnt = 0
+        iCopiedCount = 0
         iserverdelete = 0
         llLocalDeleted = 0
         iFolderType = 0
@@ -128,7 +128,7 @@ Partial Public Class frmMain
             ' Reset per pass, so each section writes its header and row template at most once, on
             ' the first matching row.
             succesContains = False
-            For llSublioop = 0 To llistview.Items.Count - 1
+            For iRow = 0 To llistview.Items.Count - 1
                 ' iserverupload is not reset between passes, so the 100 cap covers uploads and
                 ' downloads together. If pass 0 reaches 100, pass 1 exits at its first row.
                 If transfernotsuccess Then
@@ -137,10 +137,10 @@ Partial Public Class frmMain
                 If iFolderType = ACTION_SERVER_UPLOAD And Not succesContains Then
                     ' Only rows with exactly two columns (file and action text) are considered.
                     ' The first column is the file, the second the action text.
-                    If llistview.Items.Item(llSublioop).SubItems.Count = 2 Then
+                    If llistview.Items.Item(iRow).SubItems.Count = 2 Then
                         ' An "operation delete" row whose path does not start with "/" is treated
                         ' as local. The download branch takes the ones that do start with "/".
-                        If llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("upload") >= 0 Or llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("local deletion") >= 0 Or llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("local file deleted") >= 0 Or (llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("operation delete") >= 0 And Not llistview.Items.Item(llSublioop).SubItems(0).Text.ToLower.StartsWith("/")) Then
+                        If llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("upload") >= 0 Or llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("local deletion") >= 0 Or llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("local file deleted") >= 0 Or (llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("operation delete") >= 0 And Not llistview.Items.Item(iRow).SubItems(0).Text.ToLower.StartsWith("/")) Then
                             ' The leading "</table>" closes the table that is currently open
                             ' before the section table starts.
                             sTmpHtml = vbCrLf + "</table>" + vbCrLf + "<br>" + vbCrLf + "<table border=" & Chr(34) & "1" & Chr(34) & " cellpadding=" & Chr(34) & "1" & Chr(34) & _
@@ -167,8 +167,8 @@ Partial Public Class frmMain
 
                     End If
                 ElseIf iFolderType = ACTION_SERVER_DOWNLOAD And Not succesContains Then
-                    If llistview.Items.Item(llSublioop).SubItems.Count = 2 Then
-                        If llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("download") >= 0 Or llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("remote deletion") >= 0 Or llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("remote file deleted") >= 0 Or (llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("operation delete") >= 0 And llistview.Items.Item(llSublioop).SubItems(0).Text.ToLower.StartsWith("/")) Then
+                    If llistview.Items.Item(iRow).SubItems.Count = 2 Then
+                        If llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("download") >= 0 Or llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("remote deletion") >= 0 Or llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("remote file deleted") >= 0 Or (llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("operation delete") >= 0 And llistview.Items.Item(iRow).SubItems(0).Text.ToLower.StartsWith("/")) Then
                             sTmpHtml = vbCrLf + "</table>" + vbCrLf + "<br>" + vbCrLf + "<table border=" & Chr(34) & "1" & Chr(34) & " cellpadding=" & Chr(34) & "1" & Chr(34) & _
                             " cellspacing=" & Chr(34) & "0" & Chr(34) & " style=" & Chr(34) & "border-collapse: collapse" & Chr(34) & " bordercolor=" & Chr(34) & "#C0C0C0" & Chr(34) & " width=" & Chr(34) + "100%" & Chr(34) & " bordercolorlight=" & Chr(34) & "#C0C0C0" & Chr(34) & " bordercolordark=" & Chr(34) & "#C0C0C0" & Chr(34) & ">"
                             swSynchFile.Write(sTmpHtml)
@@ -190,64 +190,64 @@ Partial Public Class frmMain
 
                     End If
                 End If
-                Dim AStempHTML As String
+                Dim sRowHtml As String
                 ' The row template is copied per row, so the red highlight added for one row does
                 ' not carry into later rows.
-                AStempHTML = sTmpHtml
-                If llistview.Items.Item(llSublioop).SubItems.Count = 2 Then
+                sRowHtml = sTmpHtml
+                If llistview.Items.Item(iRow).SubItems.Count = 2 Then
                     ' Any action text containing "error" is coloured red. Only texts that start
                     ' with "error" go through the error branch below.
-                    If llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("error") >= 0 Then
-                        AStempHTML = AStempHTML.Replace("@action", "<font color=" & Chr(34) & "#FF0000" & Chr(34) & ">@action</font>")
+                    If llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("error") >= 0 Then
+                        sRowHtml = sRowHtml.Replace("@action", "<font color=" & Chr(34) & "#FF0000" & Chr(34) & ">@action</font>")
                     End If
                     ' Failed operations raise the "to be copied" or "to be deleted" totals but not
-                    ' the done counts (ilccnt, llLocalDeleted). Example: three uploads with one
+                    ' the done counts (iCopiedCount, llLocalDeleted). Example: three uploads with one
                     ' failure give 3 to be copied and 2 copied.
-                    If llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.StartsWith("error") Then
-                        If llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("upload") >= 0 And iFolderType = ACTION_SERVER_UPLOAD Then
-                            swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                    If llistview.Items.Item(iRow).SubItems(1).Text.ToLower.StartsWith("error") Then
+                        If llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("upload") >= 0 And iFolderType = ACTION_SERVER_UPLOAD Then
+                            swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                             iserverupload += 1
-                        ElseIf llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("download") >= 0 And iFolderType = ACTION_SERVER_DOWNLOAD Then
-                            swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                        ElseIf llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("download") >= 0 And iFolderType = ACTION_SERVER_DOWNLOAD Then
+                            swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                             iserverupload += 1
-                        ElseIf llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("local deletion") >= 0 And iFolderType = ACTION_SERVER_UPLOAD Then
-                            swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                        ElseIf llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("local deletion") >= 0 And iFolderType = ACTION_SERVER_UPLOAD Then
+                            swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                             iserverdelete += 1
-                        ElseIf llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("remote deletion") >= 0 And iFolderType = ACTION_SERVER_DOWNLOAD Then
-                            swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                        ElseIf llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("remote deletion") >= 0 And iFolderType = ACTION_SERVER_DOWNLOAD Then
+                            swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                             iserverdelete += 1
                         End If
-                    ElseIf llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("upload") >= 0 And iFolderType = ACTION_SERVER_UPLOAD Then
+                    ElseIf llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("upload") >= 0 And iFolderType = ACTION_SERVER_UPLOAD Then
 
                         ' A transfer with "and delete" also adds one to the delete total but not
                         ' to llLocalDeleted. Both branches write the same row.
-                        If llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("and delete") >= 0 Then
-                            swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                        If llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("and delete") >= 0 Then
+                            swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                             iserverdelete += 1
                         Else
-                            swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                            swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                         End If
-                        ilccnt += 1
+                        iCopiedCount += 1
                         iserverupload += 1
-                    ElseIf llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("remote file deleted") >= 0 And iFolderType = ACTION_SERVER_DOWNLOAD Or (llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("operation delete") >= 0 And llistview.Items.Item(llSublioop).SubItems(0).Text.ToLower.StartsWith("/") And iFolderType = ACTION_SERVER_DOWNLOAD) Then
+                    ElseIf llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("remote file deleted") >= 0 And iFolderType = ACTION_SERVER_DOWNLOAD Or (llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("operation delete") >= 0 And llistview.Items.Item(iRow).SubItems(0).Text.ToLower.StartsWith("/") And iFolderType = ACTION_SERVER_DOWNLOAD) Then
 
-                        swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                        swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                         iserverdelete += 1
                         llLocalDeleted += 1
-                    ElseIf llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("local file deleted") >= 0 And iFolderType = ACTION_SERVER_UPLOAD Or (llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("operation delete") >= 0 And Not llistview.Items.Item(llSublioop).SubItems(0).Text.ToLower.StartsWith("/") And iFolderType = ACTION_SERVER_UPLOAD) Then
+                    ElseIf llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("local file deleted") >= 0 And iFolderType = ACTION_SERVER_UPLOAD Or (llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("operation delete") >= 0 And Not llistview.Items.Item(iRow).SubItems(0).Text.ToLower.StartsWith("/") And iFolderType = ACTION_SERVER_UPLOAD) Then
 
-                        swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                        swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                         iserverdelete += 1
                         llLocalDeleted += 1
 
-                    ElseIf llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("download") >= 0 And iFolderType = ACTION_SERVER_DOWNLOAD Then
-                        If llistview.Items.Item(llSublioop).SubItems(1).Text.ToLower.IndexOf("and delete") >= 0 Then
-                            swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                    ElseIf llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("download") >= 0 And iFolderType = ACTION_SERVER_DOWNLOAD Then
+                        If llistview.Items.Item(iRow).SubItems(1).Text.ToLower.IndexOf("and delete") >= 0 Then
+                            swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                             iserverdelete += 1
                         Else
-                            swSynchFile.Write(AStempHTML.Replace("@filename", llistview.Items.Item(llSublioop).Text).Replace("@action", llistview.Items.Item(llSublioop).SubItems(1).Text))
+                            swSynchFile.Write(sRowHtml.Replace("@filename", llistview.Items.Item(iRow).Text).Replace("@action", llistview.Items.Item(iRow).SubItems(1).Text))
                         End If
-                        ilccnt += 1
+                        iCopiedCount += 1
                         iserverupload += 1
                     End If
                 End If
@@ -271,7 +271,7 @@ Partial Public Class frmMain
             sTmpHtml = "<tr>" & vbCrLf & "<td width=" & Chr(34) & "26%" & Chr(34) & " bgColor=" & Chr(34) & "#e0e0e0" & Chr(34) & "><b>@heading</b></td>" & vbCrLf & "<td width=" & Chr(34) & "30%" & Chr(34) & ">@tagname</td>" & vbCrLf & "<td width=" & Chr(34) & "18%" & Chr(34) & " bgcolor=" & Chr(34) & "#E0E0E0" & Chr(34) & "><b>@result</b></td>" & vbCrLf & "<td width=" & Chr(34) & "23%" & Chr(34) & ">@copied</td>" + vbTab + "</tr>"
             If iserverupload > 0 Then
                 ' The Integer counters are converted to strings implicitly by Replace.
-                swSynchFile.Write(sTmpHtml.Replace("@heading", "Total Files to be Copied").Replace("@tagname", iserverupload).Replace("@copied", ilccnt).Replace("@result", "Copied"))
+                swSynchFile.Write(sTmpHtml.Replace("@heading", "Total Files to be Copied").Replace("@tagname", iserverupload).Replace("@copied", iCopiedCount).Replace("@result", "Copied"))
             End If
             If iserverdelete > 0 Then
                 swSynchFile.Write(sTmpHtml.Replace("@heading", "Total Files to be Deleted").Replace("@tagname", iserverdelete).Replace("@copied", llLocalDeleted).Replace("@result", "Deleted"))

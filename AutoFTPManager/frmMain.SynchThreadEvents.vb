@@ -716,10 +716,10 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub lstProfileWndProc_CallBackProc(ByRef m As System.Windows.Forms.Message) Handles lstProfileWndProc.CallBackProc
         Dim pHdr As modStrManip.NMHDR
-        Dim HDTxt As modStrManip.NMHEADER
-        Dim HDartType As modStrManip.NMHEADER
-        Dim HDStartTime As modStrManip.NMHEADER
-        Dim HDEndTime As modStrManip.NMHEADER
+        Dim nmhBeginTrack As modStrManip.NMHEADER
+        Dim nmhItemChanging As modStrManip.NMHEADER
+        Dim nmhItemChanged As modStrManip.NMHEADER
+        Dim nmhDividerDblClick As modStrManip.NMHEADER
         Try
             Select Case m.Msg
                 Case 522 ' WM_MOUSEWHEEL
@@ -739,11 +739,11 @@ Partial Public Class frmMain
 
                         Case -326 ' HDN_BEGINTRACKW
 
-                            HDTxt = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, HDTxt.GetType), modStrManip.NMHEADER)
+                            nmhBeginTrack = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, nmhBeginTrack.GetType), modStrManip.NMHEADER)
 
                             ' Only changes to columns 0 and 1 resize the progress bars; column 2
                             ' and above are ignored.
-                            Select Case HDTxt.iItem
+                            Select Case nmhBeginTrack.iItem
                                 Case 0
                                     modifyProgressLength()
 
@@ -754,9 +754,9 @@ Partial Public Class frmMain
 
                         Case -320 ' HDN_ITEMCHANGINGW, column resize
 
-                            HDartType = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, HDartType.GetType), modStrManip.NMHEADER)
+                            nmhItemChanging = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, nmhItemChanging.GetType), modStrManip.NMHEADER)
 
-                            Select Case HDartType.iItem
+                            Select Case nmhItemChanging.iItem
                                 Case 0
                                     modifyProgressLength()
 
@@ -769,9 +769,9 @@ Partial Public Class frmMain
 
                         Case -321 ' HDN_ITEMCHANGEDW
 
-                            HDStartTime = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, HDStartTime.GetType), modStrManip.NMHEADER)
+                            nmhItemChanged = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, nmhItemChanged.GetType), modStrManip.NMHEADER)
 
-                            Select Case HDStartTime.iItem
+                            Select Case nmhItemChanged.iItem
                                 Case 0
                                     modifyProgressLength()
 
@@ -784,9 +784,9 @@ Partial Public Class frmMain
 
                         Case -325 ' HDN_DIVIDERDBLCLICKW
 
-                            HDEndTime = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, HDEndTime.GetType), modStrManip.NMHEADER)
+                            nmhDividerDblClick = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, nmhDividerDblClick.GetType), modStrManip.NMHEADER)
 
-                            Select Case HDEndTime.iItem
+                            Select Case nmhDividerDblClick.iItem
                                 Case 0
                                     modifyProgressLength()
 
