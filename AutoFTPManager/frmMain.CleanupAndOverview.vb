@@ -44,7 +44,7 @@ Partial Public Class frmMain
             End If
             If IsGenIOException(ex) Then
                 CleanupReset()
-                Call ShowMsgBoxWithOneString(CType(32, AFM_Message.AFM_Messages), ex.Message, Me)
+                Call ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.NO_SECURITY_PERMISSION, ex.Message, Me)
                 Return
 
             End If

@@ -588,8 +588,8 @@ Partial Public Class frmMain
         nd = getProfileNode(szProfileName)
         If Not nd Is Nothing Then
             ' Image 1 marks an active profile and image 2 an inactive one.
-            nd.ImageIndex = 1
-            nd.SelectedImageIndex = 1
+            nd.ImageIndex = IMAGE_ACTIVE_PROFILE
+            nd.SelectedImageIndex = IMAGE_ACTIVE_PROFILE
 
         End If
 
@@ -600,8 +600,8 @@ Partial Public Class frmMain
             Dim nd As TreeNode
             nd = getProfileNode(szProfileName)
             If Not nd Is Nothing Then
-                nd.ImageIndex = 2
-                nd.SelectedImageIndex = 2
+                nd.ImageIndex = IMAGE_INACTIVE_PROFILE
+                nd.SelectedImageIndex = IMAGE_INACTIVE_PROFILE
 
             End If
         Catch Exp As Exception
@@ -623,28 +623,28 @@ Partial Public Class frmMain
             rgRootNode = Registry.CurrentUser.OpenSubKey(m_sRegPath, False)
             If rgRootNode.GetValue(m_sTransferMode) Is Nothing Then
                 rgRootNode.Close()
-                setTransferMode(171)
-                getTransferMode = 171
+                setTransferMode(BT_TRANSFER_AUTO)
+                getTransferMode = BT_TRANSFER_AUTO
                 mnuToolsTransferModeAuto.Checked = True
                 cMnuTransferModeAuto.Checked = True
             Else
                 iTransferMode = CInt(rgRootNode.GetValue(m_sTransferMode))
                 rgRootNode.Close()
                 Select Case iTransferMode
-                    Case 171
+                    Case BT_TRANSFER_AUTO
                         mnuToolsTransferModeAuto.Checked = True
                         cMnuTransferModeAuto.Checked = True
-                    Case 172
+                    Case BT_TRANSFER_ASCII
                         mnuToolsTransferModeASCII.Checked = True
                         cMnuTransferModeASCII.Checked = True
-                    Case 173
+                    Case BT_TRANSFER_BINARY
                         mnuToolsTransferModeBinary.Checked = True
                         cMnuTransferModeBinary.Checked = True
                 End Select
                 Return iTransferMode
             End If
         Catch Ex As Exception
-            getTransferMode = 171
+            getTransferMode = BT_TRANSFER_AUTO
             mnuToolsTransferModeAuto.Checked = True
             cMnuTransferModeAuto.Checked = True
         End Try
@@ -679,7 +679,7 @@ Partial Public Class frmMain
             cMnuTransferModeAuto.Checked = True
             cMnuTransferModeASCII.Checked = False
             cMnuTransferModeBinary.Checked = False
-            setTransferMode(171)
+            setTransferMode(BT_TRANSFER_AUTO)
         End If
     End Sub
 
@@ -693,7 +693,7 @@ Partial Public Class frmMain
             cMnuTransferModeAuto.Checked = False
             cMnuTransferModeASCII.Checked = True
             cMnuTransferModeBinary.Checked = False
-            setTransferMode(172)
+            setTransferMode(BT_TRANSFER_ASCII)
         End If
     End Sub
 
@@ -706,7 +706,7 @@ Partial Public Class frmMain
             cMnuTransferModeAuto.Checked = False
             cMnuTransferModeASCII.Checked = False
             cMnuTransferModeBinary.Checked = True
-            setTransferMode(173)
+            setTransferMode(BT_TRANSFER_BINARY)
         End If
     End Sub
 
@@ -717,23 +717,23 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function performFirstOpeartionOnProfile(ByVal iOperation As Integer, Optional ByVal m_sProfileName As String = "") As Boolean
         Select Case iOperation
-            Case 0
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_FILEMANAGER
                 ToolBar1_ButtonClick(tbFileManager, New System.Windows.Forms.ToolBarButtonClickEventArgs(Me.tbFileManager))
-            Case 1
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_SYNCHRONIZE
                 ToolBar1_ButtonClick(tbSynchronize, New System.Windows.Forms.ToolBarButtonClickEventArgs(Me.tbSynchronize))
-            Case 2
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_BACKUP
                 ToolBar1_ButtonClick(tbBackup, New System.Windows.Forms.ToolBarButtonClickEventArgs(Me.tbBackup))
-            Case 4
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_CLEANUP
                 mnuToolsCleanup_Click(mnuToolsCleanup, New System.EventArgs)
-            Case 3
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_COMPARE
                 ToolBar1_ButtonClick(tbComparator, New System.Windows.Forms.ToolBarButtonClickEventArgs(Me.tbComparator))
-            Case 5
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_SCHEDULE
                 If Not m_sProfileName = "" Then
                     If AddTaskForProfile(m_sProfileName) = True Then
                         Return True
                     End If
                 End If
-            Case -1
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_NONE
         End Select
     End Function
 

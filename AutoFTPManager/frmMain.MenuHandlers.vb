@@ -210,7 +210,7 @@ Partial Public Class frmMain
             If oFrmNewProf.OptAutomation.Checked = True Then
                 'Add the place holders in ListView and TreeView
                 'Append node on Automated Transfer Node
-                trvProfiles.Nodes(1).Nodes.Add(New TreeNode(oFrmNewProf.m_sNewProfileName, 2, 2))
+                trvProfiles.Nodes(1).Nodes.Add(New TreeNode(oFrmNewProf.m_sNewProfileName, IMAGE_INACTIVE_PROFILE, IMAGE_INACTIVE_PROFILE))
                 AddSubItemsToProfileLV(lstProfile.Items.Add(oFrmNewProf.m_sNewProfileName, 0))
                 ' SubItems(5) and SubItems(6) exist only because AddSubItemsToProfileLV added six
                 ' subitems just above. The lookup uses the trimmed name.
@@ -222,7 +222,7 @@ Partial Public Class frmMain
                 i_sNewProfileDesc = trvProfiles.SelectedNode.Text.Trim()
             ElseIf oFrmNewProf.OptQuickConnect.Checked = True Then
                 'append node on quick connect node
-                trvProfiles.Nodes(0).Nodes.Add(New TreeNode(oFrmNewProf.m_sNewProfileName, 2, 2))
+                trvProfiles.Nodes(0).Nodes.Add(New TreeNode(oFrmNewProf.m_sNewProfileName, IMAGE_INACTIVE_PROFILE, IMAGE_INACTIVE_PROFILE))
                 trvProfiles.SelectedNode = trvProfiles.Nodes(0).LastNode
                 addQuickConnect(oFrmNewProf.m_sNewProfileName)
                 i_sNewProfileDesc = trvProfiles.SelectedNode.Text.Trim()

@@ -191,7 +191,7 @@ Partial Public Class frmMain
                 ' Both roots must exist in that order.
                 If ofrmNewProfileDialogBox.OptQuickConnect.Checked = True Then
 
-                    trvProfiles.Nodes.Item(0).Nodes.Add(New TreeNode(ofrmNewProfileDialogBox.m_sNewProfileName, 2, 2))
+                    trvProfiles.Nodes.Item(0).Nodes.Add(New TreeNode(ofrmNewProfileDialogBox.m_sNewProfileName, IMAGE_INACTIVE_PROFILE, IMAGE_INACTIVE_PROFILE))
 
                     'select the node which was recently added
                     trvProfiles.SelectedNode = trvProfiles.Nodes.Item(0).LastNode
@@ -215,7 +215,7 @@ Partial Public Class frmMain
 
                 ElseIf ofrmNewProfileDialogBox.OptAutomation.Checked = True Then
 
-                    trvProfiles.Nodes.Item(1).Nodes.Add(New TreeNode(ofrmNewProfileDialogBox.m_sNewProfileName, 2, 2))
+                    trvProfiles.Nodes.Item(1).Nodes.Add(New TreeNode(ofrmNewProfileDialogBox.m_sNewProfileName, IMAGE_INACTIVE_PROFILE, IMAGE_INACTIVE_PROFILE))
 
                     'select the node which was recently added
                     trvProfiles.SelectedNode = trvProfiles.Nodes.Item(1).LastNode

@@ -108,14 +108,14 @@ Partial Public Class frmMain
             ' view row, with the local folder in column 5 and the remote folder in column 6.
             ' Quick-connect copies go through addQuickConnect instead.
             If isQuickConnectProfile(selProf.Text) = False Then
-                trvProfiles.Nodes.Item(1).Nodes.Add(New TreeNode(oNewProfFrm.m_sNewProfileName, 2, 2))
+                trvProfiles.Nodes.Item(1).Nodes.Add(New TreeNode(oNewProfFrm.m_sNewProfileName, IMAGE_INACTIVE_PROFILE, IMAGE_INACTIVE_PROFILE))
                 AddSubItemsToProfileLV(lstProfile.Items.Add(oNewProfFrm.m_sNewProfileName, 0))
                 Dim iIndexOfRecord As Integer = getIndexOfProfileFromList(oNewProfFrm.m_sNewProfileName.Trim)
                 lstProfile.Items.Item(iIndexOfRecord).SubItems.Item(5).Text = oNewProfFrm.txtLocalFolder.Text.Trim
                 lstProfile.Items.Item(iIndexOfRecord).SubItems.Item(6).Text = oNewProfFrm.txtRemoteFolder.Text.Trim
                 trvProfiles.SelectedNode = trvProfiles.Nodes.Item(1).LastNode
             Else
-                trvProfiles.Nodes.Item(0).Nodes.Add(New TreeNode(oNewProfFrm.m_sNewProfileName, 2, 2))
+                trvProfiles.Nodes.Item(0).Nodes.Add(New TreeNode(oNewProfFrm.m_sNewProfileName, IMAGE_INACTIVE_PROFILE, IMAGE_INACTIVE_PROFILE))
                 trvProfiles.SelectedNode = trvProfiles.Nodes.Item(0).LastNode
                 addQuickConnect(oNewProfFrm.m_sNewProfileName)
             End If

@@ -315,7 +315,7 @@ Partial Public Class frmMain
                ' disabled.
                For i = 0 To trvProfiles.Nodes(1).GetNodeCount(False) - 1
                   If trvProfiles.Nodes(1).Nodes(i).Text = szProf Then
-                     If trvProfiles.SelectedNode.ImageIndex = 1 And trvProfiles.SelectedNode.Text.Trim = szProf Then
+                     If trvProfiles.SelectedNode.ImageIndex = IMAGE_ACTIVE_PROFILE And trvProfiles.SelectedNode.Text.Trim = szProf Then
                         EnableStop(True)
                      Else
                         EnableStop(False)
