@@ -291,21 +291,21 @@ Partial Public Class frmMain
             ' selects case 4, and the text after the first "<" becomes "Error : timeout". A state
             ' 4 string without "<" makes arrStrErr(1) throw into the handler below.
             Select Case Val(sStateString)
-                Case 0
+                Case SchedulerStates.NOTINVOKED
                     l_sProfStatus = "Not invoked"
-                Case 1
+                Case SchedulerStates.INVOKED
                     l_sProfStatus = sOperation
-                Case 2
+                Case SchedulerStates.COMPLETED
                     l_sProfStatus = "Completed"
-                Case 3
+                Case SchedulerStates.ABORTEDBYUSER
                     l_sProfStatus = "Stopped by user"
-                Case 5
+                Case SchedulerStates.CONFLICTED
                     l_sProfStatus = "Operation was stopped because one or more profiles conflicted"
-                Case 6
+                Case SchedulerStates.APPLICATIONCLOSED
                     l_sProfStatus = "Program closed abnormally"
-                Case 7
+                Case SchedulerStates.LIMITOPERATION
                     l_sProfStatus = GetStringForOperation()
-                Case 4
+                Case SchedulerStates.OTHEREXCEPTION
                     Dim arrStrErr() As String
                     arrStrErr = sStateString.Split(New Char() {"<"c})
                     l_sProfStatus = "Error : " & arrStrErr(1)
@@ -320,7 +320,7 @@ Partial Public Class frmMain
                             Case Operations.OPER_SYN
                                 lstProfile.Items(l_intIndex).SubItems(1).Text = l_sProfStatus
                                 lstProfile.Items(l_intIndex).SubItems(2).Text = "0 KBps"
-                                If CDbl(sStateString) = 5 Then
+                                If CDbl(sStateString) = SchedulerStates.CONFLICTED Then
                                     lstProfile.Items(l_intIndex).SubItems(3).Text = ""
                                 Else
                                     lstProfile.Items(l_intIndex).SubItems(3).Text = "Examining remote contents"
@@ -347,7 +347,7 @@ Partial Public Class frmMain
                             Case Operations.OPER_SYN
                                 lstProfile.Items(l_intIndex).SubItems(1).Text = l_sProfStatus
                                 lstProfile.Items(l_intIndex).SubItems(2).Text = "0 KBps"
-                                If CDbl(sStateString) = 5 Then
+                                If CDbl(sStateString) = SchedulerStates.CONFLICTED Then
                                     lstProfile.Items(l_intIndex).SubItems(3).Text = ""
                                 Else
                                     lstProfile.Items(l_intIndex).SubItems(3).Text = "Examining remote contents"
@@ -377,7 +377,7 @@ Partial Public Class frmMain
                         ' The detail column is cleared for a conflict (state 5) and for state 7,
                         ' whose text comes from GetStringForOperation.
                         If String.Compare(l_sProfStatus, "Operation was stopped because one or more profiles conflicted") = 0 _
-                            Or Val(sStateString) = 7 Then
+                            Or Val(sStateString) = SchedulerStates.LIMITOPERATION Then
                             lstProfile.Items(l_intcount).SubItems(3).Text = ""
                         Else
                             lstProfile.Items(l_intcount).SubItems(3).Text = "Examining remote contents"
@@ -386,7 +386,7 @@ Partial Public Class frmMain
                         lstProfile.Items(l_intcount).SubItems(1).Text = l_sProfStatus
                         lstProfile.Items(l_intcount).SubItems(2).Text = "0 KBps"
                         If String.Compare(l_sProfStatus, "Operation was stopped because one or more profiles conflicted") = 0 _
-                            Or Val(sStateString) = 7 Then
+                            Or Val(sStateString) = SchedulerStates.LIMITOPERATION Then
                             lstProfile.Items(l_intcount).SubItems(3).Text = ""
                         Else
                             lstProfile.Items(l_intcount).SubItems(3).Text = "Invoked by scheduler"
@@ -402,7 +402,7 @@ Partial Public Class frmMain
                         lstProfile.Items(l_intcount).SubItems(1).Text = l_sProfStatus
                         lstProfile.Items(l_intcount).SubItems(2).Text = "0 KBps"
                         If String.Compare(l_sProfStatus, "Operation was stopped because one or more profiles conflicted") = 0 _
-                            Or Val(sStateString) = 7 Then
+                            Or Val(sStateString) = SchedulerStates.LIMITOPERATION Then
                             lstProfile.Items(l_intcount).SubItems(3).Text = ""
                         Else
                             lstProfile.Items(l_intcount).SubItems(3).Text = "Examining remote contents"
@@ -411,7 +411,7 @@ Partial Public Class frmMain
                         lstProfile.Items(l_intcount).SubItems(1).Text = l_sProfStatus
                         lstProfile.Items(l_intcount).SubItems(2).Text = "0 KBps"
                         If String.Compare(l_sProfStatus, "Operation was stopped because one or more profiles conflicted") = 0 _
-                            Or Val(sStateString) = 7 Then
+                            Or Val(sStateString) = SchedulerStates.LIMITOPERATION Then
                             lstProfile.Items(l_intcount).SubItems(3).Text = ""
                         Else
                             lstProfile.Items(l_intcount).SubItems(3).Text = "Invoked by scheduler"
