@@ -154,8 +154,8 @@ Partial Public Class frmMain
                 oTabPage.Selected = True
                 ' Titles are expected as "profile [ ... ]"; without " [" IndexOf gives -1 and
                 ' Substring throws.
-                Dim szProfileName As String = CStr(Me._filler.SelectedTab.Title.Substring(0, _
-                                                                Me._filler.SelectedTab.Title.IndexOf(" [")))
+                Dim szProfileName As String = Me._filler.SelectedTab.Title.Substring(0, _
+                                                                Me._filler.SelectedTab.Title.IndexOf(" ["))
 
                 Dim j As MsgBoxResult
                 j = modAFMMessages.ShowMsgBox(AFM_Message.AFM_Messages.MI_FILE_MANAGER_ALIVE, Me)

@@ -23,7 +23,7 @@ Partial Public Class frmMain
         ' Saved profiles (node 1) are searched first, then quick-connect profiles (node 0). A
         ' match under node 0 overrides one under node 1. With no match, the current selection is
         ' left unchanged.
-        For iProfileIndex = 0 To CInt(trvProfiles.Nodes.Item(1).GetNodeCount(False)) - 1
+        For iProfileIndex = 0 To trvProfiles.Nodes.Item(1).GetNodeCount(False) - 1
             If trvProfiles.Nodes.Item(1).Nodes.Item(iProfileIndex).Text = sProfileDescr Then
                 trvProfiles.SelectedNode = trvProfiles.Nodes.Item(1).Nodes.Item(iProfileIndex)
                 Exit For
@@ -74,7 +74,6 @@ Partial Public Class frmMain
     Private Function IsProfileTabOpen(ByVal sProfileDesc As String) As Boolean
         If _filler Is Nothing Then Return False
 
-        Dim dc As Integer
         Dim iCount As Integer
         Dim sTempName As String
         For iCount = 0 To _filler.TabPages.Count - 1
@@ -367,7 +366,7 @@ Partial Public Class frmMain
         End If
         If ShowMsgBox(AFM_Message.AFM_Messages.DELETE_ALL_ERRORLOG, Me) = MsgBoxResult.Yes Then
             ' Node text is the profile description, so logs are deleted by description.
-            For indx = 0 To CInt(trvProfiles.Nodes(1).GetNodeCount(False)) - 1
+            For indx = 0 To trvProfiles.Nodes(1).GetNodeCount(False) - 1
                 ModFnDeleteErrorLog(trvProfiles.Nodes(1).Nodes(indx).Text)
             Next
         End If
@@ -516,8 +515,8 @@ Partial Public Class frmMain
                 If iIndexOfTreeNode <> -1 Then
                     ' Clamp so the insert stays valid. For example, index 5 with 3 saved profiles
                     ' appends the node at position 3.
-                    If iIndexOfTreeNode > CInt(trvProfiles.Nodes(1).GetNodeCount(False)) Then
-                        iIndexOfTreeNode = CInt(trvProfiles.Nodes(1).GetNodeCount(False))
+                    If iIndexOfTreeNode > trvProfiles.Nodes(1).GetNodeCount(False) Then
+                        iIndexOfTreeNode = trvProfiles.Nodes(1).GetNodeCount(False)
                     End If
                     trvProfiles.Nodes.Item(1).Nodes.Insert(iIndexOfTreeNode, (New TreeNode(szProfileName, tnProf.ImageIndex, tnProf.SelectedImageIndex)))
                     ' The list view row is inserted at the same index as the tree node so that
@@ -570,7 +569,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function getProfileNode(ByVal szProfileName As String) As TreeNode
         Dim idx As Integer
-        For idx = 0 To CInt(trvProfiles.Nodes(1).GetNodeCount(False)) - 1
+        For idx = 0 To trvProfiles.Nodes(1).GetNodeCount(False) - 1
             If (szProfileName = trvProfiles.Nodes(1).Nodes(idx).Text) Then
                 Return trvProfiles.Nodes(1).Nodes(idx)
             End If

@@ -432,7 +432,7 @@ Partial Public Class frmMain
                 For iMainCnt = 0 To arLst.Count - 1
                     szText = arLst.Item(iMainCnt)
                     ' Download Properties
-                    If szText.StartsWith(CStr("*")) And szComment = CStr("Download") Then
+                    If szText.StartsWith("*") And szComment = "Download" Then
                         szText = szText.Substring(1)
                         lstVLisItem = .m_olstSynchQueue.Items.Add(szText)
                         lstVLisItem.ImageIndex = 3
@@ -440,7 +440,7 @@ Partial Public Class frmMain
                         lstVLisItem.SubItems.Add("Download and delete remote file")
                         lstVLisItem.SubItems.Add("")
                         'Upload Properties
-                    ElseIf szText.StartsWith(CStr("*")) And szComment = CStr("Upload") Then
+                    ElseIf szText.StartsWith("*") And szComment = "Upload" Then
                         szText = szText.Substring(1)
                         lstVLisItem = .m_olstSynchQueue.Items.Add(szText)
                         lstVLisItem.ImageIndex = 4
@@ -558,7 +558,7 @@ Partial Public Class frmMain
                 iIndex = getProfileControlsIndex(GetProfileNameForDesc(szProfile))
                 If iIndex <> -1 Then
                     oSynchControls = arSynchControls(iIndex).GetProfileSynchControls
-                    oSynchControls.m_oStatusBar.Panels(1).Text = CStr("Speed : ") + szSpeed
+                    oSynchControls.m_oStatusBar.Panels(1).Text = "Speed : " + szSpeed
                     oSynchControls.m_oStatusBar.Panels(2).Text = szComment
                     oSynchControls.m_oStatusBar.Panels(2).ToolTipText = szComment
                     If szComment.IndexOf("Automated Transfer Completed ") <> -1 Then iPercentage = 100

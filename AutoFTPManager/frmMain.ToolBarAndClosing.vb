@@ -604,7 +604,7 @@ Partial Public Class frmMain
                     bFMAborted = True
                     ' The closed File Manager is renamed to the current time, so it no longer
                     ' carries the profile's name.
-                    oFMControls.setProfileName(VB.Format(VB.Now, "MM/dd/yyyy hh:mm:ss tt").ToString)
+                    oFMControls.setProfileName(VB.Format(VB.Now, "MM/dd/yyyy hh:mm:ss tt"))
                     setInActiveProfileIcon(GetProfileDescForName(strProfileName))
 
                 End If
