@@ -285,7 +285,7 @@ Partial Public Class frmMain
                             tpTabPage = _filler.TabPages(iIndex)
 
                             'delete the queued items from queue list
-                            'BugFix:20050321- if we recieve command from scheduler to again
+                            'if we recieve command from scheduler to again
                             'start an already queued profile, then again we give msg "profile is already in queue" 
                             ClearSynchQueue(GetProfileDescForName(strProfilename))
                         End If
@@ -367,7 +367,6 @@ Partial Public Class frmMain
                             _filler_ClosePressed(_filler, New System.EventArgs())
                         End If
                         Me.Cursor = Cursors.WaitCursor
-                        'BugFix:For Bug No:2219
                         iIndex = checkSpecificEarlierFMTab(GetProfileDescForName(strProfilename))
                         If iIndex <> -1 Then
                             _filler.SelectedIndex = iIndex
@@ -600,7 +599,7 @@ Partial Public Class frmMain
                     'delete the opened file manager object from the cfmcontrol array
                     GetFMsLengthAfterRemove(strProfileName)
 
-                    'BugFix:4759,c)FM window should not get locked if internet connection is broken	
+                    'FM window should not get locked if internet connection is broken	
                     bFMAborted = True
                     ' The closed File Manager is renamed to the current time, so it no longer
                     ' carries the profile's name.
