@@ -388,8 +388,7 @@ Partial Public Class frmMain
             ' "Site [File Manager]" has the marker at 5, so the length is 4 and the result is
             ' "Site" without the trailing space. With no marker the length is -2, Substring
             ' throws, and "" is returned.
-            Dim sSubstr As String = sTabTitle.Substring(0, sTabTitle.IndexOf("[File Manager]") - 1)
-            Return sSubstr
+            Return sTabTitle.Substring(0, sTabTitle.IndexOf("[File Manager]") - 1)
         Catch ex As Exception
             Return ""
         End Try

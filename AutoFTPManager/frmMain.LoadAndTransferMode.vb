@@ -388,9 +388,7 @@ Partial Public Class frmMain
         ' Only the first pending task triggers the prompt.
         For iCounter = 0 To trvSchedules.Nodes(0).GetNodeCount(False) - 1
             If trvSchedules.Nodes(0).Nodes(iCounter).ImageIndex = 1 Then
-                Dim vbAns As MsgBoxResult
-                vbAns = MsgBox("You have one or more tasks scheduled in Task Scheduler." + ControlChars.CrLf + "If you close Auto FTP Manager, the scheduled tasks will not be invoked." + ControlChars.CrLf + "Do you want to run Auto FTP Manager in the background instead?", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, "Auto FTP Manager")
-                Return vbAns
+                Return MsgBox("You have one or more tasks scheduled in Task Scheduler." + ControlChars.CrLf + "If you close Auto FTP Manager, the scheduled tasks will not be invoked." + ControlChars.CrLf + "Do you want to run Auto FTP Manager in the background instead?", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, "Auto FTP Manager")
             End If
         Next
         Return (MsgBoxResult.No)
@@ -412,12 +410,10 @@ Partial Public Class frmMain
     ''' </summary>
     Public Function getIndexOfProfileRecord(ByVal szProfileDescrName As String) As Integer
         Dim indx As Integer
-        Dim retVal As Integer = 0
         Dim szProfNames() As String = GetProfileDescList()
         For indx = 1 To szProfNames.Length - 1
             If szProfNames(indx) = szProfileDescrName Then
-                retVal = indx
-                Return retVal
+                Return indx
             End If
         Next
         Return -1
