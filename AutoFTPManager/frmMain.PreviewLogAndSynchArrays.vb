@@ -156,7 +156,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function GenerateTopRowForHtml(ByVal szFolderType As String, ByRef objstreamwriter As System.IO.StreamWriter, ByVal bIsPreview As Boolean, Optional ByVal bIsTableTagAdded As Boolean = False) As String
         If bIsPreview Then
-            objstreamwriter.Write(HTML_TOP_TOW_OF_TABLE.Replace("szFolderType", szFolderType))
+            objstreamwriter.Write(HTML_TOP_ROW_OF_TABLE.Replace("szFolderType", szFolderType))
             Return HTML_ROW_TAG
         Else
             ' The non-preview form uses two headers. Remote rows that follow local ones get only
@@ -166,7 +166,7 @@ Partial Public Class frmMain
                 objstreamwriter.Write(HTML_ROW_REMOTE.Replace("szFolderType", szFolderType))
                 Return HTML_ROW_TAG_SYNCH
             Else
-                objstreamwriter.Write(HTML_TOP_TOW_OF_TABLE_SYNCH.Replace("szFolderType", szFolderType))
+                objstreamwriter.Write(HTML_TOP_ROW_OF_TABLE_SYNCH.Replace("szFolderType", szFolderType))
                 Return HTML_ROW_TAG_SYNCH
             End If
 

@@ -25,13 +25,13 @@ Partial Public Class frmMain
     Private Const HTML_TITLE = "<html lang=""en_US"">" & vbCrLf & "<head>" & vbCrLf & "<title>Automated Transfer Log</title>" & vbCrLf & "</head>" & vbCrLf & "<body>" & vbCrLf & _
     "<h1 align=""center""><span style=""font-weight: 400; text-decoration: underline"">Automated Transfer Log for profile ""@profilename"" <br><br></span></h1>" & vbCrLf & HTML_TABLE_TAG
     ' szFolderType: the section's name ("Local Folder" or "Remote Folder").
-    Private Const HTML_TOP_TOW_OF_TABLE = vbCrLf & "</table>" & vbCrLf & "<br>" & vbCrLf & HTML_TABLE_TAG & _
+    Private Const HTML_TOP_ROW_OF_TABLE = vbCrLf & "</table>" & vbCrLf & "<br>" & vbCrLf & HTML_TABLE_TAG & _
     "	<tr>" & vbCrLf & "		<td colSpan=""2""><strong>szFolderType</strong></td>" & vbCrLf & "	</tr>" & vbCrLf & _
     "	<tr>" & vbCrLf & "		<td width=""58%"" bgcolor=""#e0e0e0""><b>Filename</b></td>" & vbCrLf & "		<td width=""42%"" bgcolor=""#e0e0e0""><b>Action</b></td>" & vbCrLf & "	</tr>" & vbCrLf
     Private Const HTML_ROW_TAG = "	<tr>" & vbCrLf & "		<td width=""58%"">@filename</td>" & vbCrLf & "		<td width=""42%"">@actionrule</td>" & vbCrLf & "	</tr>" & vbCrLf
     Private Const HTML_ROW_REMOTE = "	<tr>" & vbCrLf & "		<td colSpan=""3""><strong>szFolderType</strong></td>" & vbCrLf & "	</tr>" & vbCrLf & _
     "	<tr>" & vbCrLf & "		<td width=""40%"" bgcolor=""#e0e0e0""><b>Filename</b></td>" & vbCrLf & "		<td width=""25%"" bgcolor=""#e0e0e0""><b>Action</b></td>" & vbCrLf & "		<td width=""35%"" bgcolor=""#e0e0e0""><b>Status</b></td>" & vbCrLf & "	</tr>" & vbCrLf
-    Private Const HTML_TOP_TOW_OF_TABLE_SYNCH = vbCrLf & "</table>" & vbCrLf & "<br>" & vbCrLf & HTML_TABLE_TAG & HTML_ROW_REMOTE
+    Private Const HTML_TOP_ROW_OF_TABLE_SYNCH = vbCrLf & "</table>" & vbCrLf & "<br>" & vbCrLf & HTML_TABLE_TAG & HTML_ROW_REMOTE
     Private Const HTML_ROW_TAG_SYNCH = "	<tr>" & vbCrLf & "		<td width=""40%"">@filename</td>" & vbCrLf & "		<td width=""25%"">@actionrule</td>" & vbCrLf & "		<td width=""35%"">@actioncompleted</td>" & vbCrLf & "	</tr>" & vbCrLf
     Private Const HTML_CLOSE_TABLE = vbCrLf & vbCrLf & HTML_TABLE_TAG
 
