@@ -669,9 +669,7 @@ Partial Public Class frmMain
       ' When no subkey named app_name exists under m_sRegPath, a value of that name is set to
       ' "false", and the caller then writes over it. Returns False only when the registry access
       ' throws.
-      Dim msret As Long
       Dim my_key As RegistryKey
-      Dim retval As Long
 
       ' Check for the key's subkey name app_name.
       Try
@@ -707,9 +705,7 @@ Partial Public Class frmMain
    'Date			 Name					 Reason
    '************************************************************************************
    Private Sub SetMinimizeToSysTray(ByVal app_name As String, ByVal app_path As String, Optional ByVal run_at_startup As Boolean = True)
-      Dim msret As Long
       Dim my_key As RegistryKey
-      Dim retval As Long
       Dim sValue As String
       ' Save the application path.
       sValue = app_path
@@ -743,9 +739,7 @@ Partial Public Class frmMain
 
    '************************************************************************************
    Public Function WillMinimizeToSysTray() As Boolean
-      Dim msret As Long
       Dim my_key As RegistryKey
-      Dim retval As Long
 
       ' Check for the value "Minimize To SysTray".
       Try
@@ -832,9 +826,7 @@ Partial Public Class frmMain
 
    '************************************************************************************
    Private Function WillRunAtStartup(ByVal app_name As String) As Boolean
-      Dim msret As Long
       Dim my_key As RegistryKey
-      Dim retval As Long
 
       ' Check for the key's subkey name app_name.
       Try
@@ -878,9 +870,7 @@ Partial Public Class frmMain
    'Date			 Name					 Reason
    '************************************************************************************
    Private Sub SetRunAtStartup(ByVal app_name As String, ByVal app_path As String, Optional ByVal run_at_startup As Boolean = True)
-      Dim msret As Long
       Dim my_key As RegistryKey
-      Dim retval As Long
       Dim sValue As String
       ' Save the application path.
       sValue = app_path
@@ -931,9 +921,7 @@ Partial Public Class frmMain
 
    '************************************************************************************
    Public Function WillRunAtStartup() As Boolean
-      Dim msret As Long
       Dim my_key As RegistryKey
-      Dim retval As Long
 
       ' Check for the value "Auto FTP Manager" in the Run key.
       Try
