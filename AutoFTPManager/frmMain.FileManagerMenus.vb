@@ -157,12 +157,12 @@ Partial Public Class frmMain
                 Dim szProfileName As String = Me._filler.SelectedTab.Title.Substring(0, _
                                                                 Me._filler.SelectedTab.Title.IndexOf(" ["))
 
-                Dim j As MsgBoxResult
-                j = modAFMMessages.ShowMsgBox(AFM_Message.AFM_Messages.MI_FILE_MANAGER_ALIVE, Me)
+                Dim iAnswer As MsgBoxResult
+                iAnswer = modAFMMessages.ShowMsgBox(AFM_Message.AFM_Messages.MI_FILE_MANAGER_ALIVE, Me)
 
                 ' Yes closes the existing tab and returns False; any other answer keeps it and
                 ' returns True.
-                If j = MsgBoxResult.Yes Then
+                If iAnswer = MsgBoxResult.Yes Then
                     Me._filler_ClosePressed(Me._filler, New System.EventArgs())
                     Return False
                 End If
