@@ -491,11 +491,11 @@ Partial Public Class frmMain
     ''''''''''''''''''''''
     Private Sub mnuHelpReportBug_Click(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            Dim MyProcess As String
-            MyProcess = "explorer ""http://www.talnevel.com/report_bug.aspx?pid=15"""
+            Dim sBrowserCommand As String
+            sBrowserCommand = "explorer ""http://www.talnevel.com/report_bug.aspx?pid=15"""
             ' With Wait set to True, Shell blocks the UI thread until the launched explorer
             ' process exits.
-            Shell(MyProcess, AppWinStyle.MaximizedFocus, True)
+            Shell(sBrowserCommand, AppWinStyle.MaximizedFocus, True)
         Catch ex As Exception
             Dim oSendBug As New frmSendError
             With oSendBug
@@ -512,9 +512,9 @@ Partial Public Class frmMain
 
     Private Sub mnuHelpRequestNewFeature_Click(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            Dim MyProcess As String
-            MyProcess = "explorer ""http://www.talnevel.com/new_feature.aspx"""
-            Shell(MyProcess, AppWinStyle.MaximizedFocus, True)
+            Dim sBrowserCommand As String
+            sBrowserCommand = "explorer ""http://www.talnevel.com/new_feature.aspx"""
+            Shell(sBrowserCommand, AppWinStyle.MaximizedFocus, True)
         Catch ex As Exception
             Dim oSendBug As New frmSendError
             With oSendBug
@@ -532,9 +532,9 @@ Partial Public Class frmMain
 
     Private Sub mnuHelpKnowledgeBase_Click(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            Dim MyProcess As String
-            MyProcess = "explorer ""http://www.talnevel.com/knowledge_base.aspx?"""
-            Shell(MyProcess, AppWinStyle.MaximizedFocus, True)
+            Dim sBrowserCommand As String
+            sBrowserCommand = "explorer ""http://www.talnevel.com/knowledge_base.aspx?"""
+            Shell(sBrowserCommand, AppWinStyle.MaximizedFocus, True)
         Catch ex As Exception
             Dim oSendBug As New frmSendError
             With oSendBug
