@@ -23,7 +23,7 @@ Partial Public Class frmMain
         ' Saved profiles (node 1) are searched first, then quick-connect profiles (node 0). A
         ' match under node 0 overrides one under node 1. With no match, the current selection is
         ' left unchanged.
-        For iProfileIndex = 0 To CInt(trvProfiles.Nodes.Item(1).GetNodeCount(False)) - 1
+        For iProfileIndex = 0 To trvProfiles.Nodes.Item(1).GetNodeCount(False) - 1
             If trvProfiles.Nodes.Item(1).Nodes.Item(iProfileIndex).Text = sProfileDescr Then
                 trvProfiles.SelectedNode = trvProfiles.Nodes.Item(1).Nodes.Item(iProfileIndex)
                 Exit For
@@ -74,7 +74,6 @@ Partial Public Class frmMain
     Private Function IsProfileTabOpen(ByVal sProfileDesc As String) As Boolean
         If _filler Is Nothing Then Return False
 
-        Dim dc As Integer
         Dim iCount As Integer
         Dim sTempName As String
         For iCount = 0 To _filler.TabPages.Count - 1
@@ -367,7 +366,7 @@ Partial Public Class frmMain
         End If
         If ShowMsgBox(AFM_Message.AFM_Messages.DELETE_ALL_ERRORLOG, Me) = MsgBoxResult.Yes Then
             ' Node text is the profile description, so logs are deleted by description.
-            For indx = 0 To CInt(trvProfiles.Nodes(1).GetNodeCount(False)) - 1
+            For indx = 0 To trvProfiles.Nodes(1).GetNodeCount(False) - 1
                 ModFnDeleteErrorLog(trvProfiles.Nodes(1).Nodes(indx).Text)
             Next
         End If
@@ -389,9 +388,7 @@ Partial Public Class frmMain
         ' Only the first pending task triggers the prompt.
         For iCounter = 0 To trvSchedules.Nodes(0).GetNodeCount(False) - 1
             If trvSchedules.Nodes(0).Nodes(iCounter).ImageIndex = 1 Then
-                Dim vbAns As MsgBoxResult
-                vbAns = MsgBox("You have one or more tasks scheduled in Task Scheduler." + ControlChars.CrLf + "If you close Auto FTP Manager, the scheduled tasks will not be invoked." + ControlChars.CrLf + "Do you want to run Auto FTP Manager in the background instead?", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, "Auto FTP Manager")
-                Return vbAns
+                Return MsgBox("You have one or more tasks scheduled in Task Scheduler." + ControlChars.CrLf + "If you close Auto FTP Manager, the scheduled tasks will not be invoked." + ControlChars.CrLf + "Do you want to run Auto FTP Manager in the background instead?", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, "Auto FTP Manager")
             End If
         Next
         Return (MsgBoxResult.No)
@@ -413,12 +410,10 @@ Partial Public Class frmMain
     ''' </summary>
     Public Function getIndexOfProfileRecord(ByVal szProfileDescrName As String) As Integer
         Dim indx As Integer
-        Dim retVal As Integer = 0
         Dim szProfNames() As String = GetProfileDescList()
         For indx = 1 To szProfNames.Length - 1
             If szProfNames(indx) = szProfileDescrName Then
-                retVal = indx
-                Return retVal
+                Return indx
             End If
         Next
         Return -1
@@ -516,8 +511,8 @@ Partial Public Class frmMain
                 If iIndexOfTreeNode <> -1 Then
                     ' Clamp so the insert stays valid. For example, index 5 with 3 saved profiles
                     ' appends the node at position 3.
-                    If iIndexOfTreeNode > CInt(trvProfiles.Nodes(1).GetNodeCount(False)) Then
-                        iIndexOfTreeNode = CInt(trvProfiles.Nodes(1).GetNodeCount(False))
+                    If iIndexOfTreeNode > trvProfiles.Nodes(1).GetNodeCount(False) Then
+                        iIndexOfTreeNode = trvProfiles.Nodes(1).GetNodeCount(False)
                     End If
                     trvProfiles.Nodes.Item(1).Nodes.Insert(iIndexOfTreeNode, (New TreeNode(szProfileName, tnProf.ImageIndex, tnProf.SelectedImageIndex)))
                     ' The list view row is inserted at the same index as the tree node so that
@@ -570,7 +565,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function getProfileNode(ByVal szProfileName As String) As TreeNode
         Dim idx As Integer
-        For idx = 0 To CInt(trvProfiles.Nodes(1).GetNodeCount(False)) - 1
+        For idx = 0 To trvProfiles.Nodes(1).GetNodeCount(False) - 1
             If (szProfileName = trvProfiles.Nodes(1).Nodes(idx).Text) Then
                 Return trvProfiles.Nodes(1).Nodes(idx)
             End If
@@ -588,8 +583,8 @@ Partial Public Class frmMain
         nd = getProfileNode(szProfileName)
         If Not nd Is Nothing Then
             ' Image 1 marks an active profile and image 2 an inactive one.
-            nd.ImageIndex = 1
-            nd.SelectedImageIndex = 1
+            nd.ImageIndex = IMAGE_ACTIVE_PROFILE
+            nd.SelectedImageIndex = IMAGE_ACTIVE_PROFILE
 
         End If
 
@@ -600,8 +595,8 @@ Partial Public Class frmMain
             Dim nd As TreeNode
             nd = getProfileNode(szProfileName)
             If Not nd Is Nothing Then
-                nd.ImageIndex = 2
-                nd.SelectedImageIndex = 2
+                nd.ImageIndex = IMAGE_INACTIVE_PROFILE
+                nd.SelectedImageIndex = IMAGE_INACTIVE_PROFILE
 
             End If
         Catch Exp As Exception
@@ -623,28 +618,28 @@ Partial Public Class frmMain
             rgRootNode = Registry.CurrentUser.OpenSubKey(m_sRegPath, False)
             If rgRootNode.GetValue(m_sTransferMode) Is Nothing Then
                 rgRootNode.Close()
-                setTransferMode(171)
-                getTransferMode = 171
+                setTransferMode(BT_TRANSFER_AUTO)
+                getTransferMode = BT_TRANSFER_AUTO
                 mnuToolsTransferModeAuto.Checked = True
                 cMnuTransferModeAuto.Checked = True
             Else
                 iTransferMode = CInt(rgRootNode.GetValue(m_sTransferMode))
                 rgRootNode.Close()
                 Select Case iTransferMode
-                    Case 171
+                    Case BT_TRANSFER_AUTO
                         mnuToolsTransferModeAuto.Checked = True
                         cMnuTransferModeAuto.Checked = True
-                    Case 172
+                    Case BT_TRANSFER_ASCII
                         mnuToolsTransferModeASCII.Checked = True
                         cMnuTransferModeASCII.Checked = True
-                    Case 173
+                    Case BT_TRANSFER_BINARY
                         mnuToolsTransferModeBinary.Checked = True
                         cMnuTransferModeBinary.Checked = True
                 End Select
                 Return iTransferMode
             End If
         Catch Ex As Exception
-            getTransferMode = 171
+            getTransferMode = BT_TRANSFER_AUTO
             mnuToolsTransferModeAuto.Checked = True
             cMnuTransferModeAuto.Checked = True
         End Try
@@ -679,7 +674,7 @@ Partial Public Class frmMain
             cMnuTransferModeAuto.Checked = True
             cMnuTransferModeASCII.Checked = False
             cMnuTransferModeBinary.Checked = False
-            setTransferMode(171)
+            setTransferMode(BT_TRANSFER_AUTO)
         End If
     End Sub
 
@@ -693,7 +688,7 @@ Partial Public Class frmMain
             cMnuTransferModeAuto.Checked = False
             cMnuTransferModeASCII.Checked = True
             cMnuTransferModeBinary.Checked = False
-            setTransferMode(172)
+            setTransferMode(BT_TRANSFER_ASCII)
         End If
     End Sub
 
@@ -706,7 +701,7 @@ Partial Public Class frmMain
             cMnuTransferModeAuto.Checked = False
             cMnuTransferModeASCII.Checked = False
             cMnuTransferModeBinary.Checked = True
-            setTransferMode(173)
+            setTransferMode(BT_TRANSFER_BINARY)
         End If
     End Sub
 
@@ -717,23 +712,23 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function performFirstOpeartionOnProfile(ByVal iOperation As Integer, Optional ByVal m_sProfileName As String = "") As Boolean
         Select Case iOperation
-            Case 0
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_FILEMANAGER
                 ToolBar1_ButtonClick(tbFileManager, New System.Windows.Forms.ToolBarButtonClickEventArgs(Me.tbFileManager))
-            Case 1
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_SYNCHRONIZE
                 ToolBar1_ButtonClick(tbSynchronize, New System.Windows.Forms.ToolBarButtonClickEventArgs(Me.tbSynchronize))
-            Case 2
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_BACKUP
                 ToolBar1_ButtonClick(tbBackup, New System.Windows.Forms.ToolBarButtonClickEventArgs(Me.tbBackup))
-            Case 4
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_CLEANUP
                 mnuToolsCleanup_Click(mnuToolsCleanup, New System.EventArgs)
-            Case 3
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_COMPARE
                 ToolBar1_ButtonClick(tbComparator, New System.Windows.Forms.ToolBarButtonClickEventArgs(Me.tbComparator))
-            Case 5
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_SCHEDULE
                 If Not m_sProfileName = "" Then
                     If AddTaskForProfile(m_sProfileName) = True Then
                         Return True
                     End If
                 End If
-            Case -1
+            Case AP_PROF_ACTIONS_OPERATIONS.OPER_NONE
         End Select
     End Function
 

@@ -210,7 +210,7 @@ Partial Public Class frmMain
             If oFrmNewProf.OptAutomation.Checked = True Then
                 'Add the place holders in ListView and TreeView
                 'Append node on Automated Transfer Node
-                trvProfiles.Nodes(1).Nodes.Add(New TreeNode(oFrmNewProf.m_sNewProfileName, 2, 2))
+                trvProfiles.Nodes(1).Nodes.Add(New TreeNode(oFrmNewProf.m_sNewProfileName, IMAGE_INACTIVE_PROFILE, IMAGE_INACTIVE_PROFILE))
                 AddSubItemsToProfileLV(lstProfile.Items.Add(oFrmNewProf.m_sNewProfileName, 0))
                 ' SubItems(5) and SubItems(6) exist only because AddSubItemsToProfileLV added six
                 ' subitems just above. The lookup uses the trimmed name.
@@ -222,7 +222,7 @@ Partial Public Class frmMain
                 i_sNewProfileDesc = trvProfiles.SelectedNode.Text.Trim()
             ElseIf oFrmNewProf.OptQuickConnect.Checked = True Then
                 'append node on quick connect node
-                trvProfiles.Nodes(0).Nodes.Add(New TreeNode(oFrmNewProf.m_sNewProfileName, 2, 2))
+                trvProfiles.Nodes(0).Nodes.Add(New TreeNode(oFrmNewProf.m_sNewProfileName, IMAGE_INACTIVE_PROFILE, IMAGE_INACTIVE_PROFILE))
                 trvProfiles.SelectedNode = trvProfiles.Nodes(0).LastNode
                 addQuickConnect(oFrmNewProf.m_sNewProfileName)
                 i_sNewProfileDesc = trvProfiles.SelectedNode.Text.Trim()
@@ -429,10 +429,10 @@ Partial Public Class frmMain
         'Show Help
         Try
             Me.ToolBar1.Focus()
-            Dim RH As New Windows.Forms.Control()
+            Dim oHelpParent As New Windows.Forms.Control()
 
             ' The help file is looked up relative to the application's startup folder.
-            Help.ShowHelp(RH, Application.StartupPath + "\Help\Auto FTP Manager.chm")
+            Help.ShowHelp(oHelpParent, Application.StartupPath + "\Help\Auto FTP Manager.chm")
 
         Catch ex As Exception
             Dim oSendBug As New frmSendError
@@ -491,11 +491,11 @@ Partial Public Class frmMain
     ''''''''''''''''''''''
     Private Sub mnuHelpReportBug_Click(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            Dim MyProcess As String
-            MyProcess = "explorer ""http://www.talnevel.com/report_bug.aspx?pid=15"""
+            Dim sBrowserCommand As String
+            sBrowserCommand = "explorer ""http://www.talnevel.com/report_bug.aspx?pid=15"""
             ' With Wait set to True, Shell blocks the UI thread until the launched explorer
             ' process exits.
-            Shell(MyProcess, AppWinStyle.MaximizedFocus, True)
+            Shell(sBrowserCommand, AppWinStyle.MaximizedFocus, True)
         Catch ex As Exception
             Dim oSendBug As New frmSendError
             With oSendBug
@@ -512,9 +512,9 @@ Partial Public Class frmMain
 
     Private Sub mnuHelpRequestNewFeature_Click(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            Dim MyProcess As String
-            MyProcess = "explorer ""http://www.talnevel.com/new_feature.aspx"""
-            Shell(MyProcess, AppWinStyle.MaximizedFocus, True)
+            Dim sBrowserCommand As String
+            sBrowserCommand = "explorer ""http://www.talnevel.com/new_feature.aspx"""
+            Shell(sBrowserCommand, AppWinStyle.MaximizedFocus, True)
         Catch ex As Exception
             Dim oSendBug As New frmSendError
             With oSendBug
@@ -532,9 +532,9 @@ Partial Public Class frmMain
 
     Private Sub mnuHelpKnowledgeBase_Click(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            Dim MyProcess As String
-            MyProcess = "explorer ""http://www.talnevel.com/knowledge_base.aspx?"""
-            Shell(MyProcess, AppWinStyle.MaximizedFocus, True)
+            Dim sBrowserCommand As String
+            sBrowserCommand = "explorer ""http://www.talnevel.com/knowledge_base.aspx?"""
+            Shell(sBrowserCommand, AppWinStyle.MaximizedFocus, True)
         Catch ex As Exception
             Dim oSendBug As New frmSendError
             With oSendBug
@@ -608,7 +608,7 @@ Partial Public Class frmMain
     ''' <remarks></remarks>
     Private Sub mnuFileProfActionsSaveLog_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileProfActionsSaveLog.Click
         Dim oSFD As New SaveFileDialog
-        Dim z_i, i As Integer
+        Dim i As Integer
         Dim sLogFilename As String
         Dim oWriter As StreamWriter
         Dim i_sProfName As String

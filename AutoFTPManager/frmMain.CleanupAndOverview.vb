@@ -19,11 +19,11 @@ Partial Public Class frmMain
     ''' is shown in the error.
     ''' </summary>
     Private Sub FnCleanupThread()
-        Dim s As String
+        Dim sLogonError As String
         Try
-            s = oFrmCleanup.Connect()
-            If (s <> vbNullString) Then
-                Call ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IDS_ERR_INVALID_LOGON, s, Me)
+            sLogonError = oFrmCleanup.Connect()
+            If (sLogonError <> vbNullString) Then
+                Call ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IDS_ERR_INVALID_LOGON, sLogonError, Me)
                 oFrmCleanup.Close()
             Else
                 oFrmCleanup.fnthread()
@@ -44,7 +44,7 @@ Partial Public Class frmMain
             End If
             If IsGenIOException(ex) Then
                 CleanupReset()
-                Call ShowMsgBoxWithOneString(CType(32, AFM_Message.AFM_Messages), ex.Message, Me)
+                Call ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.NO_SECURITY_PERMISSION, ex.Message, Me)
                 Return
 
             End If
@@ -388,8 +388,7 @@ Partial Public Class frmMain
             ' "Site [File Manager]" has the marker at 5, so the length is 4 and the result is
             ' "Site" without the trailing space. With no marker the length is -2, Substring
             ' throws, and "" is returned.
-            Dim sSubstr As String = sTabTitle.Substring(0, sTabTitle.IndexOf("[File Manager]") - 1)
-            Return sSubstr
+            Return sTabTitle.Substring(0, sTabTitle.IndexOf("[File Manager]") - 1)
         Catch ex As Exception
             Return ""
         End Try
@@ -622,8 +621,8 @@ Partial Public Class frmMain
     Private Sub mnuHelpTutorial_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpTutorial.Click
         Try
             ' The .swf path is quoted because it contains a space. A failed launch is ignored.
-            Dim tut As String = Application.StartupPath & "\" & "Tutorial" & "\" & "SAFlashPlayer.exe " & """" + Application.StartupPath & "\" & "Tutorial" & "\" & "Tutorial AFM.swf" & """"
-            Shell(tut, AppWinStyle.NormalFocus)
+            Dim sTutorialCommand As String = Application.StartupPath & "\" & "Tutorial" & "\" & "SAFlashPlayer.exe " & """" + Application.StartupPath & "\" & "Tutorial" & "\" & "Tutorial AFM.swf" & """"
+            Shell(sTutorialCommand, AppWinStyle.NormalFocus)
         Catch ex As Exception
 
         End Try
