@@ -17,7 +17,7 @@ Partial Public Class CSocksFTPEngine
 
 #Region "Private Methods"
 
-    Private Function ConnectDataSocket(ByVal no1 As Integer, ByVal no2 As Integer)
+    Private Function ConnectDataSocket(ByVal iPortHigh As Integer, ByVal iPortLow As Integer)
         Try
             Dim iPort As Integer
 
@@ -45,9 +45,9 @@ Partial Public Class CSocksFTPEngine
 
             ' The port arrives as two bytes, high then low, as in PASV and PORT replies: 19,137
             ' gives 19 * 256 + 137 = 5001.
-            iPort = no1
+            iPort = iPortHigh
             iPort = iPort * 256
-            iPort = iPort + no2
+            iPort = iPort + iPortLow
 
             'Connect to SOCKS Server.
             If m_iSocksType <> FTPConnectionTypes.SOCKTYPE_NOSOCK And m_iSocksType <> FTPConnectionTypes.SOCKTYPE_DIALUP Then
@@ -80,8 +80,8 @@ Partial Public Class CSocksFTPEngine
                         bytSock4Arr(1) = 2 'ASCII 2
                     End If
 
-                    bytSock4Arr(2) = no1
-                    bytSock4Arr(3) = no2
+                    bytSock4Arr(2) = iPortHigh
+                    bytSock4Arr(3) = iPortLow
                     bytSock4Arr(4) = Val(sIParrs(0))
                     bytSock4Arr(5) = Val(sIParrs(1))
                     bytSock4Arr(6) = Val(sIParrs(2))
@@ -105,8 +105,8 @@ Partial Public Class CSocksFTPEngine
                         bytSock4Arr(1) = 2   'ASCII 2
                     End If
 
-                    bytSock4Arr(2) = no1
-                    bytSock4Arr(3) = no2
+                    bytSock4Arr(2) = iPortHigh
+                    bytSock4Arr(3) = iPortLow
                     bytSock4Arr(4) = 0   'ASCII:0	
                     bytSock4Arr(5) = 0   'ASCII:0
                     bytSock4Arr(6) = 0   'ASCII:0	
@@ -169,8 +169,8 @@ Partial Public Class CSocksFTPEngine
                         bytSock5Arr(6) = Val(sIParrs(2))
                         bytSock5Arr(7) = Val(sIParrs(3))
 
-                        bytSock5Arr(8) = no1
-                        bytSock5Arr(9) = no2
+                        bytSock5Arr(8) = iPortHigh
+                        bytSock5Arr(9) = iPortLow
                         bytSock5Arr(10) = 0	'NULL Terminator
 
                         ' This trims to the 10-byte request and drops byte 10.
@@ -444,14 +444,14 @@ Partial Public Class CSocksFTPEngine
     End Function
     Private Sub GetRemoteDirectory()
         Try
-            Dim sTempcString As String
+            Dim sQuote As String
             IterateToGetCurrentDir()
-            ' sTempcString starts as Nothing, so this leaves a single double-quote character.
-            sTempcString = sTempcString & """"
+            ' sQuote starts as Nothing, so this leaves a single double-quote character.
+            sQuote = sQuote & """"
             ' This reads a reply of the form 257 "/pub/x" is current directory. Dropping the first
             ' five characters removes the code and the opening quote, and the text up to the next
             ' quote gives /pub/x.
-            sParDir = Left(Right(sGlobalControl, Len(sGlobalControl) - 5), InStr(1, Right(sGlobalControl, Len(sGlobalControl) - 5), sTempcString) - 1)
+            sParDir = Left(Right(sGlobalControl, Len(sGlobalControl) - 5), InStr(1, Right(sGlobalControl, Len(sGlobalControl) - 5), sQuote) - 1)
         Catch ex As Exception
             Me.ResetVariables()
             If ex.GetType.Equals(GetType(FtpException)) Then
