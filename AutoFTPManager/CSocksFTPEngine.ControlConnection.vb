@@ -92,8 +92,8 @@ Partial Public Class CSocksFTPEngine
     'arrival event
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub ControlSock5Auth(ByVal ar As IAsyncResult)
-        Dim ictrlrets As Integer
-        ictrlrets = sckControlSock.EndReceive(ar)
+        Dim iControlBytesReceived As Integer
+        iControlBytesReceived = sckControlSock.EndReceive(ar)
         ' Byte 1 of the reply is the authentication status, where 0 means success. Both branches
         ' set iResponse, so a waiting caller is released either way, and only iErrFlag tells a
         ' failure apart.
@@ -110,8 +110,8 @@ Partial Public Class CSocksFTPEngine
     'arrival event
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub DataSock5Auth(ByVal ar As IAsyncResult)
-        Dim iDatarets As Integer
-        iDatarets = sckDataSock.EndReceive(ar)
+        Dim iDataBytesReceived As Integer
+        iDataBytesReceived = sckDataSock.EndReceive(ar)
 
         ' Same rule as ControlSock5Auth, applied to the reply on the data socket.
         If bytDataArrs(1) = 0 Then

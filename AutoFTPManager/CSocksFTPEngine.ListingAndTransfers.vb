@@ -156,13 +156,13 @@ Partial Public Class CSocksFTPEngine
             If Me.m_bActive = False Then
 
             Else
-                Dim vzTimeCount As Object = 0
+                Dim iPollCount As Object = 0
                 ' In active mode the server opens the data connection only after the transfer
                 ' command. This waits up to 10 polls of 55 ms each, about 550 ms, and DoEvents
                 ' keeps the form responsive while it waits.
                 While sckDataSock.Connected = False
-                    vzTimeCount = vzTimeCount + 1
-                    If vzTimeCount > 10 Then
+                    iPollCount = iPollCount + 1
+                    If iPollCount > 10 Then
                         Throw New FTPException(FTPErrors.E_UNKNOWN_ERROR, "Can't open data connection")
                     End If
                     System.Threading.Thread.Sleep(55)
@@ -421,12 +421,12 @@ Partial Public Class CSocksFTPEngine
             If Me.m_bActive = False Then
 
             Else
-                Dim vzTimeCount As Short
+                Dim iPollCount As Short
                 ' In active mode the server connects only after STOR. This waits about 550 ms, in
                 ' 10 polls of 55 ms, before failing.
                 While sckDataSock.Connected = False
-                    vzTimeCount = vzTimeCount + 1
-                    If vzTimeCount > 10 Then
+                    iPollCount = iPollCount + 1
+                    If iPollCount > 10 Then
                         Throw New FTPException(FTPErrors.E_UNKNOWN_ERROR, "Can't open data connection")
                     End If
                     System.Threading.Thread.Sleep(55)
@@ -713,12 +713,12 @@ Partial Public Class CSocksFTPEngine
             If Me.m_bActive = False Then
 
             Else
-                Dim vzTimeCount As Short
+                Dim iPollCount As Short
                 ' In active mode the server connects only after RETR. This waits about 550 ms, in
                 ' 10 polls of 55 ms, before failing.
                 While sckDataSock.Connected = False
-                    vzTimeCount = vzTimeCount + 1
-                    If vzTimeCount > 10 Then
+                    iPollCount = iPollCount + 1
+                    If iPollCount > 10 Then
                         Throw New FTPException(FTPErrors.E_UNKNOWN_ERROR, "Can't open data connection")
                     End If
                     System.Threading.Thread.Sleep(55)

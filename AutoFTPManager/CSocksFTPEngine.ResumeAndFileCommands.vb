@@ -126,8 +126,8 @@ Partial Public Class CSocksFTPEngine
                         If IsFTPError(sFTPReturnCode) Then
                             m_bActive = Not m_bActive
                         Else
-                            Dim shortVal As Short = InitDataSocket(sGlobalControl)
-                            If shortVal = 1 Then
+                            Dim iDataSocketResult As Short = InitDataSocket(sGlobalControl)
+                            If iDataSocketResult = 1 Then
                                 m_bActive = Not m_bActive
                             Else
                                 bPassive = True
@@ -392,8 +392,8 @@ Partial Public Class CSocksFTPEngine
                             m_bActive = Not m_bActive
                         Else
                             Dim sTemp As String = sGlobalControl
-                            Dim shortVal As Short = InitDataSocket(sTemp)
-                            If shortVal = 1 Then
+                            Dim iDataSocketResult As Short = InitDataSocket(sTemp)
+                            If iDataSocketResult = 1 Then
                                 m_bActive = Not m_bActive
                             Else
                                 bPassive = True
