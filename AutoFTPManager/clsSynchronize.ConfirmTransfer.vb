@@ -488,8 +488,8 @@ Partial Public Class clsSynchronize
         Dim arrDownLoadFile As New ArrayList
         Dim arrRepUploadFile As New ArrayList
         Dim arrRepDownLoadFile As New ArrayList
-        Dim bFor As Boolean
-        Dim bForFol As Boolean
+        Dim bSkip As Boolean
+        Dim bForRemoteDelete As Boolean
 
         ' Folder lists are only recorded here. They are not queued below.
         For i = 0 To arLstLocalDirsToCreate.Count - 1
@@ -518,7 +518,7 @@ Partial Public Class clsSynchronize
         lTotalUpload = 0
         For i = 0 To arLstUploadFiles.Count - 1
             szTempInner = arLstUploadFiles(i)
-            bFor = False
+            bSkip = False
             bForDelete = False
             If szTempInner <> "-1" Then
                 writeSynchrItem(szProfile & "UF", szTempInner)
@@ -534,9 +534,9 @@ Partial Public Class clsSynchronize
                     ' An entry without a leading "*" is queued only when the folder upload action
                     ' is 15 or 16. It is still written out and counted in the total either way.
                     If m_iFolderUploadAction = 16 Or m_iFolderUploadAction = 15 Then
-                        bFor = False
+                        bSkip = False
                     Else
-                        bFor = True
+                        bSkip = True
                     End If
                 End If
 
@@ -558,7 +558,7 @@ Partial Public Class clsSynchronize
                     lTotalUpload = lTotalUpload + 1
                 End Try
                 szTempInner = szTempInner.Replace("/", "\")
-                If bFor = False Then
+                If bSkip = False Then
                     If bForDelete = True Then
                         arrUploadFile.Add("*" & szTempInner)
                     Else
@@ -571,8 +571,8 @@ Partial Public Class clsSynchronize
         lTotalDownLoad = 0
         For i = 0 To arLstDownloadFiles.Count - 1
             szTempInner = arLstDownloadFiles(i)
-            bFor = False
-            bForFol = False
+            bSkip = False
+            bForRemoteDelete = False
             If szTempInner <> "-1" Then
                 writeSynchrItem(szProfile & "DF", szTempInner)
                 iFileSizeRep = CLng(Val(szTempInner.Substring(szTempInner.LastIndexOf("*") + 1)))
@@ -582,22 +582,22 @@ Partial Public Class clsSynchronize
                     ' With file download action 17, the "*" is put back on the queued path, and
                     ' the same list goes to the remote delete list.
                     If m_iFileDownloadAction = 17 Then
-                        bForFol = True
+                        bForRemoteDelete = True
                     End If
                 Else
                     ' An entry without a leading "*" is queued only when the folder download
                     ' action is 11 or 12. Its size is still counted.
                     If m_iFolderDownloadAction = 12 Or m_iFolderDownloadAction = 11 Then
-                        bFor = False
+                        bSkip = False
                     Else
-                        bFor = True
+                        bSkip = True
                     End If
                 End If
                 ' After the leading "*" is removed, the first "*" left is the size separator.
                 szTempInner = szTempInner.Substring(0, szTempInner.IndexOf("*"))
                 szTempInner = szTempInner.Replace("\", "/")
-                If bFor = False Then
-                    If bForFol = True Then
+                If bSkip = False Then
+                    If bForRemoteDelete = True Then
                         arrDownLoadFile.Add("*" & szTempInner)
                     Else
                         arrDownLoadFile.Add(szTempInner)
