@@ -172,8 +172,8 @@ Partial Public Class clsSynchronize
                     ' made before this file is sent.
                     If Not objFTP.IsConnected Then
                         Debug.WriteLine("trying to reconnect while uploading file " + szFTPFile)
-                        Dim m_udtDummy As modProfile.udtProfileRec = modProfile.ProfileRead(szProfile)
-                        ConnectToFTPServer(m_udtDummy)
+                        Dim udtReconnectProfile As modProfile.udtProfileRec = modProfile.ProfileRead(szProfile)
+                        ConnectToFTPServer(udtReconnectProfile)
                         Debug.WriteLine("reconnected")
                     End If
                     szFTPFile = szFTPFile.Replace("\", "/")
@@ -365,8 +365,8 @@ Partial Public Class clsSynchronize
                 If bResult Then
                     If Not objFTP.IsConnected Then
                         Debug.WriteLine("trying to reconnect while downloading file " + szUpDwn)
-                        Dim m_udtDummy As modProfile.udtProfileRec = modProfile.ProfileRead(szProfile)
-                        ConnectToFTPServer(m_udtDummy)
+                        Dim udtReconnectProfile As modProfile.udtProfileRec = modProfile.ProfileRead(szProfile)
+                        ConnectToFTPServer(udtReconnectProfile)
                         Debug.WriteLine("reconnected")
                     End If
                     If m_szRemoteRootFolder <> "/" Then
