@@ -17,45 +17,45 @@ Partial Public Class CSocksFTPEngine
         dlDirList = New cFTPDirList
         Dim sPermissions() As String
         Dim sParts() As String
-        Dim asTotFileSize() As String
-        Dim ia, i As Integer
-        Dim sSubDir() As String
+        Dim sDate() As String
+        Dim iField, i As Integer
+        Dim sName() As String
         Dim I_Counter As Integer
         Dim bIsFile As Boolean
         Dim sListLines() As String = Split(sData, vbCr)
         'These variables hold the listing based on type form of server
 
-        Dim sDirPart() As String
+        Dim sOwner() As String
         Dim sDateTime() As String 'Time of day, if the listing shows one
         Dim sDat() As String 'Date of month
         Dim sMonth() As String 'Month name
         Dim sHrsMin() As String 'Hrs or Yr
-        Dim sTime() As String 'Size in bytes
+        Dim sSize() As String 'Size in bytes
         ' Lines are split on LF, so a trailing CR stays on each line's last field and is removed
         ' from the name at Add. Every line, including an empty one after the final LF, reaches
         ' Add.
         sListLines = Split(sData, vbLf)
         ReDim sPermissions(UBound(sListLines))
         ReDim bDir(UBound(sListLines))
-        ReDim sSubDir(UBound(sListLines))
+        ReDim sName(UBound(sListLines))
 
-        ReDim sDirPart(UBound(sListLines))
+        ReDim sOwner(UBound(sListLines))
         ReDim sDateTime(UBound(sListLines))
-        ReDim asTotFileSize(UBound(sListLines))
+        ReDim sDate(UBound(sListLines))
 
         ReDim sDat(UBound(sListLines))
         ReDim sMonth(UBound(sListLines))
         ReDim sHrsMin(UBound(sListLines))
-        ReDim sTime(UBound(sListLines))
+        ReDim sSize(UBound(sListLines))
 
         For i = LBound(sListLines) To UBound(sListLines)
-            ia = 0
+            iField = 0
             sParts = Split(sListLines(i), " ")
             bIsFile = False
             For I_Counter = 0 To UBound(sParts)
                 If StrComp(sParts(I_Counter), vbNullString) <> 0 Then
-                    ia = ia + 1
-                    If ia = 1 Then
+                    iField = iField + 1
+                    If iField = 1 Then
                         sPermissions(i) = sParts(I_Counter)
                         If StrComp(VB.Left(sPermissions(i), 1), vbLf) = 0 Then sPermissions(i) = VB.Right(sPermissions(i), Len(sPermissions(i)) - 1)
                         ' Any "d" in the first field marks a directory, not only a leading one.
@@ -64,28 +64,28 @@ Partial Public Class CSocksFTPEngine
                         Else : bDir(i) = False
                         End If
                     End If
-                    If ia = 2 Then
+                    If iField = 2 Then
                     End If
-                    If ia = 3 Then
-                        sDirPart(i) = sParts(I_Counter)
+                    If iField = 3 Then
+                        sOwner(i) = sParts(I_Counter)
                     End If
-                    If ia = 4 Then
+                    If iField = 4 Then
 
                     End If
 
-                    If ia = 5 Then 'Total Size in bytes
-                        sTime(i) = sParts(I_Counter)
+                    If iField = 5 Then 'Total Size in bytes
+                        sSize(i) = sParts(I_Counter)
                     End If
 
-                    If ia = 6 Then ' month
+                    If iField = 6 Then ' month
                         sMonth(i) = sParts(I_Counter)
                     End If
 
-                    If ia = 7 Then 'day
+                    If iField = 7 Then 'day
                         sDat(i) = sParts(I_Counter)
                     End If
 
-                    If ia = 8 Then 'Hrs or Yr
+                    If iField = 8 Then 'Hrs or Yr
                         sHrsMin(i) = sParts(I_Counter)
                     End If
 
@@ -95,21 +95,21 @@ Partial Public Class CSocksFTPEngine
                     ' while "Jan 5" followed by a year gives an empty time and that year.
                     If IsTime(sHrsMin(i)) Then
                         sDateTime(i) = sHrsMin(i)
-                        asTotFileSize(i) = sMonth(i) & " " & sDat(i) & " " & getRemoteYear(sMonth(i), Val(sDat(i)))
+                        sDate(i) = sMonth(i) & " " & sDat(i) & " " & getRemoteYear(sMonth(i), Val(sDat(i)))
                     Else
                         sDateTime(i) = ""
-                        asTotFileSize(i) = sMonth(i) & " " & sDat(i) & " " & sHrsMin(i)
+                        sDate(i) = sMonth(i) & " " & sDat(i) & " " & sHrsMin(i)
                     End If
 
                     ' Reaching a ninth field means the layout with a group column matched. bIsFile
                     ' is set for directories as well as files.
-                    If ia = 9 Then
+                    If iField = 9 Then
                         bIsFile = True
                         ' Moving I_Counter to the end here also ends the outer For. Empty parts
                         ' are appended too, so runs of spaces inside a name are kept, and Trim at
                         ' Add removes only the leading separator and any edge spaces.
                         Do While I_Counter <= UBound(sParts)
-                            sSubDir(i) = sSubDir(i) & " " & sParts(I_Counter)
+                            sName(i) = sName(i) & " " & sParts(I_Counter)
                             I_Counter = I_Counter + 1
                         Loop
 
@@ -121,11 +121,11 @@ Partial Public Class CSocksFTPEngine
             ' fourth field and the name starts at the eighth. For example, "-rw-r--r-- 1 owner
             ' 1234 Jan 5 10:30 a.txt" has only eight fields.
             If Not bIsFile Then
-                ia = 0
+                iField = 0
                 For I_Counter = 0 To UBound(sParts)
                     If StrComp(sParts(I_Counter), vbNullString) <> 0 Then
-                        ia = ia + 1
-                        If ia = 1 Then
+                        iField = iField + 1
+                        If iField = 1 Then
                             sPermissions(i) = sParts(I_Counter)
                             If StrComp(VB.Left(sPermissions(i), 1), vbLf) = 0 Then sPermissions(i) = VB.Right(sPermissions(i), Len(sPermissions(i)) - 1)
                             If sPermissions(i).IndexOf("d") > -1 Then
@@ -133,45 +133,45 @@ Partial Public Class CSocksFTPEngine
                             Else : bDir(i) = False
                             End If
                         End If
-                        If ia = 2 Then
+                        If iField = 2 Then
                         End If
-                        If ia = 3 Then
-                            sDirPart(i) = sParts(I_Counter)
+                        If iField = 3 Then
+                            sOwner(i) = sParts(I_Counter)
                         End If
-                        If ia = 4 Then 'Total Size in bytes
-                            sTime(i) = sParts(I_Counter)
+                        If iField = 4 Then 'Total Size in bytes
+                            sSize(i) = sParts(I_Counter)
                         End If
 
-                        If ia = 5 Then ' month
+                        If iField = 5 Then ' month
                             sMonth(i) = sParts(I_Counter)
                         End If
 
-                        If ia = 6 Then 'day
+                        If iField = 6 Then 'day
                             sDat(i) = sParts(I_Counter)
                         End If
 
-                        If ia = 7 Then 'Hrs or Yr
+                        If iField = 7 Then 'Hrs or Yr
                             sHrsMin(i) = sParts(I_Counter)
                         End If
 
                         If IsTime(sHrsMin(i)) Then
                             sDateTime(i) = sHrsMin(i)
-                            asTotFileSize(i) = sMonth(i) & " " & sDat(i) & " " & getRemoteYear(sMonth(i), Val(sDat(i)))
+                            sDate(i) = sMonth(i) & " " & sDat(i) & " " & getRemoteYear(sMonth(i), Val(sDat(i)))
                         Else
                             sDateTime(i) = ""
-                            asTotFileSize(i) = sMonth(i) & " " & sDat(i) & " " & sHrsMin(i)
+                            sDate(i) = sMonth(i) & " " & sDat(i) & " " & sHrsMin(i)
                         End If
-                        If ia = 8 Then
+                        If iField = 8 Then
 
                             Do While I_Counter <= UBound(sParts)
-                                sSubDir(i) = sSubDir(i) & " " & sParts(I_Counter)
+                                sName(i) = sName(i) & " " & sParts(I_Counter)
                                 I_Counter = I_Counter + 1
                             Loop
                         End If
                     End If
                 Next
             End If
-            dliDirItem = dlDirList.Add(FTPSystemType.UNIX, sPermissions(i), asTotFileSize(i), sDateTime(i), Val(sTime(i)), Trim(sSubDir(i)).Replace(vbCr, ""), sParDir, bDir(i))
+            dliDirItem = dlDirList.Add(FTPSystemType.UNIX, sPermissions(i), sDate(i), sDateTime(i), Val(sSize(i)), Trim(sName(i)).Replace(vbCr, ""), sParDir, bDir(i))
         Next i
 
         Return dlDirList
@@ -183,14 +183,14 @@ Partial Public Class CSocksFTPEngine
         dlDirList = New cFTPDirList
         Dim sPermissions() As String
         Dim sParts() As String
-        Dim asTotFileSize() As String
-        Dim ia, i As Integer
-        Dim sSubDir() As String
+        Dim sDate() As String
+        Dim iField, i As Integer
+        Dim sName() As String
         Dim I_Counter As Integer
         Dim sListLines() As String = Split(sData, vbCr)
         'These variables hold the listing based on type form of server
 
-        Dim sDirPart() As String
+        Dim sSize() As String
         Dim sDateTime() As String
         Dim sDat() As String 'Date of month
         Dim sMonth() As String 'Month name
@@ -199,11 +199,11 @@ Partial Public Class CSocksFTPEngine
         sListLines = Split(sData, vbLf)
         ReDim sPermissions(UBound(sListLines))
         ReDim bDir(UBound(sListLines))
-        ReDim sSubDir(UBound(sListLines))
+        ReDim sName(UBound(sListLines))
 
-        ReDim sDirPart(UBound(sListLines))
+        ReDim sSize(UBound(sListLines))
         ReDim sDateTime(UBound(sListLines))
-        ReDim asTotFileSize(UBound(sListLines))
+        ReDim sDate(UBound(sListLines))
 
         ReDim sDat(UBound(sListLines))
         ReDim sMonth(UBound(sListLines))
@@ -211,37 +211,37 @@ Partial Public Class CSocksFTPEngine
         ReDim sTime(UBound(sListLines))
 
         For i = LBound(sListLines) To UBound(sListLines)
-            ia = 0
+            iField = 0
             sParts = Split(sListLines(i), " ")
             For I_Counter = 0 To UBound(sParts)
                 If StrComp(sParts(I_Counter), vbNullString) <> 0 Then
-                    ia = ia + 1
-                    If ia = 1 Then 'Date
-                        asTotFileSize(i) = sParts(I_Counter)
-                        If StrComp(VB.Left(sPermissions(i), 1), vbLf) = 0 Then asTotFileSize(i) = VB.Right(asTotFileSize(i), Len(asTotFileSize(i)) - 1)
+                    iField = iField + 1
+                    If iField = 1 Then 'Date
+                        sDate(i) = sParts(I_Counter)
+                        If StrComp(VB.Left(sPermissions(i), 1), vbLf) = 0 Then sDate(i) = VB.Right(sDate(i), Len(sDate(i)) - 1)
                     End If
 
-                    If ia = 2 Then 'Time
+                    If iField = 2 Then 'Time
 
                         sTime(i) = sParts(I_Counter)
                         ' The last two characters are taken as AM or PM and set off by a space, so
                         ' "10:30AM" becomes "10:30 AM".
                         sTime(i) = sTime(i).Substring(0, sTime(i).Length - 2) & " " & sTime(i).Substring(sTime(i).Length - 2)
                     End If
-                    If ia = 3 Then
+                    If iField = 3 Then
                         ' "<DIR>" takes the place of the size, so directories are recorded with
                         ' size "0".
                         If StrComp(sParts(I_Counter), "<DIR>") = 0 Then
                             bDir(i) = True
-                            sDirPart(i) = "0"
+                            sSize(i) = "0"
                         Else
                             bDir(i) = False
-                            sDirPart(i) = sParts(I_Counter)
+                            sSize(i) = sParts(I_Counter)
                         End If
                     End If
-                    If ia = 4 Then 'Filename
+                    If iField = 4 Then 'Filename
                         Do While I_Counter <= UBound(sParts)
-                            sSubDir(i) = sSubDir(i) & " " & sParts(I_Counter)
+                            sName(i) = sName(i) & " " & sParts(I_Counter)
                             I_Counter = I_Counter + 1
                         Loop
 
@@ -251,7 +251,7 @@ Partial Public Class CSocksFTPEngine
             Next
 
             ' Windows lines carry no permissions, so sPermissions(i) is passed unset.
-            dliDirItem = dlDirList.Add(FTPSystemType.Windows, sPermissions(i), asTotFileSize(i), sTime(i), Val(sDirPart(i)), Trim(sSubDir(i)).Replace(vbCr, ""), sParDir, bDir(i))
+            dliDirItem = dlDirList.Add(FTPSystemType.Windows, sPermissions(i), sDate(i), sTime(i), Val(sSize(i)), Trim(sName(i)).Replace(vbCr, ""), sParDir, bDir(i))
         Next i
 
         Return dlDirList
@@ -264,14 +264,14 @@ Partial Public Class CSocksFTPEngine
         dlDirList = New cFTPDirList
         Dim sPermissions() As String
         Dim sParts() As String
-        Dim asTotFileSize() As String
-        Dim ia, i As Integer
-        Dim sSubDir() As String
+        Dim sDate() As String
+        Dim iField, i As Integer
+        Dim sName() As String
         Dim I_Counter As Integer
 
         'These variables hold the listing based on type form of server
 
-        Dim sDirPart() As String
+        Dim sSize() As String
         Dim sDateTime() As String 'Time of day, if the listing shows one
         Dim sDat() As String 'Date of month
         Dim sMonth() As String 'Month name
@@ -281,11 +281,11 @@ Partial Public Class CSocksFTPEngine
         sListLines = Split(sData, vbLf)
         ReDim sPermissions(UBound(sListLines))
         ReDim bDir(UBound(sListLines))
-        ReDim sSubDir(UBound(sListLines))
+        ReDim sName(UBound(sListLines))
 
-        ReDim sDirPart(UBound(sListLines))
+        ReDim sSize(UBound(sListLines))
         ReDim sDateTime(UBound(sListLines))
-        ReDim asTotFileSize(UBound(sListLines))
+        ReDim sDate(UBound(sListLines))
 
         ReDim sDat(UBound(sListLines))
         ReDim sMonth(UBound(sListLines))
@@ -294,13 +294,13 @@ Partial Public Class CSocksFTPEngine
         Dim sUsrName() As String
         ReDim sUsrName(UBound(sListLines))
         For i = LBound(sListLines) To UBound(sListLines)
-            ia = 0
+            iField = 0
             sParts = Split(sListLines(i), " ")
             Debug.WriteLine(sListLines(i))
             For I_Counter = 0 To UBound(sParts)
                 If StrComp(sParts(I_Counter), vbNullString) <> 0 Then
-                    ia = ia + 1
-                    If ia = 1 Then
+                    iField = iField + 1
+                    If iField = 1 Then
                         ' Only an exact "d" first field marks a directory.
                         If StrComp(sParts(I_Counter), "d") = 0 Then
                             bDir(i) = True
@@ -308,49 +308,49 @@ Partial Public Class CSocksFTPEngine
                             bDir(i) = False
                         End If
                     End If
-                    If ia = 2 Then 'Permissions
+                    If iField = 2 Then 'Permissions
                         sPermissions(i) = sParts(I_Counter)
                     End If
-                    If ia = 3 Then 'User Name 
+                    If iField = 3 Then 'User Name 
                         sUsrName(i) = sParts(I_Counter)
 
                     End If
-                    If ia = 4 Then 'Total Size in bytes
-                        sDirPart(i) = sParts(I_Counter)
+                    If iField = 4 Then 'Total Size in bytes
+                        sSize(i) = sParts(I_Counter)
                     End If
-                    If ia = 5 Then ' month
+                    If iField = 5 Then ' month
                         sMonth(i) = sParts(I_Counter)
                     End If
-                    If ia = 6 Then ' Day
+                    If iField = 6 Then ' Day
                         sDat(i) = sParts(I_Counter)
                     End If
-                    If ia = 7 Then 'Hrs or Yr
+                    If iField = 7 Then 'Hrs or Yr
                         sHrsMin(i) = sParts(I_Counter)
                     End If
                     If IsTime(sHrsMin(i)) Then
                         sDateTime(i) = sHrsMin(i)
                         ' Unlike the Unix parser, a time-of-day entry here is always given the
                         ' current year.
-                        asTotFileSize(i) = sMonth(i) & " " & sDat(i) & " " & Year(Today)
+                        sDate(i) = sMonth(i) & " " & sDat(i) & " " & Year(Today)
                     Else
                         sDateTime(i) = ""
-                        asTotFileSize(i) = sMonth(i) & " " & sDat(i) & " " & sHrsMin(i)
+                        sDate(i) = sMonth(i) & " " & sDat(i) & " " & sHrsMin(i)
                     End If
-                    If ia = 8 Then 'Filename
+                    If iField = 8 Then 'Filename
                         Do While I_Counter <= UBound(sParts)
-                            sSubDir(i) = sSubDir(i) & " " & sParts(I_Counter)
+                            sName(i) = sName(i) & " " & sParts(I_Counter)
                             I_Counter = I_Counter + 1
                         Loop
-                        sSubDir(i) = sSubDir(i).Trim
+                        sName(i) = sName(i).Trim
                         ' For a full path, only the part after the last "/" is kept, so
                         ' "/vol/dir/a.txt" becomes "a.txt".
-                        If sSubDir(i).StartsWith("/") Then
-                            sSubDir(i) = sSubDir(i).Substring(sSubDir(i).LastIndexOf("/") + 1)
+                        If sName(i).StartsWith("/") Then
+                            sName(i) = sName(i).Substring(sName(i).LastIndexOf("/") + 1)
                         End If
                     End If
                 End If
             Next
-            dliDirItem = dlDirList.Add(FTPSystemType.Netware, sPermissions(i), asTotFileSize(i), sDateTime(i), Val(sDirPart(i)), Trim(sSubDir(i)).Replace(vbCr, ""), sParDir, bDir(i))
+            dliDirItem = dlDirList.Add(FTPSystemType.Netware, sPermissions(i), sDate(i), sDateTime(i), Val(sSize(i)), Trim(sName(i)).Replace(vbCr, ""), sParDir, bDir(i))
         Next i
 
         Return dlDirList
