@@ -101,7 +101,7 @@ Partial Public Class CSocksFTPEngine
             iResponse = 555
         Else
             iResponse = 555
-            iErrFlag = -2147220377
+            iErrFlag = FTPErrors.SOCK_E5_AF
         End If
     End Sub
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -118,7 +118,7 @@ Partial Public Class CSocksFTPEngine
             iResponse = 555
         Else
             iResponse = 555
-            iErrFlag = -2147220377
+            iErrFlag = FTPErrors.SOCK_E5_AF
         End If
 
     End Sub

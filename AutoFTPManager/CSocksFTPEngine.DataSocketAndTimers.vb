@@ -549,7 +549,7 @@ Partial Public Class CSocksFTPEngine
     Private Function CheckTimer() As Long
         Try
             If iTimer > m_iOperatonTimeout And (sLastop <> "Download") And (sLastop <> "Rdownload") And (sLastop <> "Upload") And (sLastop <> "Rupload") Then
-                CheckTimer = -2147220372
+                CheckTimer = FTPErrors.E_TIME_OUT
                 bTransTimeOutOccurred = False
                 If Not oFileStream Is Nothing Then
                     oFileStream.Close()
@@ -559,7 +559,7 @@ Partial Public Class CSocksFTPEngine
                 tmrTimeout.Enabled = False
                 iTimer = 0
             ElseIf iTimer > m_iTransferTimeout And (sLastop = "Download" Or sLastop = "Rdownload" Or sLastop = "Upload" Or sLastop = "Rupload") Then
-                CheckTimer = -2147220371
+                CheckTimer = FTPErrors.E_TRANSFER_TIME_OUT
                 bTimeOutOccurred = False
                 If Not oFileStream Is Nothing Then
                     oFileStream.Close()
@@ -633,10 +633,10 @@ Partial Public Class CSocksFTPEngine
             RaiseEvent eTimer(iTimer)
             iReturnTim = CheckTimer()
             ' These values match the sentinels returned by CheckTimer.
-            If iReturnTim = -2147220372 Then
+            If iReturnTim = FTPErrors.E_TIME_OUT Then
                 'Timeout occurred.
                 bTimeOutOccurred = True
-            ElseIf iReturnTim = -2147220371 Then
+            ElseIf iReturnTim = FTPErrors.E_TRANSFER_TIME_OUT Then
                 'Transfer timeout.
                 bTransTimeOutOccurred = True
             End If
@@ -679,25 +679,25 @@ Partial Public Class CSocksFTPEngine
     ''' </summary>
     Private Function ThrowSockExc(ByVal nSockErrCode As Long)
         Select Case nSockErrCode
-            Case -2147220389
+            Case FTPErrors.SOCK_E4_1
                 Throw New FtpException(FTPErrors.SOCK_E4_1, "SOCKS 4 proxy Error : Request rejected or failed")
-            Case -2147220388
+            Case FTPErrors.SOCK_E4_2
                 Throw New FtpException(FTPErrors.SOCK_E4_2, "SOCKS 4 proxy Error : Request rejected because SOCKS server cannot connect to identd on the client")
-            Case -2147220386
+            Case FTPErrors.SOCK_E5_1
                 Throw New FtpException(FTPErrors.SOCK_E5_1, "SOCKS 5 proxy Error : General SOCKS server failure")
-            Case -2147220385
+            Case FTPErrors.SOCK_E5_2
                 Throw New FtpException(FTPErrors.SOCK_E5_2, "SOCKS 5 proxy Error : Connection not allowed by ruleset")
-            Case -2147220384
+            Case FTPErrors.SOCK_E5_3
                 Throw New FtpException(FTPErrors.SOCK_E5_3, "SOCKS 5 proxy Error : Network unreachable")
-            Case -2147220383
+            Case FTPErrors.SOCK_E5_4
                 Throw New FtpException(FTPErrors.SOCK_E5_4, "SOCKS 5 proxy Error : Host unreachable")
-            Case -2147220382
+            Case FTPErrors.SOCK_E5_5
                 Throw New FtpException(FTPErrors.SOCK_E5_5, "SOCKS 5 proxy Error : Connection refused")
-            Case -2147220381
+            Case FTPErrors.SOCK_E5_6
                 Throw New FtpException(FTPErrors.SOCK_E5_6, "SOCKS 5 proxy Error : TTL expired")
-            Case -2147220380
+            Case FTPErrors.SOCK_E5_7
                 Throw New FtpException(FTPErrors.SOCK_E5_7, "SOCKS 5 proxy Error : Command not supported")
-            Case -2147220379
+            Case FTPErrors.SOCK_E5_8
                 Throw New FtpException(FTPErrors.SOCK_E5_8, "SOCKS 5 proxy Error :  Address type not supported")
             Case Else
                 Throw New FtpException(FTPErrors.SOCK_E_UNKNOWN_RETURN_CODE, "Unknown reply code : " & Str(nSockErrCode))

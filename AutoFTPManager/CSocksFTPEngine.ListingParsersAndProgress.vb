@@ -645,7 +645,7 @@ Partial Public Class CSocksFTPEngine
                 bIsLastOpComplete = True
                 ' Val reads only the leading digits of the reply, so a 550 reply becomes
                 ' &H80040200 + 550.
-                Throw New FtpException(CType(&H80040200 + Val(reply_list), FTPErrors), sFTPError)
+                Throw New FtpException(CType(FTPErrors.SOCK_E_GENERIC + Val(reply_list), FTPErrors), sFTPError)
             End If
         Catch ex As Exception
             ResetVariables()

@@ -64,7 +64,7 @@ Partial Public Class CSocksFTPEngine
 				' Error codes are a fixed base plus the numeric FTP reply code. Val reads the
 				' leading digits of the reply, so "550 No such file" gives -2147220992 + 550 =
 				' -2147220442.
-				Throw New FtpException(CType((-2147220992 + CDbl(Val(sResultArr))), FTPErrors), sFTPError)
+				Throw New FtpException(CType((FTPErrors.SOCK_E_GENERIC + CDbl(Val(sResultArr))), FTPErrors), sFTPError)
 			End If
 			'reset internal variables
 			ResetVariables()
@@ -233,7 +233,7 @@ Partial Public Class CSocksFTPEngine
 				ResetVariables()
 				' Same mapping as in SetFTPMode: base plus the reply code read from the start of
 				' the reply.
-				Throw New FtpException(CType((-2147220992 + CDbl(Val(sResultArr))), FTPErrors), sFTPError)
+				Throw New FtpException(CType((FTPErrors.SOCK_E_GENERIC + CDbl(Val(sResultArr))), FTPErrors), sFTPError)
 			End If
 			'reset internal variables
 			ResetVariables()
@@ -511,10 +511,10 @@ Partial Public Class CSocksFTPEngine
 				
         ElseIf nErrno > -2147220992 Then
             Select Case i
-                Case -2147220373
+                Case FTPErrors.E_INVALID_COMMAND_DURING_TRANSFER
                     'E_NOT_READY!
                     Throw New FtpException(FTPErrors.E_INVALID_COMMAND_DURING_TRANSFER, "Previous command not complete.Aborting last command")
-                Case -2147220372
+                Case FTPErrors.E_TIME_OUT
 
                     'E_TIMEOUT!
                     If sckControlSock.Connected Then
@@ -522,11 +522,11 @@ Partial Public Class CSocksFTPEngine
                         sRet = SendCommand("ABOR", True)
                     End If
                     Throw New FtpException(FTPErrors.E_TIME_OUT, "Command Timed out")
-                Case -2147220370
+                Case FTPErrors.E_INVALID_HOST_NAME
 
                     'E_INVALID_HOST_NAME!
                     Throw New FtpException(FTPErrors.E_INVALID_HOST_NAME, "Invalid host name")
-                Case -2147220371
+                Case FTPErrors.E_TRANSFER_TIME_OUT
 
                     'E_TRANSFER_TIMEOUT!
                     Dim sRet As String
@@ -537,7 +537,7 @@ Partial Public Class CSocksFTPEngine
                         sckDataSock.Close()
                     End If
                     Throw New FtpException(FTPErrors.E_TRANSFER_TIME_OUT, "Transfer operation timed out")
-                Case -2147220369
+                Case FTPErrors.E_SAME_FILE_SIZE
 
                     'E_SAME_FILE_SIZE!
                     Throw New FtpException(FTPErrors.E_SAME_FILE_SIZE, "Files are of same size")

@@ -154,7 +154,7 @@ Partial Public Class clsSynchronize
 
         Catch exp As FTPException
             ' An FTPException closes the reader and propagates to the caller.
-            If exp.m_nNumber = -2147220367 Then
+            If exp.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                 objDirDeleteReader.Close()
                 Throw exp
             Else
@@ -243,7 +243,7 @@ Partial Public Class clsSynchronize
             Catch exp As FTPException
                 ' Only an FTPException with this code stops the pass. Any other is reported and
                 ' the loop continues.
-                If exp.m_nNumber = -2147220367 Then
+                If exp.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                     Debug.WriteLine(vbCrLf & exp.Message)
                     objUploadFileReader.Close()
                     Throw exp

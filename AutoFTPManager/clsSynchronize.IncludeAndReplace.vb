@@ -612,7 +612,7 @@ Partial Public Class clsSynchronize
                             End If
                         Catch ftpEx As FtpException
                             ''check if user has aborted
-                            If ftpEx.m_nNumber = -2147220367 Then
+                            If ftpEx.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                                 Throw ftpEx
                             End If
                             '' writing the delete local file into log file
@@ -640,7 +640,7 @@ Partial Public Class clsSynchronize
             Catch ftpEx As FtpException
 
                 'check if user has aborted
-                If ftpEx.m_nNumber = -2147220367 Then
+                If ftpEx.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                     Debug.WriteLine(vbCrLf & ftpEx.Message)
                     Throw ftpEx
                 End If
@@ -807,7 +807,7 @@ Partial Public Class clsSynchronize
                         Catch ftpEx As FtpException
 
                             'check if user has aborted
-                            If ftpEx.m_nNumber = -2147220367 Then
+                            If ftpEx.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                                 Throw ftpEx
                             End If
 
@@ -826,7 +826,7 @@ Partial Public Class clsSynchronize
 
             Catch ftpEx As FtpException
                 'check if user has aborted
-                If ftpEx.m_nNumber = -2147220367 Then
+                If ftpEx.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                     Throw ftpEx
                 End If
                 'wriritng a message in log window about the file which unable to exicute for downloading
@@ -907,7 +907,7 @@ Partial Public Class clsSynchronize
 
             Catch ftpEx As FtpException
                 'check if user has aborted
-                If ftpEx.m_nNumber <> -2147220367 Then
+                If ftpEx.m_nNumber <> FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                     'writing the delete remote file into log file
                     m_oMainSynchThread.errorInRemoteDeletion(szProfile, szTempRemoteAborted, ftpEx.Message)
                 End If

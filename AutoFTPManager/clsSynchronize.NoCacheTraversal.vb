@@ -401,7 +401,7 @@ Partial Public Class clsSynchronize
                         ' Only this error number is passed on to the caller. Any other FTP failure
                         ' is taken to mean the remote folder is missing, so the folder is queued
                         ' for creation and its subtree is walked with bDirExists False.
-                        If fex.m_nNumber = -2147220367 Then
+                        If fex.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                             Throw fex
                         End If
 

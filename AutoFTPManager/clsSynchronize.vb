@@ -258,7 +258,7 @@ Partial Public Class clsSynchronize
                         Catch ex As FtpException
                             ' This one error number is rethrown and ends the whole run. Any other
                             ' FTP error is reported for this file and the loop goes on.
-                            If ex.m_nNumber = -2147220367 Then
+                            If ex.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                                 Throw ex
                             End If
                             szFTPFile = szFTPFile.Replace("\", "/")
@@ -276,7 +276,7 @@ Partial Public Class clsSynchronize
 
                 End If
             Catch ex As FtpException
-                If ex.m_nNumber = -2147220367 Then
+                If ex.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                     Debug.WriteLine(ControlChars.CrLf + ex.Message)
                     Throw ex
                 End If
@@ -406,7 +406,7 @@ Partial Public Class clsSynchronize
                                 End If
                             End If
                         Catch ex As FtpException
-                            If ex.m_nNumber = -2147220367 Then
+                            If ex.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                                 Throw ex
                             End If
                             szUpDwn = szUpDwn.Replace("\", "/")
@@ -418,7 +418,7 @@ Partial Public Class clsSynchronize
                     End If
                 End If
             Catch ex As FtpException
-                If ex.m_nNumber = -2147220367 Then
+                If ex.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                     Throw ex
                 End If
                 szUpDwn = szUpDwn.Replace("\", "/")
@@ -480,7 +480,7 @@ Partial Public Class clsSynchronize
             Catch ex As FtpException 'we need this because this error hides the next
                 ' Any other FtpException is ignored and the walk moves to the next segment. The
                 ' failed create may simply be a folder that already exists.
-                If ex.m_nNumber = -2147220367 Then
+                If ex.m_nNumber = FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                     createRemoteDir = False
                     Throw ex
                 End If
