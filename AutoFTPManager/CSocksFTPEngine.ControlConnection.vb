@@ -359,8 +359,8 @@ Partial Public Class CSocksFTPEngine
     'Return Type        : Date
 
     Private Function ConvertFTPStringToDate(ByVal sDateTimeString As String) As Date
-        Dim iTempDates() As String
-        Dim tempPermsString As String
+        Dim sDateParts() As String
+        Dim sDatePart As String
         Dim sMonthString As String
         Dim iMonth As Int16
         Dim iYear As Integer
@@ -370,20 +370,20 @@ Partial Public Class CSocksFTPEngine
         Dim dDateTime As Date
         Dim arrsTok() As String
 
-        Dim arrsTok1() As String
+        Dim arrsTimeTok() As String
         Try
             ' The expected form is "day Mon year hh:mm" with single spaces, e.g. "05 Mar 2001
             ' 14:07" gives 5 March 2001 14:07. Extra spaces give empty tokens and shift the
             ' fields.
             arrsTok = sDateTimeString.Split(" ")
 
-            tempPermsString = (arrsTok(0) & " " & arrsTok(1) & " " & arrsTok(2)).Trim
+            sDatePart = (arrsTok(0) & " " & arrsTok(1) & " " & arrsTok(2)).Trim
 
-            iTempDates = tempPermsString.Split(" ")
+            sDateParts = sDatePart.Split(" ")
 
-            arrsTok1 = arrsTok(3).Trim.Split(":")
+            arrsTimeTok = arrsTok(3).Trim.Split(":")
 
-            sMonthString = iTempDates(1)
+            sMonthString = sDateParts(1)
             ' Month names are matched case-sensitively in English. An unmatched name leaves iMonth
             ' at 0, so the Date constructor throws and Now is returned.
             Select Case sMonthString
@@ -413,12 +413,12 @@ Partial Public Class CSocksFTPEngine
                     iMonth = 12
             End Select
 
-            iDay = Val(iTempDates(0))
-            iYear = Val(iTempDates(2))
+            iDay = Val(sDateParts(0))
+            iYear = Val(sDateParts(2))
 
 
-            iHrs = Val(arrsTok1(0))
-            iMins = Val(arrsTok1(1))
+            iHrs = Val(arrsTimeTok(0))
+            iMins = Val(arrsTimeTok(1))
 
             dDateTime = New Date(iYear, iMonth, iDay, iHrs, iMins, 0)
 
