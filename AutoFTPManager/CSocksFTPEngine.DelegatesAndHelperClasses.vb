@@ -72,7 +72,7 @@ Public Class cRemoteListing
     Private trvRemote As TreeView
     Private szRemoteCurDir As String
     Private szRemoteDir As String
-    Public cRemoteteststr As String
+    Public szTreeText As String
     Public Sub New(ByRef oFTP As CSocksFTPEngine, ByRef oDir As cFTPDirList)
         objFTP = oFTP
         objList = oDir
@@ -169,7 +169,7 @@ Public Class cRemoteListing
     ''' shown in that case.
     ''' </summary>
     Public Function cShow(ByVal lstRemote As ListView, ByRef m_imlRemoteList As ImageList, ByRef m_hashFMTblImg As Hashtable)
-        Me.cRemoteteststr = ""
+        Me.szTreeText = ""
         If trvRemote.SelectedNode Is Nothing Then
             Call Me.cRemoteshowtree(trvRemote.Nodes(0))
             Call modRemoteFolder.newShowRemoteFolder(trvRemote.Nodes(0), lstRemote, m_imlRemoteList, m_hashFMTblImg)
@@ -190,7 +190,7 @@ Public Class cRemoteListing
             Exit Function
         End If
         For i = 0 To trParentnode.LastNode.Index
-            Me.cRemoteteststr = Me.cRemoteteststr & trParentnode.Text & "/" & trParentnode.Nodes(i).Text & vbCrLf
+            Me.szTreeText = Me.szTreeText & trParentnode.Text & "/" & trParentnode.Nodes(i).Text & vbCrLf
             If CType(trParentnode.Nodes(i), cRemoteTreeNode).bDirectory Then
                 Call Me.cRemoteshowtree(trParentnode.Nodes(i))
             End If
