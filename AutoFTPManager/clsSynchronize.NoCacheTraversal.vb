@@ -536,8 +536,8 @@ Partial Public Class clsSynchronize
         '========================================================================================
 
         Dim ofldr As DirectoryInfo
-        Dim szDicDir As String
-        Dim szDicFile As String
+        Dim szRemoteDirPath As String
+        Dim szRemoteFilePath As String
 
         If szLocalPath.EndsWith(":") Then
 
@@ -555,9 +555,9 @@ Partial Public Class clsSynchronize
             For Each ofd As DirectoryInfo In ofldr.GetDirectories("*")
 
 
-                szDicDir = m_szRemoteRootFolder & "/" & ofd.FullName.Substring(Len(m_szLocalRootFolder) + 1)
-                szDicDir = szDicDir.Replace("\", "/")
-                szDicDir = szDicDir.Replace("//", "/")
+                szRemoteDirPath = m_szRemoteRootFolder & "/" & ofd.FullName.Substring(Len(m_szLocalRootFolder) + 1)
+                szRemoteDirPath = szRemoteDirPath.Replace("\", "/")
+                szRemoteDirPath = szRemoteDirPath.Replace("//", "/")
 
 
                 ' The limit is checked before each folder and each file is queued. Exiting ends
@@ -566,16 +566,16 @@ Partial Public Class clsSynchronize
                     Exit Function
                 End If
 
-                arLstRemoteDirsToCreate.Add(szDicDir)
-                modStrManip.writeSynchrItem(szProfile & "UD", szDicDir)
+                arLstRemoteDirsToCreate.Add(szRemoteDirPath)
+                modStrManip.writeSynchrItem(szProfile & "UD", szRemoteDirPath)
                 travreseDestinationAbsent(ofd.FullName, szLocalRootPath, szRemoteRootPath)
 
             Next
 
             For Each fi As FileInfo In ofldr.GetFiles("*")
 
-                szDicFile = szRemoteRootPath & "/" & fi.FullName.Substring(Len(m_szLocalRootFolder) + 1)
-                szDicFile = szDicFile.Replace("\", "/")
+                szRemoteFilePath = szRemoteRootPath & "/" & fi.FullName.Substring(Len(m_szLocalRootFolder) + 1)
+                szRemoteFilePath = szRemoteFilePath.Replace("\", "/")
 
 
 
@@ -583,8 +583,8 @@ Partial Public Class clsSynchronize
                     Exit Function
                 End If
 
-                arLstUploadFiles.Add(szDicFile)
-                modStrManip.writeSynchrItem(szProfile & "UF", szDicFile)
+                arLstUploadFiles.Add(szRemoteFilePath)
+                modStrManip.writeSynchrItem(szProfile & "UF", szRemoteFilePath)
                 lTotalUpload = lTotalUpload + fi.Length
             Next
 
