@@ -550,7 +550,7 @@ Partial Public Class clsSynchronize
                 Try
                     ' FileInfo accepts the "/" separators that are still in the path at this
                     ' point.
-                    iFileSize = CLng(fInfo.Length)
+                    iFileSize = fInfo.Length
                     lTotalUpload = lTotalUpload + iFileSize
                 Catch ex As FileNotFoundException
                     ' Only a missing file is handled here, and it counts as 1 byte. Other
