@@ -568,7 +568,7 @@ Partial Public Class CSocksFTPEngine
             ' The size is fetched first because the main overload compares it with the bytes
             ' received to detect a cancelled download.
             lFileSize = GetFileSize(sRemoteFile)
-            Return FileDownLoad(sRemoteFile, sLocalFile, lFileSize, , nTransferType, #1/1/1857 1:01:00 AM#)
+            Return FileDownLoad(sRemoteFile, sLocalFile, lFileSize, , nTransferType, dtNoModificationDate)
 
         Catch exp As Exception
 
@@ -608,7 +608,7 @@ Partial Public Class CSocksFTPEngine
     ''' <remarks></remarks>
     Public Function FileDownLoad(ByVal sRemoteFile As String, ByVal sLocalFile As String, ByVal lFileSize As Long, _
     Optional ByVal bOverWrite As Boolean = True, Optional ByVal nTransferType As FTPTransferType = FTPTransferType.TRANSFER_IMAGE, _
-    Optional ByVal dtModificationDate As DateTime = #1/1/1857 1:01:00 AM#) As Boolean
+    Optional ByVal dtModificationDate As DateTime = dtNoModificationDate) As Boolean
 
         Dim iIsPasvOk As Short
         Dim sCurStatus As String
@@ -773,7 +773,7 @@ Partial Public Class CSocksFTPEngine
 
             ' The 1/1/1857 1:01 AM value marks "no modification date given". The FileDownLoad
             ' overload without a date passes it, so the local time is left alone there.
-            If m_bChangeModificationTimeAfterUpload And m_bIsRemoteModificationTimeSupported And m_bTimeBiasSucceded And Not DateTime.Equals(dtModificationDate, #1/1/1857 1:01:00 AM#) Then
+            If m_bChangeModificationTimeAfterUpload And m_bIsRemoteModificationTimeSupported And m_bTimeBiasSucceded And Not DateTime.Equals(dtModificationDate, dtNoModificationDate) Then
 
                 ' This reverses the bias that FileUpLoad adds before MDTM. With a bias of 60
                 ' minutes, a remote time of 3:00 PM is stored locally as 2:00 PM.

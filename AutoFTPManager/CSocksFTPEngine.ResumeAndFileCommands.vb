@@ -17,7 +17,7 @@ Partial Public Class CSocksFTPEngine
     ''' the thread is aborted.
     ''' </summary>
     Public Function FileResumeDownLoad(ByVal sLocalFile As String, ByVal sRemoteFile As String, _
-    Optional ByVal dtModificationDate As Date = #1/1/1857 1:01:00 AM#) As Boolean
+    Optional ByVal dtModificationDate As Date = dtNoModificationDate) As Boolean
 
         'Check for the last operation whether complete
         'IF STILL THERE IS SOME OPERATION - RAISE ERROR
@@ -219,7 +219,7 @@ Partial Public Class CSocksFTPEngine
                 ' The 1/1/1857 1:01 AM default means no remote date was passed. The bias is
                 ' subtracted here and added on upload, so with a bias of 60 a server time of 12:00
                 ' becomes 11:00 locally.
-                If (m_bChangeModificationTimeAfterUpload And m_bIsRemoteModificationTimeSupported And m_bTimeBiasSucceded) And Not Date.Equals(dtModificationDate, #1/1/1857 1:01:00 AM#) Then
+                If (m_bChangeModificationTimeAfterUpload And m_bIsRemoteModificationTimeSupported And m_bTimeBiasSucceded) And Not Date.Equals(dtModificationDate, dtNoModificationDate) Then
                     datModifiedDate = dtModificationDate.AddMinutes(-m_iTimeBiasMinutes)
                     infoDest.LastWriteTime = datModifiedDate
                 End If

@@ -98,7 +98,7 @@ Partial Public Class CSocksFTPEngine
     Private enterCount As Integer
     Private m_oFTPIPAddr As IPAddress
     Private m_oProxyAddr As IPAddress
-    Private Const dtTempDate As Date = #1/1/1857 1:01:00 AM#
+    Private Const dtNoModificationDate As Date = #1/1/1857 1:01:00 AM#
 
     '/ variables for use with RAS connectopn
     Private WithEvents m_oRasDial As cRasDial
