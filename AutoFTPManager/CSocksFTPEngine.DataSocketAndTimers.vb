@@ -227,8 +227,7 @@ Partial Public Class CSocksFTPEngine
                         RaiseEvent StatusMessage("Waiting for FTP server to connect for data transfer.")
 
                         'Perform a DNS lookup.
-                        Dim args As IPAddress = Dns.Resolve(Dns.GetHostName()).AddressList(0)
-                        addrDataHost = args
+                        addrDataHost = Dns.Resolve(Dns.GetHostName()).AddressList(0)
 
                         sockIPEndPoint = New IPEndPoint(addrDataHost, iPort)
 
