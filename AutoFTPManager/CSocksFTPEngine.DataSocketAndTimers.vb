@@ -17,7 +17,7 @@ Partial Public Class CSocksFTPEngine
 
 #Region "Private Methods"
 
-    Private Function ConnectDataSocket(ByVal no1 As Integer, ByVal no2 As Integer)
+    Private Function ConnectDataSocket(ByVal iPortHigh As Integer, ByVal iPortLow As Integer)
         Try
             Dim iPort As Integer
 
@@ -45,9 +45,9 @@ Partial Public Class CSocksFTPEngine
 
             ' The port arrives as two bytes, high then low, as in PASV and PORT replies: 19,137
             ' gives 19 * 256 + 137 = 5001.
-            iPort = no1
+            iPort = iPortHigh
             iPort = iPort * 256
-            iPort = iPort + no2
+            iPort = iPort + iPortLow
 
             'Connect to SOCKS Server.
             If m_iSocksType <> FTPConnectionTypes.SOCKTYPE_NOSOCK And m_iSocksType <> FTPConnectionTypes.SOCKTYPE_DIALUP Then
@@ -80,8 +80,8 @@ Partial Public Class CSocksFTPEngine
                         bytSock4Arr(1) = 2 'ASCII 2
                     End If
 
-                    bytSock4Arr(2) = no1
-                    bytSock4Arr(3) = no2
+                    bytSock4Arr(2) = iPortHigh
+                    bytSock4Arr(3) = iPortLow
                     bytSock4Arr(4) = Val(sIParrs(0))
                     bytSock4Arr(5) = Val(sIParrs(1))
                     bytSock4Arr(6) = Val(sIParrs(2))
@@ -105,8 +105,8 @@ Partial Public Class CSocksFTPEngine
                         bytSock4Arr(1) = 2   'ASCII 2
                     End If
 
-                    bytSock4Arr(2) = no1
-                    bytSock4Arr(3) = no2
+                    bytSock4Arr(2) = iPortHigh
+                    bytSock4Arr(3) = iPortLow
                     bytSock4Arr(4) = 0   'ASCII:0	
                     bytSock4Arr(5) = 0   'ASCII:0
                     bytSock4Arr(6) = 0   'ASCII:0	
@@ -169,8 +169,8 @@ Partial Public Class CSocksFTPEngine
                         bytSock5Arr(6) = Val(sIParrs(2))
                         bytSock5Arr(7) = Val(sIParrs(3))
 
-                        bytSock5Arr(8) = no1
-                        bytSock5Arr(9) = no2
+                        bytSock5Arr(8) = iPortHigh
+                        bytSock5Arr(9) = iPortLow
                         bytSock5Arr(10) = 0	'NULL Terminator
 
                         ' This trims to the 10-byte request and drops byte 10.
@@ -227,8 +227,7 @@ Partial Public Class CSocksFTPEngine
                         RaiseEvent StatusMessage("Waiting for FTP server to connect for data transfer.")
 
                         'Perform a DNS lookup.
-                        Dim args As IPAddress = Dns.Resolve(Dns.GetHostName()).AddressList(0)
-                        addrDataHost = args
+                        addrDataHost = Dns.Resolve(Dns.GetHostName()).AddressList(0)
 
                         sockIPEndPoint = New IPEndPoint(addrDataHost, iPort)
 
@@ -444,14 +443,14 @@ Partial Public Class CSocksFTPEngine
     End Function
     Private Sub GetRemoteDirectory()
         Try
-            Dim sTempcString As String
+            Dim sQuote As String
             IterateToGetCurrentDir()
-            ' sTempcString starts as Nothing, so this leaves a single double-quote character.
-            sTempcString = sTempcString & """"
+            ' sQuote starts as Nothing, so this leaves a single double-quote character.
+            sQuote = sQuote & """"
             ' This reads a reply of the form 257 "/pub/x" is current directory. Dropping the first
             ' five characters removes the code and the opening quote, and the text up to the next
             ' quote gives /pub/x.
-            sParDir = Left(Right(sGlobalControl, Len(sGlobalControl) - 5), InStr(1, Right(sGlobalControl, Len(sGlobalControl) - 5), sTempcString) - 1)
+            sParDir = Left(Right(sGlobalControl, Len(sGlobalControl) - 5), InStr(1, Right(sGlobalControl, Len(sGlobalControl) - 5), sQuote) - 1)
         Catch ex As Exception
             Me.ResetVariables()
             If ex.GetType.Equals(GetType(FtpException)) Then
@@ -549,7 +548,7 @@ Partial Public Class CSocksFTPEngine
     Private Function CheckTimer() As Long
         Try
             If iTimer > m_iOperatonTimeout And (sLastop <> "Download") And (sLastop <> "Rdownload") And (sLastop <> "Upload") And (sLastop <> "Rupload") Then
-                CheckTimer = -2147220372
+                CheckTimer = FTPErrors.E_TIME_OUT
                 bTransTimeOutOccurred = False
                 If Not oFileStream Is Nothing Then
                     oFileStream.Close()
@@ -559,7 +558,7 @@ Partial Public Class CSocksFTPEngine
                 tmrTimeout.Enabled = False
                 iTimer = 0
             ElseIf iTimer > m_iTransferTimeout And (sLastop = "Download" Or sLastop = "Rdownload" Or sLastop = "Upload" Or sLastop = "Rupload") Then
-                CheckTimer = -2147220371
+                CheckTimer = FTPErrors.E_TRANSFER_TIME_OUT
                 bTimeOutOccurred = False
                 If Not oFileStream Is Nothing Then
                     oFileStream.Close()
@@ -633,10 +632,10 @@ Partial Public Class CSocksFTPEngine
             RaiseEvent eTimer(iTimer)
             iReturnTim = CheckTimer()
             ' These values match the sentinels returned by CheckTimer.
-            If iReturnTim = -2147220372 Then
+            If iReturnTim = FTPErrors.E_TIME_OUT Then
                 'Timeout occurred.
                 bTimeOutOccurred = True
-            ElseIf iReturnTim = -2147220371 Then
+            ElseIf iReturnTim = FTPErrors.E_TRANSFER_TIME_OUT Then
                 'Transfer timeout.
                 bTransTimeOutOccurred = True
             End If
@@ -679,25 +678,25 @@ Partial Public Class CSocksFTPEngine
     ''' </summary>
     Private Function ThrowSockExc(ByVal nSockErrCode As Long)
         Select Case nSockErrCode
-            Case -2147220389
+            Case FTPErrors.SOCK_E4_1
                 Throw New FtpException(FTPErrors.SOCK_E4_1, "SOCKS 4 proxy Error : Request rejected or failed")
-            Case -2147220388
+            Case FTPErrors.SOCK_E4_2
                 Throw New FtpException(FTPErrors.SOCK_E4_2, "SOCKS 4 proxy Error : Request rejected because SOCKS server cannot connect to identd on the client")
-            Case -2147220386
+            Case FTPErrors.SOCK_E5_1
                 Throw New FtpException(FTPErrors.SOCK_E5_1, "SOCKS 5 proxy Error : General SOCKS server failure")
-            Case -2147220385
+            Case FTPErrors.SOCK_E5_2
                 Throw New FtpException(FTPErrors.SOCK_E5_2, "SOCKS 5 proxy Error : Connection not allowed by ruleset")
-            Case -2147220384
+            Case FTPErrors.SOCK_E5_3
                 Throw New FtpException(FTPErrors.SOCK_E5_3, "SOCKS 5 proxy Error : Network unreachable")
-            Case -2147220383
+            Case FTPErrors.SOCK_E5_4
                 Throw New FtpException(FTPErrors.SOCK_E5_4, "SOCKS 5 proxy Error : Host unreachable")
-            Case -2147220382
+            Case FTPErrors.SOCK_E5_5
                 Throw New FtpException(FTPErrors.SOCK_E5_5, "SOCKS 5 proxy Error : Connection refused")
-            Case -2147220381
+            Case FTPErrors.SOCK_E5_6
                 Throw New FtpException(FTPErrors.SOCK_E5_6, "SOCKS 5 proxy Error : TTL expired")
-            Case -2147220380
+            Case FTPErrors.SOCK_E5_7
                 Throw New FtpException(FTPErrors.SOCK_E5_7, "SOCKS 5 proxy Error : Command not supported")
-            Case -2147220379
+            Case FTPErrors.SOCK_E5_8
                 Throw New FtpException(FTPErrors.SOCK_E5_8, "SOCKS 5 proxy Error :  Address type not supported")
             Case Else
                 Throw New FtpException(FTPErrors.SOCK_E_UNKNOWN_RETURN_CODE, "Unknown reply code : " & Str(nSockErrCode))
