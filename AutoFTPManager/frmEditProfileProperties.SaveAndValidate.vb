@@ -367,7 +367,7 @@ Partial Friend Class frmEditProfileProperties
 
     Private Function ValidateInputs() As ValidateInputEnum
         Try
-            Dim y As Integer
+            Dim iLabel As Integer
             ' The checks run in order, and the first failure focuses its panel, shows its message
             ' and returns. An empty description fails here; one of spaces only fails at the next
             ' check.
@@ -448,19 +448,19 @@ Partial Friend Class frmEditProfileProperties
                 ShowMsgBox(AFM_Message.AFM_Messages.iMsgHostName, Me)
                 Return ValidateInputEnum.FTPServer
             Else
-                Dim num As Boolean = False
-                Dim y1() As String = txtHostName.Text.Split(New [Char]() {"."c})
+                Dim bNumeric As Boolean = False
+                Dim sHostLabels() As String = txtHostName.Text.Split(New [Char]() {"."c})
 
-                For y = 0 To UBound(y1)
-                    If IsNumeric(y1(y)) Then
-                        num = True
-                    ElseIf StrComp(y1(y), "") = 0 Then
+                For iLabel = 0 To UBound(sHostLabels)
+                    If IsNumeric(sHostLabels(iLabel)) Then
+                        bNumeric = True
+                    ElseIf StrComp(sHostLabels(iLabel), "") = 0 Then
                     Else
-                        num = False
+                        bNumeric = False
                     End If
                 Next
 
-                If num = True And y1.Length > 4 Then
+                If bNumeric = True And sHostLabels.Length > 4 Then
                     SetFocusToPanel(ValidateInputEnum.FTPServer)
                     ShowMsgBox(AFM_Message.AFM_Messages.iMsgHostName, Me)
                     Return ValidateInputEnum.FTPServer
