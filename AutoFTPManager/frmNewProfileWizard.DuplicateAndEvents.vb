@@ -364,8 +364,8 @@ Partial Public Class frmNewProfileWizard
 		Dim iindex As Integer = filepath.IndexOf(":")
 		If iindex > 0 Then
 			If iindex + 1 < filepath.Length Then
-				Dim r As String = filepath.Substring(iindex + 1, 1)
-				If (String.Compare(r, "\") = 0) Then
+				Dim sAfterColon As String = filepath.Substring(iindex + 1, 1)
+				If (String.Compare(sAfterColon, "\") = 0) Then
 				Else
 					Return False
 				End If
