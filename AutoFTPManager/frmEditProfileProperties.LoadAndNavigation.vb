@@ -18,7 +18,7 @@ Partial Friend Class frmEditProfileProperties
 
             Dim objProfile As modProfile.udtProfileRec = modProfile.ProfileRead(iProfileNumber)
 
-            Dim objHostname() As String
+            Dim sHostParts() As String
 
             Dim iCount As Integer
 
@@ -27,9 +27,9 @@ Partial Friend Class frmEditProfileProperties
             ' Only the text before the first "(" is kept as the host name, so "host(2)" shows as
             ' "host". Without "(", Split returns one element, UBound is 0 and the whole name is
             ' used.
-            objHostname = Split(objProfile.m_sHostName, "(")
+            sHostParts = Split(objProfile.m_sHostName, "(")
 
-            If UBound(objHostname) = 0 Then
+            If UBound(sHostParts) = 0 Then
 
                 txtHostName.Text = objProfile.m_sHostName
 
@@ -37,9 +37,9 @@ Partial Friend Class frmEditProfileProperties
 
             Else
 
-                txtHostName.Text = objHostname(0)
+                txtHostName.Text = sHostParts(0)
 
-                sHostName = objHostname(0)
+                sHostName = sHostParts(0)
             End If
 
 
