@@ -451,9 +451,7 @@ Partial Public Class frmNewProfileWizard
 				bpassivemode = True
 			End If
 
-			Dim bRes As Boolean
-			bRes = TestConnection(sHost, txtUserName.Text, txtPassword.Text, txtServerPort.Text, bpassivemode)
-			If bRes Then
+			If TestConnection(sHost, txtUserName.Text, txtPassword.Text, txtServerPort.Text, bpassivemode) Then
 				MsgBox("Test Connection succeeded ", MsgBoxStyle.Information)
 			End If
 

@@ -14,9 +14,7 @@ Partial Public Class frmNewProfileWizard
 
 #Region "Form Events"
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
-        Dim oThisView As Control
-        oThisView = Me
-        SetHelpString(oThisView, "CreatingNewProfiles.htm")
+        SetHelpString(Me, "CreatingNewProfiles.htm")
         ' All pages dock to the top. Since only one is visible at a time, the shown one always
         ' sits at the top of the form.
         ArrangePanels()
