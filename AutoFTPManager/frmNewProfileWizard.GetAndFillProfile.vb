@@ -558,7 +558,7 @@ Partial Public Class frmNewProfileWizard
 	
 	Private Sub btnIncludeList_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnIncludeList.Click
 		Try
-			Dim frIncClude As frmInclude
+			Dim frInclude As frmInclude
 			Dim udtIgnoreConnParams As modIgnoreConnection.udtIgnoreConnectionParams
 			Dim oIncludeListCopy As cIncludeList
 			Dim i As Integer
@@ -599,10 +599,10 @@ Partial Public Class frmNewProfileWizard
 				End If
 			End If
 			
-			frIncClude = New frmInclude(udtIgnoreConnParams)
-			frIncClude.m_oIncludeList = m_oIncludeList
-			If frIncClude.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
-				m_oIncludeList = frIncClude.m_oIncludeList
+			frInclude = New frmInclude(udtIgnoreConnParams)
+			frInclude.m_oIncludeList = m_oIncludeList
+			If frInclude.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
+				m_oIncludeList = frInclude.m_oIncludeList
 				If m_oIncludeList.Count = 1 Then
 					txtIncludeList.Text = Str(m_oIncludeList.Count) & " item"
 				Else
@@ -616,7 +616,7 @@ Partial Public Class frmNewProfileWizard
 					If oIncludeListCopy.Count > 0 Then m_oIncludeList = oIncludeListCopy
 				End If
 			End If
-			frIncClude.Dispose()
+			frInclude.Dispose()
 		Catch excep As System.Exception
             Dim frm As New frmSendError()
             With frm
