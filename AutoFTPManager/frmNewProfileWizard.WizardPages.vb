@@ -373,7 +373,6 @@ Partial Public Class frmNewProfileWizard
 
     Private Function IsValidInput(ByVal oValidateEnum As SelectedPanelEnum) As Boolean
         'input for each screen is validated here
-        Dim strProcess As String
         Dim strArray() As String
         Dim i As Integer
         Dim bDigit As Boolean
@@ -438,8 +437,7 @@ Partial Public Class frmNewProfileWizard
                     Return False
                 End If
 
-                strProcess = txtHostName.Text
-                strArray = strProcess.Split(New Char() {"."c})
+                strArray = txtHostName.Text.Split(New Char() {"."c})
                 For i = 0 To UBound(strArray)
                     If IsNumeric(strArray(i)) Then
                         bDigit = True
