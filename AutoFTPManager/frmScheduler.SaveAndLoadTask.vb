@@ -132,7 +132,7 @@ Partial Friend Class frmScheduler
     Private Function GatherInput(Optional ByVal iTaskNumber As Short = 0) As String
         Dim iMonth As Short
         Dim sBackupLabels As String
-        Dim Time_Renamed As String
+        Dim sTimeParam As String
         Dim NumOfLaunches As String
         Dim sFreq As String
         Dim sParam1 As String
@@ -214,20 +214,20 @@ Partial Friend Class frmScheduler
 
                     sParam2 = sDay & "/" & sMonth & "/" & sYear
 
-                    Time_Renamed = Me.GetTime()
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & CvrtToMnthPrfxDate(sParam2) & "?" & Time_Renamed & "?" & prevLaunch & "?" & CalcLaunches(1, sParam2, Time_Renamed, 0, 0), String)
+                    sTimeParam = Me.GetTime()
+                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & CvrtToMnthPrfxDate(sParam2) & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(1, sParam2, sTimeParam, 0, 0), String)
                 Case "Hourly"
                     sFreq = "2"
                     NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & prevLaunch & "?" & CalcLaunches(2, Format(Today, "dd/MM/yyyy"), "", 0, 0), String)
                 Case "Daily"
                     sFreq = "3"
-                    Time_Renamed = Me.GetDailyTime()
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & Time_Renamed & "?" & prevLaunch & "?" & CalcLaunches(3, Format(Today, "dd/MM/yyyy"), Time_Renamed, 0, 0), String)
+                    sTimeParam = Me.GetDailyTime()
+                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(3, Format(Today, "dd/MM/yyyy"), sTimeParam, 0, 0), String)
                 Case "Weekly"
                     sFreq = "4"
                     ' The weekday is stored one-based: the first item is "1".
-                    Time_Renamed = Format(Me.cmbWeekly.SelectedIndex + 1, "0")
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & Time_Renamed & "?" & prevLaunch & "?" & CalcLaunches(4, Format(GetNow(), "dd/MM/yyyy"), "", (Me.cmbWeekly.SelectedIndex + 1), 0), String)
+                    sTimeParam = Format(Me.cmbWeekly.SelectedIndex + 1, "0")
+                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(4, Format(GetNow(), "dd/MM/yyyy"), "", (Me.cmbWeekly.SelectedIndex + 1), 0), String)
                 Case "Monthly"
                     sFreq = "5"
                     Dim sDay As String
@@ -252,10 +252,10 @@ Partial Friend Class frmScheduler
                     sParam2 = Format(Val(Me.cmbCustom.SelectedIndex) + 1, "0")
 
                     ' The interval is padded to two digits, so 5 becomes "05".
-                    Time_Renamed = Format(Val(Me.txtCustom.Text), "00")
+                    sTimeParam = Format(Val(Me.txtCustom.Text), "00")
 
                     ' The current time is passed unpadded. For example, 9:05:03 becomes "9:5:3".
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sParam2 & "?" & Time_Renamed & "?" & prevLaunch & "?" & CalcLaunches(7, Format(Today, "dd/MM/yyyy"), CType(Trim(Str(TimeOfDay.Hour)) & ":" & Trim(Str(TimeOfDay.Minute)) & ":" & Trim(Str(TimeOfDay.Second)), String), (Me.cmbCustom.SelectedIndex + 1), Val(Me.txtCustom.Text)), String)
+                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sParam2 & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(7, Format(Today, "dd/MM/yyyy"), CType(Trim(Str(TimeOfDay.Hour)) & ":" & Trim(Str(TimeOfDay.Minute)) & ":" & Trim(Str(TimeOfDay.Second)), String), (Me.cmbCustom.SelectedIndex + 1), Val(Me.txtCustom.Text)), String)
 
             End Select
 

@@ -309,7 +309,7 @@ Partial Friend Class frmScheduler
 		Try
 			SetHelpString(Me, "ViewingScheduledTasks.htm")
 			
-			Dim sCurrentTime_Renamed, sArr() As String
+			Dim sCurrentTime, sArr() As String
 			Dim j As Short
 			Dim arrProfiles() As String
 			' Converts to 12-hour form without zero padding. For example, 13:05:09 gives "1:5:9
@@ -317,12 +317,12 @@ Partial Friend Class frmScheduler
 			' 0 stays 0, so midnight shows "00" AM.
 			If TimeOfDay.Hour > 11 Then
 				If TimeOfDay.Hour = 12 Then
-					sCurrentTime_Renamed = TimeOfDay.Hour & ":" & TimeOfDay.Minute & ":" & TimeOfDay.Second & " PM"
+					sCurrentTime = TimeOfDay.Hour & ":" & TimeOfDay.Minute & ":" & TimeOfDay.Second & " PM"
 				Else
-					sCurrentTime_Renamed = TimeOfDay.Hour - 12 & ":" & TimeOfDay.Minute & ":" & TimeOfDay.Second & " PM"
+					sCurrentTime = TimeOfDay.Hour - 12 & ":" & TimeOfDay.Minute & ":" & TimeOfDay.Second & " PM"
 				End If
 			Else
-				sCurrentTime_Renamed = TimeOfDay.Hour & ":" & TimeOfDay.Minute & ":" & TimeOfDay.Second & " AM"
+				sCurrentTime = TimeOfDay.Hour & ":" & TimeOfDay.Minute & ":" & TimeOfDay.Second & " AM"
 			End If
 			
 			iDayIndex = 0
@@ -336,7 +336,7 @@ Partial Friend Class frmScheduler
 			If Not m_bIsModify Then
 				' The split gives hour, minute and "seconds AM/PM". The last part is split again
 				' on the space. Fields 0-3 and 4-7 both receive hour, minute, second and AM/PM.
-				sArr = Split(sCurrentTime_Renamed, ":")
+				sArr = Split(sCurrentTime, ":")
 				_txtTime_0.Text = Format(Val(sArr(0)), "00")
 				_txtTime_4.Text = Format(Val(sArr(0)), "00")
 				_txtTime_1.Text = Format(Val(sArr(1)), "00")
