@@ -290,19 +290,19 @@ Partial Friend Class frmScheduler
     End Function
 
     Private Sub InitialiseControls()
-        Dim Str1() As String
+        Dim sParts() As String
         Dim lPosition As Integer
         Dim iCount As Short
         Dim oFile As cAsyncFile
         Dim ReadStr As String
-        Dim Ln() As String
-        Dim dTemp As Double
+        Dim sFields() As String
+        Dim dFrequency As Double
         Dim Index_N As Short
 
         Try
             ' Twelve slots mean that trailing fields a short record lacks read as Nothing instead
             ' of raising an index error.
-            ReDim Ln(11)
+            ReDim sFields(11)
 
             oFile = New cAsyncFile
 
@@ -334,72 +334,72 @@ Partial Friend Class frmScheduler
 
             oFile.Close()
 
-            Str1 = Split(ReadStr, "?")
+            sParts = Split(ReadStr, "?")
             ' The array is grown only when the record has more than twelve fields.
-            If UBound(Str1) >= Ln.Length() Then
-                ReDim Ln(UBound(Str1))
+            If UBound(sParts) >= sFields.Length() Then
+                ReDim sFields(UBound(sParts))
             End If
 
-            For Index_N = LBound(Str1) To UBound(Str1)
-                Ln(Index_N) = Str1(Index_N)
+            For Index_N = LBound(sParts) To UBound(sParts)
+                sFields(Index_N) = sParts(Index_N)
             Next Index_N
 
             ' Code 2 gives index 1, which selects the backup-set branch.
-            Me.cmbOperation.SelectedIndex = Val(Ln(2)) - 1  'EXPERIMENATL
+            Me.cmbOperation.SelectedIndex = Val(sFields(2)) - 1  'EXPERIMENATL
 
-            Me.chkEnabled.CheckState = Val(Ln(3))
+            Me.chkEnabled.CheckState = Val(sFields(3))
 
 
             ' Field 1 is checked against both lists, and whichever list contains it gets the
             ' selection.
             For Index_N = 0 To cmbProfiles.Items.Count - 1
-                If Ln(1) = cmbProfiles.Items(Index_N) Then
+                If sFields(1) = cmbProfiles.Items(Index_N) Then
                     cmbProfiles.SelectedIndex = Index_N
                 End If
             Next Index_N
 
             For Index_N = 0 To cmbBackupLabels.Items.Count - 1
-                If Ln(1) = cmbBackupLabels.Items(Index_N) Then
+                If sFields(1) = cmbBackupLabels.Items(Index_N) Then
                     cmbBackupLabels.SelectedIndex = Index_N
                 End If
             Next Index_N
 
-            dTemp = Val(Ln(4))
-            If dTemp = 1 Then
+            dFrequency = Val(sFields(4))
+            If dFrequency = 1 Then
                 Me.frOnce.Visible = True
-                Str1 = Split(Ln(5), "/")
+                sParts = Split(sFields(5), "/")
 
-                Dim temp() As String
-                temp = Ln(5).Split("/"c)
+                Dim sDateParts() As String
+                sDateParts = sFields(5).Split("/"c)
 
                 ' The stored date is read as month/day/year. Part 0 is the month, part 1 the day
                 ' and part 2 the year.
-                Me.dtpOnce.Value = New Date(CType(temp(2), Integer), CType(temp(0), Integer), CType(temp(1), Integer))
+                Me.dtpOnce.Value = New Date(CType(sDateParts(2), Integer), CType(sDateParts(0), Integer), CType(sDateParts(1), Integer))
 
-                Me.iDayIndex = CType(Val(Str1(0)) - 1, Short) 'EXPERIMENTAL
-                Str1 = Split(Ln(6), ":")
-                Me._txtTime_0.Text = Str1(0)
-                Me._txtTime_1.Text = Str1(1)
-                Me._txtTime_2.Text = Str1(2)
+                Me.iDayIndex = CType(Val(sParts(0)) - 1, Short) 'EXPERIMENTAL
+                sParts = Split(sFields(6), ":")
+                Me._txtTime_0.Text = sParts(0)
+                Me._txtTime_1.Text = sParts(1)
+                Me._txtTime_2.Text = sParts(2)
                 ' Field 7 goes into the same box that InitiliazeOnceTimer fills with the text
                 ' after "?" in the 12-hour clock string, so the stored time takes up two fields.
-                Me._txtTime_3.Text = Ln(7)
+                Me._txtTime_3.Text = sFields(7)
                 Call InitiliazeDailyTimer(True)
-            ElseIf dTemp = 2 Then  'IT IS HOURLY - HOURLY takes no input params
+            ElseIf dFrequency = 2 Then  'IT IS HOURLY - HOURLY takes no input params
                 Call InitiliazeDailyTimer(True)
                 Call InitiliazeOnceTimer(True)
-            ElseIf dTemp = 3 Then  'IT IS DAILY
+            ElseIf dFrequency = 3 Then  'IT IS DAILY
                 Me.frDaily.Visible = True
-                Str1 = Split(Ln(5), ":")            'hh:min:sec 12 hour format
-                Me._txtTime_4.Text = Str1(0)
-                Me._txtTime_5.Text = Str1(1)
-                Me._txtTime_6.Text = Str1(2)
-                Me._txtTime_7.Text = Ln(6)
+                sParts = Split(sFields(5), ":")            'hh:min:sec 12 hour format
+                Me._txtTime_4.Text = sParts(0)
+                Me._txtTime_5.Text = sParts(1)
+                Me._txtTime_6.Text = sParts(2)
+                Me._txtTime_7.Text = sFields(6)
                 Call InitiliazeOnceTimer(True)
-            ElseIf dTemp = 4 Then
+            ElseIf dFrequency = 4 Then
                 Call InitiliazeDailyTimer(True)
                 Call InitiliazeOnceTimer(True)
-            ElseIf dTemp = 5 Then
+            ElseIf dFrequency = 5 Then
                 Call Me.InitiliazeDailyTimer(True)
                 Call InitiliazeOnceTimer(True)
                 Me.frMonthly.Visible = True
@@ -407,30 +407,30 @@ Partial Friend Class frmScheduler
                 For iCount = 1 To 28
                     Me.cmbMonthly.Items.Add(Format(iCount, "00"))
                 Next iCount
-                Me.cmbMonthly.SelectedIndex = Val(Ln(5)) - 1
-                ' Str1 still holds the whole split record here, so Str1(5) is the same day field
-                ' as Ln(5).
-                Me.iDayIndex = CType(Str1(5), Short) 'EXPERIMENTAL
+                Me.cmbMonthly.SelectedIndex = Val(sFields(5)) - 1
+                ' sParts still holds the whole split record here, so sParts(5) is the same day field
+                ' as sFields(5).
+                Me.iDayIndex = CType(sParts(5), Short) 'EXPERIMENTAL
 
-            ElseIf dTemp = 6 Then
+            ElseIf dFrequency = 6 Then
                 Me.frWeekly.Visible = True
                 Call InitiliazeDailyTimer(True)
                 Call InitiliazeOnceTimer(True)
                 Me.frYearly.Visible = True
-                ' Str1 is still the whole split record. Field 5 is the month and field 6 the day,
+                ' sParts is still the whole split record. Field 5 is the month and field 6 the day,
                 ' in the order GatherInput writes them.
-                Me.cmbYearlyMonth.SelectedIndex = Val(Str1(5)) - 1
-                Me.cmbYearlyDay.SelectedIndex = CType(Str1(6), Double) - 1
-            ElseIf dTemp = 7 Then
+                Me.cmbYearlyMonth.SelectedIndex = Val(sParts(5)) - 1
+                Me.cmbYearlyDay.SelectedIndex = CType(sParts(6), Double) - 1
+            ElseIf dFrequency = 7 Then
                 Me.frCustom.Visible = True
                 Call InitiliazeDailyTimer(True)
                 Call InitiliazeOnceTimer(True)
-                Me.cmbCustom.SelectedIndex = Val(Ln(5)) - 1
-                Me.txtCustom.Text = Ln(6)
+                Me.cmbCustom.SelectedIndex = Val(sFields(5)) - 1
+                Me.txtCustom.Text = sFields(6)
             End If
             ' The items of cmbWhen must stay in the order of frequency codes 1 to 7.
-            Me.cmbWhen.SelectedIndex = Val(Ln(4)) - 1
-            If Me.cmbWeekly.Visible = True Then Me.cmbWeekly.SelectedIndex = Val(Ln(5)) - 1
+            Me.cmbWhen.SelectedIndex = Val(sFields(4)) - 1
+            If Me.cmbWeekly.Visible = True Then Me.cmbWeekly.SelectedIndex = Val(sFields(5)) - 1
 
         Catch excep As System.Exception
 
