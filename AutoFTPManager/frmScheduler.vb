@@ -621,7 +621,7 @@ out:
 	''' is False when reading a line and True when writing one.
 	''' </summary>
 	Private Sub AddTask()
-		Dim f As New cAsyncFile
+		Dim oTaskFile As New cAsyncFile
 		Try
 			Dim bOpened As Boolean
 			Dim sTempRec As String
@@ -642,13 +642,13 @@ out:
 			Do While bOpened = False
 				Try 
 					ff = FreeFile()
-					f.Open(g_sTaskFileName, System.IO.FileMode.Open)
+					oTaskFile.Open(g_sTaskFileName, System.IO.FileMode.Open)
 					bOpened = True
 				Catch ioexc As System.IO.IOException
 					bOpened = False
 				End Try
 			Loop 
-			Inputstr = CryptString(f.ReadLine(), False)
+			Inputstr = CryptString(oTaskFile.ReadLine(), False)
 			iUpperBound = Val(Inputstr)
 			If iUpperBound > 0 Then
 				' Slot 0 is left unused because records are stored from index 1 to match their
@@ -656,21 +656,21 @@ out:
 				' runs zero times.
 				ReDim fileline(iUpperBound + 2)
 				i = 1
-				Do Until f.EOF
-					Inputstr = CryptString(f.ReadLine(), False)
+				Do Until oTaskFile.EOF
+					Inputstr = CryptString(oTaskFile.ReadLine(), False)
 					fileline(i) = Inputstr
 					i = i + 1
 				Loop 
 			End If
 			' The file is closed before being reopened with Create, which truncates it. From here
 			' until the final close, the file holds only what has been written back.
-			f.Close()
+			oTaskFile.Close()
 			ff = FreeFile()
 			bOpened = False
 			Do While bOpened = False
 				Try 
 					ff = FreeFile()
-					f.Open(g_sTaskFileName, System.IO.FileMode.Create)
+					oTaskFile.Open(g_sTaskFileName, System.IO.FileMode.Create)
 					bOpened = True
 				Catch ioexc As System.IO.IOException
 					bOpened = False
@@ -679,16 +679,16 @@ out:
 			' The header must be written first and must equal the number of record lines that
 			' follow. For example, 3 existing tasks give a header of 4, then 3 copied lines, then
 			' the new line numbered 4.
-			f.PrintLine(CryptString(Trim(Str(iUpperBound + 1)), True))
+			oTaskFile.PrintLine(CryptString(Trim(Str(iUpperBound + 1)), True))
 			For i = 1 To iUpperBound
-				f.PrintLine(CryptString((fileline(i)), True))
+				oTaskFile.PrintLine(CryptString((fileline(i)), True))
 			Next 
 			' The new record is numbered one past the old count and written last.
-			f.PrintLine(CryptString(Trim(Str(iUpperBound + 1)) & "?" & (sTempRec), True))
-			f.Close()
+			oTaskFile.PrintLine(CryptString(Trim(Str(iUpperBound + 1)) & "?" & (sTempRec), True))
+			oTaskFile.Close()
 		Catch exc As Exception
 			' Display Error Message
-            f.Close()
+            oTaskFile.Close()
 			Dim SendErrObj As New frmSendError
 			With SendErrObj
                 .FormNameForBug = "frmSchduler"
