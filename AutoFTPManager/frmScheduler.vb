@@ -491,9 +491,7 @@ out:
 	''' </summary>
 	Private Function GetTime() As String
 		Try
-			Dim DummyStr As String
-			DummyStr = _txtTime_0.Text & ":" & _txtTime_1.Text & ":" & _txtTime_2.Text & "?" & _txtTime_3.Text
-			GetTime = DummyStr
+			GetTime = _txtTime_0.Text & ":" & _txtTime_1.Text & ":" & _txtTime_2.Text & "?" & _txtTime_3.Text
 		Catch exc As Exception
             ' Display Error Message
             Dim SendErrObj As New frmSendError
@@ -510,9 +508,7 @@ out:
 	End Function
 	Private Function GetDailyTime() As String
 		Try
-			Dim DummyStr As String
-			DummyStr = _txtTime_4.Text & ":" & _txtTime_5.Text & ":" & _txtTime_6.Text & "?" & _txtTime_7.Text
-			GetDailyTime = DummyStr
+			GetDailyTime = _txtTime_4.Text & ":" & _txtTime_5.Text & ":" & _txtTime_6.Text & "?" & _txtTime_7.Text
 		Catch exc As Exception
             ' Display Error Message
             Dim SendErrObj As New frmSendError
