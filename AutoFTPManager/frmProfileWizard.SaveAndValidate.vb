@@ -38,10 +38,10 @@ Partial Friend Class frmProfileWizard
 		
 		Try
 			
-			Dim ioldprof As String
+			Dim sOldProfileName As String
 			' This is read before ProfileModify rewrites the record, so the cache and backup
 			' deletions below target the entry as it was before this edit.
-			ioldprof = GetProfileList()(g_iProfileRecordNumber)
+			sOldProfileName = GetProfileList()(g_iProfileRecordNumber)
 			'Store old profile
 			
 			If ValidateInputs() <> ValidateInputEnum.NoError Then Exit Sub
@@ -56,9 +56,9 @@ Partial Friend Class frmProfileWizard
                     ' Tasks are removed by the original description held in sProfileDesc, not by
                     ' the new text in txtProfileDesc.
                     DeleteTasksByProfile(sProfileDesc)
-                    modSynchronizeTree.modfnDeleteCache(ioldprof)
+                    modSynchronizeTree.modfnDeleteCache(sOldProfileName)
                     'Delete old cache
-                    modBackupDeclaration.modDeleteBackupEntries(ioldprof)
+                    modBackupDeclaration.modDeleteBackupEntries(sOldProfileName)
                     ' The schedule stack is rebuilt only after the tasks are deleted. The schedule
                     ' list and main tree are then refreshed so none of them still show the removed
                     ' entries.
@@ -440,20 +440,20 @@ Partial Friend Class frmProfileWizard
                 Exit Function
             End If
             'Check the validity of hostname.
-            Dim arrFlIp As String()
-            arrFlIp = txtHostName.Text.Split(".")
-            Dim bFlg As Boolean
-            For i = 0 To UBound(arrFlIp)
-                If IsNumeric(arrFlIp(i)) Then
-                    bFlg = True
+            Dim sHostLabels As String()
+            sHostLabels = txtHostName.Text.Split(".")
+            Dim bNumeric As Boolean
+            For i = 0 To UBound(sHostLabels)
+                If IsNumeric(sHostLabels(i)) Then
+                    bNumeric = True
                 Else
-                    If arrFlIp(i) = "" Then
+                    If sHostLabels(i) = "" Then
                     Else
-                        bFlg = False
+                        bNumeric = False
                     End If
                 End If
             Next i
-            If bFlg = True And arrFlIp.Length > 4 Then
+            If bNumeric = True And sHostLabels.Length > 4 Then
                 SetFocusToPanel(ValidateInputEnum.FTPServer)
                 ShowMsgBox(AFM_Message.AFM_Messages.MsgInvalidHostName, Me)
                 ValidateInputs = ValidateInputEnum.FTPServer
