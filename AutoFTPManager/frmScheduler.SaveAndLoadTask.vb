@@ -133,7 +133,7 @@ Partial Friend Class frmScheduler
         Dim iMonth As Short
         Dim sBackupLabels As String
         Dim sTimeParam As String
-        Dim NumOfLaunches As String
+        Dim sTaskRecord As String
         Dim sFreq As String
         Dim sParam1 As String
         Dim sParam2 As String
@@ -191,7 +191,7 @@ Partial Friend Class frmScheduler
 
             'GET FREQUENCY OF OPERATION
             Select Case Me.cmbWhen.Text
-                ' The match is on the exact item text. Any other text leaves NumOfLaunches empty.
+                ' The match is on the exact item text. Any other text leaves sTaskRecord empty.
                 Case "Once at...."
                     sFreq = "1"
                     'get THE ONCE DATE HERE. . 
@@ -215,19 +215,19 @@ Partial Friend Class frmScheduler
                     sParam2 = sDay & "/" & sMonth & "/" & sYear
 
                     sTimeParam = Me.GetTime()
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & CvrtToMnthPrfxDate(sParam2) & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(1, sParam2, sTimeParam, 0, 0), String)
+                    sTaskRecord = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & CvrtToMnthPrfxDate(sParam2) & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(1, sParam2, sTimeParam, 0, 0), String)
                 Case "Hourly"
                     sFreq = "2"
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & prevLaunch & "?" & CalcLaunches(2, Format(Today, "dd/MM/yyyy"), "", 0, 0), String)
+                    sTaskRecord = sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & prevLaunch & "?" & CalcLaunches(2, Format(Today, "dd/MM/yyyy"), "", 0, 0)
                 Case "Daily"
                     sFreq = "3"
                     sTimeParam = Me.GetDailyTime()
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(3, Format(Today, "dd/MM/yyyy"), sTimeParam, 0, 0), String)
+                    sTaskRecord = sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(3, Format(Today, "dd/MM/yyyy"), sTimeParam, 0, 0)
                 Case "Weekly"
                     sFreq = "4"
                     ' The weekday is stored one-based: the first item is "1".
                     sTimeParam = Format(Me.cmbWeekly.SelectedIndex + 1, "0")
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(4, Format(GetNow(), "dd/MM/yyyy"), "", (Me.cmbWeekly.SelectedIndex + 1), 0), String)
+                    sTaskRecord = sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(4, Format(GetNow(), "dd/MM/yyyy"), "", (Me.cmbWeekly.SelectedIndex + 1), 0)
                 Case "Monthly"
                     sFreq = "5"
                     Dim sDay As String
@@ -238,12 +238,12 @@ Partial Friend Class frmScheduler
                         sDay = Me.cmbMonthly.Text
                     End If
 
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sDay & "?" & prevLaunch & "?" & CalcLaunches(5, CType(Format(Val(Me.cmbMonthly.Text), "00") & "/" & Format(Month(Today), "00") & "/" & Format(Year(Today), "00"), String), "", 0, 0), String)
+                    sTaskRecord = sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sDay & "?" & prevLaunch & "?" & CalcLaunches(5, Format(Val(Me.cmbMonthly.Text), "00") & "/" & Format(Month(Today), "00") & "/" & Format(Year(Today), "00"), "", 0, 0)
                 Case "Yearly"
                     sFreq = "6"
                     ' Month and day are stored one-based with two digits each. For example, March
                     ' 7 gives "03?07".
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & Format((Me.cmbYearlyMonth.SelectedIndex + 1), "00") & "?" & Format((Me.cmbYearlyDay.SelectedIndex + 1), "00") & "?" & prevLaunch & "?" & CalcLaunches(6, CType(Format((Me.cmbYearlyDay.SelectedIndex + 1), "00") & "/" & Format((Me.cmbYearlyMonth.SelectedIndex + 1), "00") & "/" & Format(Year(Today), "0000"), String), "", 0, 0), String)
+                    sTaskRecord = sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & Format((Me.cmbYearlyMonth.SelectedIndex + 1), "00") & "?" & Format((Me.cmbYearlyDay.SelectedIndex + 1), "00") & "?" & prevLaunch & "?" & CalcLaunches(6, Format((Me.cmbYearlyDay.SelectedIndex + 1), "00") & "/" & Format((Me.cmbYearlyMonth.SelectedIndex + 1), "00") & "/" & Format(Year(Today), "0000"), "", 0, 0)
                 Case "Custom...."
                     sFreq = "7"
                     'when u r saving everything list box selected item is practically redundent,
@@ -255,20 +255,20 @@ Partial Friend Class frmScheduler
                     sTimeParam = Format(Val(Me.txtCustom.Text), "00")
 
                     ' The current time is passed unpadded. For example, 9:05:03 becomes "9:5:3".
-                    NumOfLaunches = CType(sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sParam2 & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(7, Format(Today, "dd/MM/yyyy"), CType(Trim(Str(TimeOfDay.Hour)) & ":" & Trim(Str(TimeOfDay.Minute)) & ":" & Trim(Str(TimeOfDay.Second)), String), (Me.cmbCustom.SelectedIndex + 1), Val(Me.txtCustom.Text)), String)
+                    sTaskRecord = sTempDir & "?" & sEnabled & "?" & sParam1 & "?" & sFreq & "?" & sParam2 & "?" & sTimeParam & "?" & prevLaunch & "?" & CalcLaunches(7, Format(Today, "dd/MM/yyyy"), Trim(Str(TimeOfDay.Hour)) & ":" & Trim(Str(TimeOfDay.Minute)) & ":" & Trim(Str(TimeOfDay.Second)), (Me.cmbCustom.SelectedIndex + 1), Val(Me.txtCustom.Text))
 
             End Select
 
             ' Either branch appends NOTINVOKED, so a saved existing task always gets that state.
             If iTaskNumber > 0 Then
                 If GetStateString(iTaskNumber) = Trim(Str(SchedulerStates.NOTINVOKED)) Then
-                    GatherInput = NumOfLaunches & "?" & Trim(Str(SchedulerStates.NOTINVOKED))
+                    GatherInput = sTaskRecord & "?" & Trim(Str(SchedulerStates.NOTINVOKED))
                 Else
                     'Choose the formatted string....
-                    GatherInput = NumOfLaunches & "?" & Trim(Str(SchedulerStates.NOTINVOKED))
+                    GatherInput = sTaskRecord & "?" & Trim(Str(SchedulerStates.NOTINVOKED))
                 End If
             Else
-                GatherInput = NumOfLaunches
+                GatherInput = sTaskRecord
             End If
 
         Catch excep As System.Exception
