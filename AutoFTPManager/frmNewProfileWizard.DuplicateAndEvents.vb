@@ -364,8 +364,8 @@ Partial Public Class frmNewProfileWizard
 		Dim iindex As Integer = filepath.IndexOf(":")
 		If iindex > 0 Then
 			If iindex + 1 < filepath.Length Then
-				Dim r As String = filepath.Substring(iindex + 1, 1)
-				If (String.Compare(r, "\") = 0) Then
+				Dim sAfterColon As String = filepath.Substring(iindex + 1, 1)
+				If (String.Compare(sAfterColon, "\") = 0) Then
 				Else
 					Return False
 				End If
@@ -451,9 +451,7 @@ Partial Public Class frmNewProfileWizard
 				bpassivemode = True
 			End If
 
-			Dim bRes As Boolean
-			bRes = TestConnection(sHost, txtUserName.Text, txtPassword.Text, txtServerPort.Text, bpassivemode)
-			If bRes Then
+			If TestConnection(sHost, txtUserName.Text, txtPassword.Text, txtServerPort.Text, bpassivemode) Then
 				MsgBox("Test Connection succeeded ", MsgBoxStyle.Information)
 			End If
 

@@ -14,9 +14,7 @@ Partial Public Class frmNewProfileWizard
 
 #Region "Form Events"
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
-        Dim oThisView As Control
-        oThisView = Me
-        SetHelpString(oThisView, "CreatingNewProfiles.htm")
+        SetHelpString(Me, "CreatingNewProfiles.htm")
         ' All pages dock to the top. Since only one is visible at a time, the shown one always
         ' sits at the top of the form.
         ArrangePanels()
@@ -375,7 +373,6 @@ Partial Public Class frmNewProfileWizard
 
     Private Function IsValidInput(ByVal oValidateEnum As SelectedPanelEnum) As Boolean
         'input for each screen is validated here
-        Dim strProcess As String
         Dim strArray() As String
         Dim i As Integer
         Dim bDigit As Boolean
@@ -440,8 +437,7 @@ Partial Public Class frmNewProfileWizard
                     Return False
                 End If
 
-                strProcess = txtHostName.Text
-                strArray = strProcess.Split(New Char() {"."c})
+                strArray = txtHostName.Text.Split(New Char() {"."c})
                 For i = 0 To UBound(strArray)
                     If IsNumeric(strArray(i)) Then
                         bDigit = True
