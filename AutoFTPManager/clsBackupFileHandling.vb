@@ -121,7 +121,7 @@ Public Class clsBackupFileHandling
             objWriter.WriteLine(structBackup.szProfileName)
             objWriter.WriteLine(structBackup.szDescription)
             objWriter.WriteLine(structBackup.szDate)
-            objWriter.WriteLine(structBackup.bRemoteBackup.ToString()) 'Changes included for bug BgWx00229
+            objWriter.WriteLine(structBackup.bRemoteBackup.ToString())
             objWriter.WriteLine(structBackup.szDestination)
             ' WriteLine of a Boolean writes the same "True"/"False" text that ToString gives on
             ' the other flags.
@@ -314,23 +314,23 @@ Public Class clsBackupFileHandling
                 ' label name and archivename that is returned to UIL by adding the current data time to the backup
                 ' label and archive name
                 If structBackupInfo.overwriteflag = True And ModFunction.m_iBackupRestoreFlag = 1 Then
-                    Dim examplecounter As Long
-                    Dim orl As String
+                    Dim iFileIndex As Long
+                    Dim szSuffixedLabel As String
                     Dim szTodaysDate As String
                     Dim szTodaysTime As String
-                    Dim tody As Date
-                    Dim todt As Date
-                    tody = Today()
-                    todt = TimeOfDay()
+                    Dim dtToday As Date
+                    Dim dtNow As Date
+                    dtToday = Today()
+                    dtNow = TimeOfDay()
 
                     
                     ' Suffix format is "_M-D-YYYY H.m" with no zero padding, so 9:05 becomes
                     ' "9.5".
-                    szTodaysDate = "_" & tody.Month & "-" & tody.Day & "-" & tody.Year & " "
-                    szTodaysTime = todt.Hour() & "." & todt.Minute()
+                    szTodaysDate = "_" & dtToday.Month & "-" & dtToday.Day & "-" & dtToday.Year & " "
+                    szTodaysTime = dtNow.Hour() & "." & dtNow.Minute()
                     ' In each file name only the first case-sensitive occurrence of the label is
                     ' replaced with this suffixed label. Names without the label are unchanged.
-                    orl = szLabel & szTodaysDate & szTodaysTime
+                    szSuffixedLabel = szLabel & szTodaysDate & szTodaysTime
 
 
                     'Used in MainForm.vb
@@ -338,9 +338,9 @@ Public Class clsBackupFileHandling
 
                     'Must change the archive name and the structbackupinfo.arlstfilenames
 
-                    For examplecounter = 0 To structBackupInfo.infoFiles.arLstFileNames.Count - 1
+                    For iFileIndex = 0 To structBackupInfo.infoFiles.arLstFileNames.Count - 1
                         ' Replace the first occurrence of the label
-                        structBackupInfo.infoFiles.arLstFileNames.Item(examplecounter) = Replace(structBackupInfo.infoFiles.arLstFileNames.Item(examplecounter), szLabel, orl, 1, 1)
+                        structBackupInfo.infoFiles.arLstFileNames.Item(iFileIndex) = Replace(structBackupInfo.infoFiles.arLstFileNames.Item(iFileIndex), szLabel, szSuffixedLabel, 1, 1)
                     Next
 
 
