@@ -441,8 +441,8 @@ Namespace AutoFTPManager
                 For Each Proc In Procs
                     If Proc.Id <> System.Diagnostics.Process.GetCurrentProcess.Id Then
                         ' The delegate only needs to live for the synchronous EnumWindows call.
-                        Dim foo As New EnumWindowProcDelegate(AddressOf EnumWindowProc)
-                        EnumWindows(foo, Proc.Id)
+                        Dim enumWindowCallback As New EnumWindowProcDelegate(AddressOf EnumWindowProc)
+                        EnumWindows(enumWindowCallback, Proc.Id)
                         found = True
                     End If
                 Next
