@@ -1414,11 +1414,7 @@ Public Class cDownLoader
                         ' With 4 items the values sent are 25, 25, 50 and 75: item 0 reports 1/4,
                         ' and item n reports n/4.
                         If iCount > 0 Then
-                            'The percentage value was changed from iCount to iCount - 1 etc as it was failing 
-                            'to give 100% which was causing Tooltip to show 100% after the Delete Finished Msg on progressbar 
-                            'Regression 30311- Starts
                             RaiseEvent SetPerAfterFinishedDelete(((iCount) / m_oDeleteList.Length) * 100)
-                            'Regression 30311 - Ends
                         Else
                             RaiseEvent SetPerAfterFinishedDelete(1 / m_oDeleteList.Length * 100)
                         End If
@@ -1453,11 +1449,7 @@ Public Class cDownLoader
                             bDone = True
                         End If
                         If iCount > 0 Then
-                            'The percentage value was changed from iCount to iCount - 1 etc as it was failing 
-                            'to give 100% which was causing Tooltip to show 100% after the Delete Finished Msg on progressbar 
-                            'Regression 30311- Starts
                             RaiseEvent SetPerAfterFinishedDelete(((iCount) / m_oDeleteList.Length) * 100)
-                            'Regression 30311 - Ends
                         Else
                             RaiseEvent SetPerAfterFinishedDelete(1 / m_oDeleteList.Length * 100)
                         End If

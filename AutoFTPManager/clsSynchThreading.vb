@@ -148,9 +148,7 @@ Public Class clsSynchThreading
                 If oThreading.oThreadInfos(iScheduleIndex).m_iOperation = Schedule_Operation.SYNCHRONIZEOPERATION Then
 
                     Dim sMsg1 As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
-                    'Fix for bug Id  = 495
                     If sMsg1 = MsgBoxResult.Yes Then
-                        'Fix end for bug ID = 495
                         If Not IsNothing(oThreading) Then
                             If Not IsNothing(oThreading.oThreadInfos) Then
                                 ' The index is fetched again after the modal box, because the
@@ -173,9 +171,7 @@ Public Class clsSynchThreading
                 ElseIf oThreading.oThreadInfos(iScheduleIndex).m_iOperation = Schedule_Operation.DOWNLOADINSTALL Then
                     Dim sMsg1 As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_and_Install, ModuleMain.gfrm_main)
 
-                    'Fix end for bug ID = 495
                     If sMsg1 = MsgBoxResult.Yes Then
-                        'Fix end for bug ID = 495
                         If Not IsNothing(oThreading) Then
                             If Not IsNothing(oThreading.oThreadInfos) Then
                                 iScheduleIndex = oThreading.GetIndexOfProfile(szProfile)
@@ -194,9 +190,7 @@ Public Class clsSynchThreading
                     End If
                 ElseIf oThreading.oThreadInfos(iScheduleIndex).m_iOperation = Schedule_Operation.DOWNLOAD_ONLY Then
                     Dim sMsg1 As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_Only, ModuleMain.gfrm_main)
-                    'Fix for bug Id  = 495
                     If sMsg1 = MsgBoxResult.Yes Then
-                        'Fix end for bug ID = 495
                         oThreading.oThreadInfos(iScheduleIndex).m_lTotBytes = -1
                         g_oFrmMain.EnableStop(False)
                     Else
@@ -316,7 +310,6 @@ Public Class clsSynchThreading
                         End Try
                         removeThread(szProfile, False)
 
-                        'Implemented for Bug Id = 504
                         'After the profile is stopped by the user, the stop menu button is to be disabled for all scheduled works of the corresponding profile
                         g_oFrmMain.ChangeStopEnablityForTransfer()
 
@@ -391,10 +384,8 @@ Public Class clsSynchThreading
         Next
 
 
-        'FIX for bug ID 495
         frmMain.oSynchMutex.ReleaseMutex()
         Return False
-        'FIX for bug ID 495
 
     End Function
 

@@ -40,10 +40,9 @@ Public Class clsTimeBiasDetector
             udtGeneralSettings = modUtilFuns.RegGetGeneralSettings()
             IGNORE_TIME_BIAS = udtGeneralSettings.m_iIgnoreSynchTimeDiff
 
-            szFileName = szFileName.Replace(" ", "") 'for bug 3524, checked further
-            'for bug 3561
+            szFileName = szFileName.Replace(" ", "")
             szFileName = szFileName & ".AFM"
-            If System.IO.File.Exists(System.Windows.Forms.Application.StartupPath & "\" & szFileName) = True Then System.IO.File.Delete(System.Windows.Forms.Application.StartupPath & "\" & szFileName) 'fix for bug 4053
+            If System.IO.File.Exists(System.Windows.Forms.Application.StartupPath & "\" & szFileName) = True Then System.IO.File.Delete(System.Windows.Forms.Application.StartupPath & "\" & szFileName)
             objWriter = New System.IO.StreamWriter(New System.IO.FileStream(System.Windows.Forms.Application.StartupPath & "\" & szFileName, System.IO.FileMode.Create))
             objWriter.Close()
             ' An empty file is uploaded in binary mode so its server timestamp can be read back
@@ -52,14 +51,14 @@ Public Class clsTimeBiasDetector
 
             ' Only this name is listed. The first entry is at index 1 and is used only on a
             ' case-insensitive name match.
-            objDir = objFTP.GetDirectoryListing(szFileName) 'fix for bug 3524
+            objDir = objFTP.GetDirectoryListing(szFileName)
             If objDir.Count <> 0 Then
                 If objDir.Item(1).m_sFileName.ToLower = szFileName.ToLower Then
                     m_iDiffMin = getDifference(objDir.Item(1).m_dtDate, System.Windows.Forms.Application.StartupPath & "\" & szFileName)
                 End If
                 ' Both copies are removed only when the listing returned entries.
-                objFTP.FileDelete(szFileName) 'for bug 3561
-                If System.IO.File.Exists(System.Windows.Forms.Application.StartupPath & "\" & szFileName) = True Then System.IO.File.Delete(System.Windows.Forms.Application.StartupPath & "\" & szFileName) 'fix for bug 4053
+                objFTP.FileDelete(szFileName)
+                If System.IO.File.Exists(System.Windows.Forms.Application.StartupPath & "\" & szFileName) = True Then System.IO.File.Delete(System.Windows.Forms.Application.StartupPath & "\" & szFileName)
             End If
 
             'Set the time bias

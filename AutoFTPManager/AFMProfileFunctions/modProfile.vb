@@ -28,7 +28,6 @@ Public Module modProfile
 
     Public g_sCleanUpCaheDir As String
 
-    'fix for R500829
     'Separator used in profile file
     Public Const g_sProfileFileSep As String = "?"
 
@@ -959,7 +958,6 @@ Public Module modProfile
         End Try
     End Function
 
-    'fix for R500829
     'Function to get all profile record
     Public Function GetProfileList() As String()
         ' Returns "user@host" (fields 2 and 1, host with any suffix) at indexes 1 to count; index
@@ -1300,7 +1298,6 @@ Public Module modProfile
                 CheckProfileFileForChange = True
             End If
 
-            'fix for R500829
             'When we try to open a profile file which will not have any data the open method will throw an error
             'as the file size is zero i do not want to write the file size as zero. that will kill the whole purpose
             'of the file as in our case it would result in a file with zero profiles and we have no data available.
@@ -2020,7 +2017,6 @@ Public Module modProfile
                 udtProfiles(UBound(udtProfiles)) = udtProfileReturn
             Next
             oAsyncFile.Close()
-            'modifications for R504274 call close only once
 
             System.Threading.Monitor.Exit(oAsyncFile)
             Return udtProfiles
@@ -2044,7 +2040,6 @@ Public Module modProfile
         End Try
     End Function
 
-    'fix for R500829
     'Function to get profile name for corresponding profile descriptiion
     Public Function GetProfileNameForDesc(ByVal sProfileDescription As String) As String
         ' The lookup is exact and case-sensitive, and an unknown description gives Nothing.
@@ -2053,7 +2048,6 @@ Public Module modProfile
         Return CType(gProfDescToName.Item(sProfileDescription), String)
     End Function
 
-    'fix for R500829
     'Function to get all profile records folders
     Public Function GetLocalFolder() As String()
         ' Returns field 4, the local folder, at indexes 1 to count; index 0 stays Nothing. The
@@ -2099,8 +2093,6 @@ Public Module modProfile
                 sProfileList(i) = sProfileDetails(4)
             Next
             oAsyncFile.Close()
-            'fix for R501159
-            'Remote folder wrong return values
 
             System.Threading.Monitor.Exit(oAsyncFile)
             Return sProfileList
@@ -2125,7 +2117,6 @@ Public Module modProfile
 
     End Function
 
-    'fix for R500829
     'Function to get all profile records folders
     Public Function GetRemoteFolder() As String()
         ' Returns field 5, the remote folder, at indexes 1 to count; index 0 stays Nothing. The
@@ -2171,8 +2162,6 @@ Public Module modProfile
                 sProfileList(i) = sProfileDetails(5)
             Next
             oAsyncFile.Close()
-            'fix for R501159
-            'Remote folder wrong return values
 
             System.Threading.Monitor.Exit(oAsyncFile)
             Return sProfileList
@@ -2198,7 +2187,6 @@ Public Module modProfile
 
     End Function
 
-    'fix for R500829
     'Function to get profile desc for corresponding profile name
     Public Function GetProfileDescForName(ByVal sProfileName As String) As String
         ' The lookup is exact and case-sensitive, and an unknown name gives Nothing. Calling this
@@ -2253,8 +2241,6 @@ Public Module modProfile
             Next
             oAsyncFile.Close()
 
-            'fix for R501159
-            'Remote folder wrong return values
 
             System.Threading.Monitor.Exit(oAsyncFile)
             Return sProfileList
