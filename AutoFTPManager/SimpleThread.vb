@@ -6,12 +6,11 @@ Public Module SimpleThread
     ''' Returns the thread unstarted. The ByRef reference is copied into Args, so a reassignment by
     ''' the delegate never reaches the caller.
     ''' </summary>
-    Public Function CreateThread(ByVal s As delSynchronize, ByRef objMainThread As clsSynchThreading) As System.Threading.Thread
+    Public Function CreateThread(ByVal objDelFun As delSynchronize, ByRef objMainThread As clsSynchThreading) As System.Threading.Thread
         Dim args As New Args()
-        args.objDelFun = s
+        args.objDelFun = objDelFun
         args.objThread = objMainThread
-        Dim t As New Threading.Thread(AddressOf args.work)
-        Return t
+        Return New Threading.Thread(AddressOf args.work)
     End Function
 
     Private Class Args

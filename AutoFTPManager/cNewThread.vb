@@ -3,23 +3,22 @@ Namespace AutoFTPManager
 Public Class cNewThread
     Delegate Function StartFunction(ByVal o As String) As Object
     Private Class Args
-        Public o As String
-        Public s As cNewThread.StartFunction
+        Public sArg As String
+        Public startRoutine As cNewThread.StartFunction
         Sub work()
-            s(o)
+            startRoutine(sArg)
         End Sub
     End Class
 
     ''' <summary>
     ''' The thread is created but not started; the caller must call Start.
     ''' </summary>
-    Public Shared Function CreateThread(ByVal s As StartFunction, ByVal arg As Object) As Thread
-        Dim a As New Args
+    Public Shared Function CreateThread(ByVal startRoutine As StartFunction, ByVal arg As Object) As Thread
+        Dim oArgs As New Args
         ' Stored as a string for the start function, whose return value is discarded.
-        a.o = arg
-        a.s = s
-        Dim t As New Thread(AddressOf a.work)
-        Return CType(t, Thread)
+        oArgs.sArg = arg
+        oArgs.startRoutine = startRoutine
+        Return New Thread(AddressOf oArgs.work)
     End Function
 End Class
 End Namespace
