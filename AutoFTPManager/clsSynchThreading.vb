@@ -212,7 +212,7 @@ Public Class clsSynchThreading
 
             bFromScheduler = False
 
-            Dim y As Integer = -1
+            Dim iSynchIndex As Integer = -1
             ' The lock is released before the confirmation box, so other threads are not blocked
             ' while the user decides. The index found here is only re-checked afterwards.
             frmMain.oSynchMutex.WaitOne()
@@ -230,7 +230,7 @@ Public Class clsSynchThreading
 
                 If StrComp(szTProfileName, szProfile) = 0 Then
 
-                    y = i
+                    iSynchIndex = i
                     Exit For
 
                 End If
@@ -239,24 +239,24 @@ Public Class clsSynchThreading
 
             frmMain.oSynchMutex.ReleaseMutex()
 
-            If Not y = -1 Then
+            If Not iSynchIndex = -1 Then
 
-                'y will be always valid??????
-                If frmMain.arUdtSynch(y).threadSynch Is Nothing Then
+                'iSynchIndex will be always valid??????
+                If frmMain.arUdtSynch(iSynchIndex).threadSynch Is Nothing Then
 
                     'Go ahead ... come out of stop
                     Exit Sub
 
                 End If
 
-                If frmMain.arUdtSynch(y).threadSynch.IsAlive Then
+                If frmMain.arUdtSynch(iSynchIndex).threadSynch.IsAlive Then
 
                     'Save the current profile name.
-                    szTempProfile = frmMain.arUdtSynch(y).szSynchProfile
+                    szTempProfile = frmMain.arUdtSynch(iSynchIndex).szSynchProfile
 
                     Dim sMsg0 As MsgBoxResult = MsgBoxResult.Cancel
 
-                    If frmMain.arUdtSynch(y).iSynchType = 0 Then
+                    If frmMain.arUdtSynch(iSynchIndex).iSynchType = 0 Then
                         sMsg0 = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
                     Else
                         sMsg0 = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_stop_preview, ModuleMain.gfrm_main)
@@ -266,7 +266,7 @@ Public Class clsSynchThreading
                     If sMsg0 = MsgBoxResult.Yes Then
 
                         ' While the box was open, removeThread may have compacted the array. Index
-                        ' y can then point at another profile or be out of range, and the Catch
+                        ' iSynchIndex can then point at another profile or be out of range, and the Catch
                         ' handles the second case by leaving without stopping anything.
                         Try
 
@@ -274,7 +274,7 @@ Public Class clsSynchThreading
                             'the array before. If this is not the case, then it is highly possible that the user
                             'has stopped the thread while he was at the message box and another thread has come
                             'in the place of the current thread stopped. In this case, we should not stop this thread
-                            If Not szTempProfile = frmMain.arUdtSynch(y).szSynchProfile Then
+                            If Not szTempProfile = frmMain.arUdtSynch(iSynchIndex).szSynchProfile Then
 
                                 ShowMsgBox(AFM_Message.AFM_Messages.Addl_Message__Synchronization_has_Stopped, ModuleMain.gfrm_main)
                                 Exit Sub
@@ -292,17 +292,17 @@ Public Class clsSynchThreading
                         ' while the array is rebuilt. (The thread may be waiting for it: Mono does
                         ' not abort a thread out of a mutex wait, so the abort may come once it
                         ' holds the mutex.)
-                        frmMain.arUdtSynch(y).lTotalLength = -1
+                        frmMain.arUdtSynch(iSynchIndex).lTotalLength = -1
 
-                        frmMain.arUdtSynch(y).lblProgress.Visible = False
-                        frmMain.arUdtSynch(y).lblTextProgress.Visible = False
-                        frmMain.arUdtSynch(y).picProgress.Visible = False
-                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(y).lblProgress)
-                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(y).lblTextProgress)
-                        frmMain.arUdtSynch(y).lblProgress = Nothing
-                        frmMain.arUdtSynch(y).lblTextProgress = Nothing
-                        frmMain.arUdtSynch(y).threadSynch.Abort()
-                        frmMain.arUdtSynch(y).threadSynch.Join()
+                        frmMain.arUdtSynch(iSynchIndex).lblProgress.Visible = False
+                        frmMain.arUdtSynch(iSynchIndex).lblTextProgress.Visible = False
+                        frmMain.arUdtSynch(iSynchIndex).picProgress.Visible = False
+                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblProgress)
+                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblTextProgress)
+                        frmMain.arUdtSynch(iSynchIndex).lblProgress = Nothing
+                        frmMain.arUdtSynch(iSynchIndex).lblTextProgress = Nothing
+                        frmMain.arUdtSynch(iSynchIndex).threadSynch.Abort()
+                        frmMain.arUdtSynch(iSynchIndex).threadSynch.Join()
                         Try
                             frmMain.oSynchMutex.WaitOne()
                         Catch ex As AbandonedMutexException
@@ -326,14 +326,14 @@ Public Class clsSynchThreading
                     ' slot stays in arUdtSynch because removeThread is not called here.
                     ShowMsgBox(AFM_Message.AFM_Messages.Addl_Message__Synchronization_is_already_stopped, ModuleMain.gfrm_main)
                     frmMain.oSynchMutex.WaitOne()
-                    frmMain.arUdtSynch(y).lTotalLength = -1
-                    frmMain.arUdtSynch(y).lblProgress.Visible = False
-                    frmMain.arUdtSynch(y).lblTextProgress.Visible = False
-                    frmMain.arUdtSynch(y).picProgress.Visible = False
-                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(y).lblProgress)
-                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(y).lblTextProgress)
-                    frmMain.arUdtSynch(y).lblProgress = Nothing
-                    frmMain.arUdtSynch(y).lblTextProgress = Nothing
+                    frmMain.arUdtSynch(iSynchIndex).lTotalLength = -1
+                    frmMain.arUdtSynch(iSynchIndex).lblProgress.Visible = False
+                    frmMain.arUdtSynch(iSynchIndex).lblTextProgress.Visible = False
+                    frmMain.arUdtSynch(iSynchIndex).picProgress.Visible = False
+                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblProgress)
+                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblTextProgress)
+                    frmMain.arUdtSynch(iSynchIndex).lblProgress = Nothing
+                    frmMain.arUdtSynch(iSynchIndex).lblTextProgress = Nothing
                     frmMain.oSynchMutex.ReleaseMutex()
                 End If
 
@@ -647,8 +647,8 @@ Public Class clsSynchThreading
         Dim i As Integer
 
         Dim arTemp() As udtSynch
-        Dim x As Integer = 0
-        Dim y As Integer = -1
+        Dim iKeptCount As Integer = 0
+        Dim iRemovedIndex As Integer = -1
 
         'GIVE CHANCE TO OTHER THREADS ... THIS IS UNSAFE
         If frmMain.arUdtSynch Is Nothing Then
@@ -685,15 +685,15 @@ Public Class clsSynchThreading
 
                 If Not StrComp(arTemp(i).szSynchProfile, szProfile) = 0 Then
 
-                    ReDim Preserve frmMain.arUdtSynch(x)
+                    ReDim Preserve frmMain.arUdtSynch(iKeptCount)
 
-                    frmMain.arUdtSynch(x) = arTemp(i)
+                    frmMain.arUdtSynch(iKeptCount) = arTemp(i)
 
-                    x = x + 1
+                    iKeptCount = iKeptCount + 1
 
                 Else
 
-                    y = i
+                    iRemovedIndex = i
 
                 End If
 
