@@ -1793,15 +1793,15 @@ Public Module modProfile
     ''' </summary>
     Public Function GetIgnoreList(ByVal sIgnoreString As String) As cIgnoreList
         Dim i As Integer
-        Dim sgnoreListString() As String
+        Dim sIgnoreFields() As String
         Dim udtGetIgnoreRec As udtIgnoreRec
-        Dim oIgoreList As cIgnoreList
+        Dim oIgnoreList As cIgnoreList
         Dim sTempRec() As String
         Dim oBugReport As frmSendError
 
         Try
 
-            oIgoreList = New cIgnoreList
+            oIgnoreList = New cIgnoreList
 
             ' In VB an empty string compares equal to Nothing. An empty field therefore returns
             ' Nothing rather than an empty list, and readers store that Nothing in the profile.
@@ -1812,24 +1812,24 @@ Public Module modProfile
             For i = LBound(sTempRec) To UBound(sTempRec)
                 ' Each entry needs all four parts. An entry with fewer parts throws on the index,
                 ' and the handler shows the error dialog and returns Nothing.
-                sgnoreListString = sTempRec(i).Split(New Char() {CChar("<")})
-                udtGetIgnoreRec.m_sName = sgnoreListString(0)
-                If Val(sgnoreListString(1)) = IgnoreType.EXTENSION Then
+                sIgnoreFields = sTempRec(i).Split(New Char() {CChar("<")})
+                udtGetIgnoreRec.m_sName = sIgnoreFields(0)
+                If Val(sIgnoreFields(1)) = IgnoreType.EXTENSION Then
                     udtGetIgnoreRec.m_iType = IgnoreType.EXTENSION
-                ElseIf Val(sgnoreListString(1)) = IgnoreType.FILE Then
+                ElseIf Val(sIgnoreFields(1)) = IgnoreType.FILE Then
                     udtGetIgnoreRec.m_iType = IgnoreType.FILE
-                ElseIf Val(sgnoreListString(1)) = IgnoreType.FOLDER Then
+                ElseIf Val(sIgnoreFields(1)) = IgnoreType.FOLDER Then
                     udtGetIgnoreRec.m_iType = IgnoreType.FOLDER
                 End If
-                udtGetIgnoreRec.m_sPathOrDesc = sgnoreListString(2)
-                If Val(sgnoreListString(3)) = 1 Then
+                udtGetIgnoreRec.m_sPathOrDesc = sIgnoreFields(2)
+                If Val(sIgnoreFields(3)) = 1 Then
                     udtGetIgnoreRec.m_bIsLocal = True
                 Else
                     udtGetIgnoreRec.m_bIsLocal = False
                 End If
-                oIgoreList.Add(udtGetIgnoreRec)
+                oIgnoreList.Add(udtGetIgnoreRec)
             Next
-            Return oIgoreList
+            Return oIgnoreList
 
         Catch oException As Exception
             oBugReport = New frmSendError
@@ -2379,44 +2379,44 @@ Public Module modProfile
 
 
     ''' <summary>
-    ''' Parses the include field the same way as GetIgnoreList. The literals 1 to 3 are the
-    ''' IgnoreType values FILE, FOLDER and EXTENSION, and an empty field again returns Nothing.
+    ''' Parses the include field the same way as GetIgnoreList, with the same IgnoreType
+    ''' values FILE, FOLDER and EXTENSION, and an empty field again returns Nothing.
     ''' </summary>
     Public Function GetIncludeList(ByVal sIncludeString As String) As cIncludeList
         Dim i As Integer
-        Dim sgnoreListString() As String
+        Dim sIncludeFields() As String
         Dim udtGetIgnoreRec As udtIgnoreRec
-        Dim oIgoreList As cIncludeList
+        Dim oIncludeList As cIncludeList
         Dim sTempRec() As String
         Dim oBugReport As frmSendError
 
         Try
 
-            oIgoreList = New cIncludeList
+            oIncludeList = New cIncludeList
 
             If sIncludeString = Nothing Then Return Nothing
 
             sTempRec = sIncludeString.Split(New Char() {CChar(">")})
 
             For i = LBound(sTempRec) To UBound(sTempRec)
-                sgnoreListString = sTempRec(i).Split(New Char() {CChar("<")})
-                udtGetIgnoreRec.m_sName = sgnoreListString(0)
-                If Val(sgnoreListString(1)) = 3 Then
-                    udtGetIgnoreRec.m_iType = 3
-                ElseIf Val(sgnoreListString(1)) = 1 Then
-                    udtGetIgnoreRec.m_iType = 1
-                ElseIf Val(sgnoreListString(1)) = 2 Then
-                    udtGetIgnoreRec.m_iType = 2
+                sIncludeFields = sTempRec(i).Split(New Char() {CChar("<")})
+                udtGetIgnoreRec.m_sName = sIncludeFields(0)
+                If Val(sIncludeFields(1)) = IgnoreType.EXTENSION Then
+                    udtGetIgnoreRec.m_iType = IgnoreType.EXTENSION
+                ElseIf Val(sIncludeFields(1)) = IgnoreType.FILE Then
+                    udtGetIgnoreRec.m_iType = IgnoreType.FILE
+                ElseIf Val(sIncludeFields(1)) = IgnoreType.FOLDER Then
+                    udtGetIgnoreRec.m_iType = IgnoreType.FOLDER
                 End If
-                udtGetIgnoreRec.m_sPathOrDesc = sgnoreListString(2)
-                If Val(sgnoreListString(3)) = 1 Then
+                udtGetIgnoreRec.m_sPathOrDesc = sIncludeFields(2)
+                If Val(sIncludeFields(3)) = 1 Then
                     udtGetIgnoreRec.m_bIsLocal = True
                 Else
                     udtGetIgnoreRec.m_bIsLocal = False
                 End If
-                oIgoreList.Add(udtGetIgnoreRec)
+                oIncludeList.Add(udtGetIgnoreRec)
             Next
-            Return oIgoreList
+            Return oIncludeList
 
         Catch oException As Exception
             oBugReport = New frmSendError
