@@ -65,7 +65,7 @@ Module ModFunction
     ''' pending backup is handled once. Element 1 of the array is removed from the explicit active
     ''' profiles only when that thread's operation is a backup.
     ''' </summary>
-    Public Function RemoveBackupFromActivatedProfile(ByVal vntArrsfortask() As String)
+    Public Function RemoveBackupFromActivatedProfile(ByVal sTaskFields() As String)
         Try
             If m_itasknumberforbackup = -1 Then
             Else
@@ -73,7 +73,7 @@ Module ModFunction
                     If oExplicitActiveProfiles Is Nothing Then
                     Else
                         If oExplicitActiveProfiles.Length > 0 Then
-                            modThreading.RemoveFromExplicitActivatedProfiles(vntArrsfortask(1))
+                            modThreading.RemoveFromExplicitActivatedProfiles(sTaskFields(1))
                         End If
                     End If
                 End If
@@ -84,29 +84,29 @@ Module ModFunction
         End Try
     End Function
 
-    Public Function CheckHostNameForRegularExpression(ByVal m_strhostname As String) As Boolean
+    Public Function CheckHostNameForRegularExpression(ByVal sHostName As String) As Boolean
         Try
             ' The prefix is cut wherever it appears, along with any text before it.
-            If m_strhostname.IndexOf(m_ftpstring) <> -1 Then
-                m_strhostname = m_strhostname.Substring(m_strhostname.IndexOf(m_ftpstring) + m_ftpstring.Length)
+            If sHostName.IndexOf(m_ftpstring) <> -1 Then
+                sHostName = sHostName.Substring(sHostName.IndexOf(m_ftpstring) + m_ftpstring.Length)
             End If
             ' Other names may hold only letters, digits and - . _ @, and must end with a letter or
             ' digit. An empty string matches neither pattern and gives False.
-            Dim nohostDomain As New Regex("^([a-zA-Z0-9]*)(([-\._@a-zA-Z0-9])*)([a-zA-Z]|[0-9])$")
-            Dim IPDomain As New Regex("^(([0-9]{1,3})\.([0-9]{1,3})\.([0-9]{1,3})\.([0-9]{1,3}))$")
+            Dim hostNamePattern As New Regex("^([a-zA-Z0-9]*)(([-\._@a-zA-Z0-9])*)([a-zA-Z]|[0-9])$")
+            Dim ipAddressPattern As New Regex("^(([0-9]{1,3})\.([0-9]{1,3})\.([0-9]{1,3})\.([0-9]{1,3}))$")
             
-            Dim checkLast As New Regex("[\d.]+$")
-            Dim lastArgs As Match = checkLast.Match(m_strhostname)
-            If ((lastArgs.Success)) Then
-                If ((IPDomain.Match(m_strhostname).Success)) Then
+            Dim trailingNumberPattern As New Regex("[\d.]+$")
+            Dim trailingNumberMatch As Match = trailingNumberPattern.Match(sHostName)
+            If ((trailingNumberMatch.Success)) Then
+                If ((ipAddressPattern.Match(sHostName).Success)) Then
                     Return True
                 Else
 
                     Return False
                 End If
             Else
-                Dim mainArgs As Match = nohostDomain.Match(m_strhostname)
-                If ((mainArgs.Success)) Then
+                Dim hostNameMatch As Match = hostNamePattern.Match(sHostName)
+                If ((hostNameMatch.Success)) Then
                     Return True
                 Else
                     Return False
@@ -211,8 +211,8 @@ Module ModFunction
     ''' <summary>
     ''' Takes seconds, so 125 gives "0 :2:5". The parts are unpadded.
     ''' </summary>
-    Public Function GetMinuteSeconds(ByVal m_isecond As Int32) As String
-        Return "0 :" & Fix(m_isecond / 60).ToString & ":" & (m_isecond Mod 60).ToString
+    Public Function GetMinuteSeconds(ByVal iSeconds As Int32) As String
+        Return "0 :" & Fix(iSeconds / 60).ToString & ":" & (iSeconds Mod 60).ToString
 
 
     End Function
@@ -223,17 +223,17 @@ Module ModFunction
     ''' an Int16 overflow throws to the caller.
     ''' </summary>
     Public Function GetSecondsFromTime(ByVal sztime As String) As Integer
-        Dim m_iIndexHrs As Integer
-        Dim iHour As String
-        iHour = sztime.Substring(0, (sztime.IndexOf(":")))
-        m_iIndexHrs = sztime.IndexOf(":") + 1
-        Return (Convert.ToInt16(iHour) * 60) + (Convert.ToInt16(sztime.Substring((m_iIndexHrs + 1))))
+        Dim iAfterColon As Integer
+        Dim sBeforeColon As String
+        sBeforeColon = sztime.Substring(0, (sztime.IndexOf(":")))
+        iAfterColon = sztime.IndexOf(":") + 1
+        Return (Convert.ToInt16(sBeforeColon) * 60) + (Convert.ToInt16(sztime.Substring((iAfterColon + 1))))
     End Function
     ''' <summary>
     ''' Takes minutes: 135 gives "2:15" and 65 gives "1:5".
     ''' </summary>
-    Public Function GetHHMMFromString(ByVal m_iMin As Int32) As String
-        Return Fix(m_iMin / 60).ToString & ":" & (m_iMin Mod 60).ToString
+    Public Function GetHHMMFromString(ByVal iMinutes As Int32) As String
+        Return Fix(iMinutes / 60).ToString & ":" & (iMinutes Mod 60).ToString
     End Function
 
     ''' <summary>
