@@ -10,16 +10,16 @@ Module ModExtractIcon
 
     Function GetIconOfMyComputer() As Icon
         Try
-            Dim Ptr1 As IntPtr, ptr2 As IntPtr
+            Dim hIconLarge As IntPtr, hIconSmall As IntPtr
             Dim Path As String
             Dim result As IntPtr
             Dim iconImage As Drawing.Icon
             Path = System.Environment.GetFolderPath(System.Environment.SpecialFolder.System)
             Path = Path + "\shell32.dll"
-            ' Asks for one icon from shell32.dll in the system folder. Only the handle in Ptr1 is
-            ' wrapped. ptr2 is not used.
-            result = modIconFromReg.ExtractIconEx(Path, 15, Ptr1, ptr2, 1)
-            iconImage = Drawing.Icon.FromHandle(Ptr1)
+            ' Asks for one icon from shell32.dll in the system folder. Only the handle in hIconLarge
+            ' is wrapped. hIconSmall is not used.
+            result = modIconFromReg.ExtractIconEx(Path, 15, hIconLarge, hIconSmall, 1)
+            iconImage = Drawing.Icon.FromHandle(hIconLarge)
             Return iconImage
         Catch ex As Exception
             ' On any failure the error form is shown and the function returns Nothing.
@@ -50,8 +50,8 @@ Module ModExtractIcon
                 File.Delete(strPath)
             End If
             ' The file is created empty and is left in the temp folder after the icon is read.
-            Dim strf As New StreamWriter(strPath)
-            strf.Close()
+            Dim swLinkFile As New StreamWriter(strPath)
+            swLinkFile.Close()
             Dim iconImage As Drawing.Icon
             iconImage = modGetLocalIcon.getIcon(strPath)
             Return iconImage
