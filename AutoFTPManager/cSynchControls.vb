@@ -466,16 +466,16 @@ Public Class cSynchControls
 
     Private Function CheckForSmallFonts()
         Dim DesktophWnd As IntPtr
-        Dim DChDC As IntPtr
-        Dim ScrnTwipsPerPixelY As Integer
+        Dim hDesktopDC As IntPtr
+        Dim iScreenDpiX As Integer
         DesktophWnd = GetDesktopWindow()
-        DChDC = GetDC(DesktophWnd)
-        ScrnTwipsPerPixelY = GetDeviceCaps(DChDC, 88)
+        hDesktopDC = GetDC(DesktophWnd)
+        iScreenDpiX = GetDeviceCaps(hDesktopDC, 88)
         ' Worked number: a device value of 96 gives 1440 / 96 = 15, so button widths stay at their
         ' design size; 120 gives 12, and the 150-pixel Continue button becomes 150 / (12 / 15) =
         ' 187.5.
-        TwipsPerPixelX = 1440 / ScrnTwipsPerPixelY
-        ReleaseDC(DesktophWnd, DChDC)
+        TwipsPerPixelX = 1440 / iScreenDpiX
+        ReleaseDC(DesktophWnd, hDesktopDC)
     End Function
 
     Private TwipsPerPixelX As Single
