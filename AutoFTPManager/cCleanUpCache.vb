@@ -821,14 +821,14 @@ Public Class cCleanUpCache
     ''' </summary>
     Public Function GetCleanUpListFromFiles() As udtCleanupFileRec()
         Dim arCleanUpFileRecs() As udtCleanupFileRec
-        Dim oSyncCimpTemp As New cAsyncFile
+        Dim oCacheFile As New cAsyncFile
         Dim iCount As Integer
         Dim szLine As String
         Dim arStr() As String
         Try
-            oSyncCimpTemp.Open(g_sCleanUpCaheDir & "\" & szProfile.Replace("\", "").Replace("/", "") & ".WCD", FileMode.Open)
-            Do While oSyncCimpTemp.EOF = False
-                szLine = oSyncCimpTemp.ReadLine()
+            oCacheFile.Open(g_sCleanUpCaheDir & "\" & szProfile.Replace("\", "").Replace("/", "") & ".WCD", FileMode.Open)
+            Do While oCacheFile.EOF = False
+                szLine = oCacheFile.ReadLine()
                 arStr = szLine.Split(New Char() {"*"c})
                 If arCleanUpFileRecs Is Nothing Then
                     ReDim arCleanUpFileRecs(0)
@@ -844,11 +844,11 @@ Public Class cCleanUpCache
                 arCleanUpFileRecs(UBound(arCleanUpFileRecs)).m_sName = arStr(0)
                 arCleanUpFileRecs(UBound(arCleanUpFileRecs)).m_bIsDirectory = True
             Loop
-            oSyncCimpTemp.Close()
-            oSyncCimpTemp = New cAsyncFile
-            oSyncCimpTemp.Open(g_sCleanUpCaheDir & "\" & szProfile.Replace("\", "").Replace("/", "") & ".WCF", FileMode.Open)
-            Do While oSyncCimpTemp.EOF = False
-                szLine = oSyncCimpTemp.ReadLine()
+            oCacheFile.Close()
+            oCacheFile = New cAsyncFile
+            oCacheFile.Open(g_sCleanUpCaheDir & "\" & szProfile.Replace("\", "").Replace("/", "") & ".WCF", FileMode.Open)
+            Do While oCacheFile.EOF = False
+                szLine = oCacheFile.ReadLine()
                 arStr = szLine.Split(New Char() {"*"c})
                 If arCleanUpFileRecs Is Nothing Then
                     ReDim arCleanUpFileRecs(0)
@@ -862,14 +862,14 @@ Public Class cCleanUpCache
                 arCleanUpFileRecs(UBound(arCleanUpFileRecs)).m_sName = arStr(0)
                 arCleanUpFileRecs(UBound(arCleanUpFileRecs)).m_bIsDirectory = False
             Loop
-            oSyncCimpTemp.Close()
+            oCacheFile.Close()
 
             Return arCleanUpFileRecs
         Catch oEx As ThreadAbortException
             Return Nothing
         Catch ex As Exception
             ' After the dialog the function returns Nothing, so CleanUp deletes nothing.
-            oSyncCimpTemp.Close()
+            oCacheFile.Close()
             Dim fEx As New frmSendError
             With fEx
                 .FormNameForBug = "cCleanUpCache"
