@@ -38,7 +38,7 @@ Partial Public Class cCustProgBar
     End Sub
 
     Private Sub AutoDrawProgressBar(ByVal e As System.Drawing.Graphics)
-        Dim spaceBrush As New Pen(m_FillColor2)
+        Dim spacePen As New Pen(m_FillColor2)
         Dim aPoints(1) As Point
         Dim bPoints(1) As Point
         Dim darkPen As New Pen(System.Drawing.SystemColors.ControlDark, 1)
@@ -80,7 +80,7 @@ Partial Public Class cCustProgBar
         ''''''''''''''''''''''''''''''''''''''''''''''
         'fill outer
         e.FillRectangle(oBrush, OuterRect)
-        spaceBrush.Width = 2
+        spacePen.Width = 2
 
         For Ctr As Int16 = 1 To CShort(iGapCount * 2)
             If aSpacers Is Nothing Then
@@ -93,9 +93,9 @@ Partial Public Class cCustProgBar
 
             iCurrent = CShort(iCurrent + 8)
             If iCurrent > 5 Then
-                e.DrawLine(spaceBrush, CInt(iCurrent), iShift, iCurrent - 5, Height - (iShift * 2))
+                e.DrawLine(spacePen, CInt(iCurrent), iShift, iCurrent - 5, Height - (iShift * 2))
             Else
-                e.DrawLine(spaceBrush, CInt(iCurrent), iShift, 10, Height - (iShift * 2))
+                e.DrawLine(spacePen, CInt(iCurrent), iShift, 10, Height - (iShift * 2))
             End If
 
 
@@ -103,7 +103,7 @@ Partial Public Class cCustProgBar
 
 
         ' Draws the stripe at the starting offset, since the loop begins 8 pixels further right.
-        e.DrawLine(spaceBrush, CInt(iOrg), iShift, iOrg - 5, Height - (iShift * 2))
+        e.DrawLine(spacePen, CInt(iOrg), iShift, iOrg - 5, Height - (iShift * 2))
 
         ' A dark top and left with a light bottom and right give a sunken edge.
         e.DrawLine(darkPen, aPoints(0), aPoints(1))
@@ -113,7 +113,7 @@ Partial Public Class cCustProgBar
         e.DrawLine(lightPen, aPoints(1), bPoints(1))
 
 
-        spaceBrush.Dispose()
+        spacePen.Dispose()
         darkPen.Dispose()
         lightPen.Dispose()
         oBrush.Dispose()
