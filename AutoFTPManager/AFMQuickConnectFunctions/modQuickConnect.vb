@@ -24,10 +24,10 @@ Module modQuickConnect
         If Not System.IO.File.Exists(Application.StartupPath + g_fileQuickConnect) Then
             Return arLst
         End If
-		Dim sprofs() As String = AutoFTPManager.AFMProfileFunctions.modProfile.GetProfileDescList
+		Dim sProfileDescs() As String = AutoFTPManager.AFMProfileFunctions.modProfile.GetProfileDescList
 		' When the profile description list has exactly one entry, the file is deleted and an
 		' empty list returned.
-		If sprofs.Length = 1 Then
+		If sProfileDescs.Length = 1 Then
 			If System.IO.File.Exists(Application.StartupPath + g_fileQuickConnect) Then
 				System.IO.File.Delete(Application.StartupPath + g_fileQuickConnect)
 			End If
