@@ -1849,7 +1849,7 @@ Public Module modProfile
     ''' Inverse of GetIgnoreList. The list is walked from 1 to Count, and a Nothing or empty list
     ''' gives Nothing, which GetProfileInput writes as an empty field.
     ''' </summary>
-    Public Function GetIgnoreString(ByVal IncludeList As cIgnoreList) As String
+    Public Function GetIgnoreString(ByVal oIgnoreList As cIgnoreList) As String
         Dim i As Integer
         Dim sIgnore As String
         Dim sTemp As String
@@ -1858,14 +1858,14 @@ Public Module modProfile
 
         Try
             sTemp = Nothing
-            If IncludeList Is Nothing Then Return Nothing
+            If oIgnoreList Is Nothing Then Return Nothing
 
-            For i = 1 To IncludeList.Count
-                udtIgnoreRec = IncludeList.Item(i)
+            For i = 1 To oIgnoreList.Count
+                udtIgnoreRec = oIgnoreList.Item(i)
                 sIgnore = udtIgnoreRec.m_sName & "<"
-                sIgnore = sIgnore & Trim(Str(IncludeList.Item(i).m_iType)) & "<"
-                sIgnore = sIgnore & IncludeList.Item(i).m_sPathOrDesc & "<"
-                If IncludeList.Item(i).m_bIsLocal Then
+                sIgnore = sIgnore & Trim(Str(oIgnoreList.Item(i).m_iType)) & "<"
+                sIgnore = sIgnore & oIgnoreList.Item(i).m_sPathOrDesc & "<"
+                If oIgnoreList.Item(i).m_bIsLocal Then
                     sIgnore = sIgnore & "1"
                 Else
                     sIgnore = sIgnore & "0"
