@@ -201,7 +201,7 @@ Public Module modProfile
         Dim sTemp As String
         Dim sProfileRecords() As String
         Dim sProfileRecord() As String
-        Dim Range() As System.Char
+        Dim chSeparator() As System.Char
         Dim sTempRecord As String
         Dim oBugReport As frmSendError
 
@@ -267,8 +267,8 @@ Public Module modProfile
 
             oAsyncFile.Close()
 
-            Range = New System.Char() {g_sProfileFileSep}
-            sProfileRecord = sTempRecord.Split(Range)
+            chSeparator = New System.Char() {g_sProfileFileSep}
+            sProfileRecord = sTempRecord.Split(chSeparator)
             System.Threading.Monitor.Exit(oAsyncFile)
 
             ' Index 30 is the description, because index 0 of sTempRecord is the record number.
@@ -1160,7 +1160,7 @@ Public Module modProfile
         Dim bFileOp As Boolean
         Dim oAsyncFile As New cAsyncFile
         Dim sProfileRecord() As String
-        Dim Range() As System.Char
+        Dim chSeparator() As System.Char
         Dim oBugReport As frmSendError
         Try
             If CheckProfileFileForChange() Then Return Nothing
@@ -1223,8 +1223,8 @@ Public Module modProfile
             Next
 
             oAsyncFile.Close()
-            Range = New System.Char() {g_sProfileFileSep}
-            sProfileRecord = sTempProfileData.Split(Range)
+            chSeparator = New System.Char() {g_sProfileFileSep}
+            sProfileRecord = sTempProfileData.Split(chSeparator)
             System.Threading.Monitor.Exit(oAsyncFile)
             Return sProfileRecord(30)
         Catch oThreadException As Threading.ThreadAbortException
