@@ -170,7 +170,7 @@ Public Class cDownLoader
             End If
             Dim iCount As Integer
             Dim iItemNumber As Integer
-            Dim itmp As Int16
+            Dim iPercent As Int16
             iItemNumber = 0
             ' Returns Nothing when there is nothing to download, when the connection fails, or
             ' after an FTP or general IO error. Otherwise it returns the retry list, which stays
@@ -204,8 +204,8 @@ Public Class cDownLoader
                     sLocalParentDir = m_oDownloadList(iCount).m_sDestDir
                     sRemoteParentDir = m_oDownloadList(iCount).m_sParentDir
                     DownLoadFolder(m_oDownloadList(iCount).m_sName)
-                    itmp = (iItemNumber / m_oDownloadList.Length) * 100
-                    RaiseEvent FinishedDownLoadWithoutCache(itmp)
+                    iPercent = (iItemNumber / m_oDownloadList.Length) * 100
+                    RaiseEvent FinishedDownLoadWithoutCache(iPercent)
                     RaiseEvent RefreshLocalSide(m_oDownloadList(iCount).m_sName)
                 End If
             Next
@@ -223,8 +223,8 @@ Public Class cDownLoader
                     DownLoadFile(m_oDownloadList(iCount).m_sName, _
                                                 m_oDownloadList(iCount).m_nFileSize, _
                                                 m_oDownloadList(iCount).m_sDate)
-                    itmp = (iItemNumber / m_oDownloadList.Length) * 100
-                    RaiseEvent FinishedDownLoadWithoutCache(itmp)
+                    iPercent = (iItemNumber / m_oDownloadList.Length) * 100
+                    RaiseEvent FinishedDownLoadWithoutCache(iPercent)
                     RaiseEvent RefreshLocalSide(m_oDownloadList(iCount).m_sName)
                 End If
             Next
@@ -411,10 +411,8 @@ Public Class cDownLoader
         ' appends "b", giving "a\b". With "/" as separator, "/pub/a/f" keeps its leading empty
         ' part and gives "/pub/a". A name without a separator makes UBound - 1 negative; the
         ' exception is swallowed and the function returns Nothing.
-        Dim sTmp As String
-        sTmp = sFileOrFOlderName
         Dim sArr() As String
-        sArr = sTmp.Split(CType(sSeparator, Char))
+        sArr = sFileOrFOlderName.Split(CType(sSeparator, Char))
         Dim iCount As Integer
         For iCount = LBound(sArr) To UBound(sArr) - 2
             GetParentFolder &= sArr(iCount) & sSeparator
@@ -961,12 +959,12 @@ Public Class cDownLoader
 
                         'oDirList already contains the current folder contents
                         If IsParentInDownLoadList(oDirList.Item(iCount).m_sParentDir) Then
-                            Dim itmp As Integer
+                            Dim iPercent As Integer
                             ' Example: entry 4 of a 10-entry listing with 2 top-level items gives
                             ' 400 / 20 = 20. This is raised only for entries directly under a
                             ' top-level item.
-                            itmp = ((iCount * 100) / (oDirList.Count * m_oDownloadList.Length))
-                            RaiseEvent FinishedDownLoadWithoutCache(itmp)
+                            iPercent = ((iCount * 100) / (oDirList.Count * m_oDownloadList.Length))
+                            RaiseEvent FinishedDownLoadWithoutCache(iPercent)
                         End If
                         bDone = True
                     Catch objftpEx As FtpException
@@ -1047,12 +1045,12 @@ Public Class cDownLoader
                     End If
 
                     If IsParentInDownLoadList(oDirList.Item(iCount).m_sParentDir) Then
-                        Dim itmp As Integer
+                        Dim iPercent As Integer
 
-                        itmp = ((iCount * 100) / (oDirList.Count * m_oDownloadList.Length))
+                        iPercent = ((iCount * 100) / (oDirList.Count * m_oDownloadList.Length))
 
                         'otherwise,the progress bar will be reset to 0 after the first RemoteSide folder has been downloaded..
-                        RaiseEvent FinishedDownLoadWithoutCache(itmp)
+                        RaiseEvent FinishedDownLoadWithoutCache(iPercent)
                     End If
                 ElseIf oDirList.Item(iCount).m_bIsLink And Not oDirList.Item(iCount).m_sFileName = "." And Not oDirList.Item(iCount).m_sFileName = ".." Then
                     ' Link entries are handled like folders: they are path-checked and then
@@ -1089,11 +1087,11 @@ Public Class cDownLoader
                     End If
 
                     If IsParentInDownLoadList(oDirList.Item(iCount).m_sParentDir) Then
-                        Dim itmp As Integer
+                        Dim iPercent As Integer
 
-                        itmp = ((iCount * 100) / (oDirList.Count * m_oDownloadList.Length))
+                        iPercent = ((iCount * 100) / (oDirList.Count * m_oDownloadList.Length))
 
-                        RaiseEvent FinishedDownLoadWithoutCache(itmp)
+                        RaiseEvent FinishedDownLoadWithoutCache(iPercent)
                     End If
                 End If
             End If
@@ -1224,18 +1222,17 @@ Public Class cDownLoader
     End Sub
 
     Private Function ConvertFTPStringToDate(ByVal sDateTimeString As String) As DateTime
-        Dim retDateTime As DateTime
         Try
-            Dim sArr() As String
-            Dim sArr1() As String
+            Dim sDateParts() As String
+            Dim sFields() As String
             ' Expects "day month year hh:mm" separated by single spaces, with the month as a
             ' three-letter English abbreviation. This matches the m_sDate & " " & m_sTime string
             ' built for folder entries. Example: day 5, "Mar", a year and "14:30" give month 3,
             ' hour 14, minute 30 and seconds 0. An extra space shifts the fields.
-            sArr1 = sDateTimeString.Split(CType(" ", Char))
-            sArr = (sArr1(0) & " " & sArr1(1) & " " & sArr1(2)).Trim.Split(CType(" ", Char))
-            Dim sArr2() As String = sArr1(3).Trim.Split(CType(":", Char))
-            Dim sMonthStr As String = sArr(1)
+            sFields = sDateTimeString.Split(CType(" ", Char))
+            sDateParts = (sFields(0) & " " & sFields(1) & " " & sFields(2)).Trim.Split(CType(" ", Char))
+            Dim sTimeParts() As String = sFields(3).Trim.Split(CType(":", Char))
+            Dim sMonthStr As String = sDateParts(1)
             Dim iMonthValue As Int16
             Select Case sMonthStr
                 Case "Jan"
@@ -1265,16 +1262,14 @@ Public Class cDownLoader
             End Select
             Dim iDay As Int16
             Dim iYear As Integer
-            iDay = CType(Val(sArr(0)), Int16)
-            iYear = CType(Val(sArr(2)), Integer)
+            iDay = CType(Val(sDateParts(0)), Int16)
+            iYear = CType(Val(sDateParts(2)), Integer)
             Dim iHour As Int16
             Dim iMinutes As Int16
-            iHour = CType(Val(sArr2(0)), Int16)
-            iMinutes = CType(Val(sArr2(1)), Int16)
+            iHour = CType(Val(sTimeParts(0)), Int16)
+            iMinutes = CType(Val(sTimeParts(1)), Int16)
 
-            retDateTime = New DateTime(iYear, iMonthValue, iDay, iHour, iMinutes, 0)
-
-            Return retDateTime
+            Return New DateTime(iYear, iMonthValue, iDay, iHour, iMinutes, 0)
         Catch ex As Exception
             ' Fewer than four fields, an unknown month (which leaves the value 0) or an
             ' out-of-range day makes the DateTime constructor or an index throw. The current local
