@@ -390,26 +390,26 @@ Public Class cThreading
     ''' </summary>
     Public Sub ReArrange(Optional ByVal iThreadNumber As Integer = -1)
         Dim iCnt As Integer
-        Dim htblResumed As Threading.Thread()
+        Dim thdLiveTasks As Threading.Thread()
         Try
             If iThreadNumber = -1 Then
                 For iCnt = 0 To thdTasks.Length - 1
                     If thdTasks(iCnt).IsAlive Then
                         thdTasks(iCnt).Suspend()
-                        If htblResumed Is Nothing Then
-                            ReDim htblResumed(0)
-                        ElseIf htblResumed.Length = 1 Then
-                            ReDim Preserve htblResumed(1)
+                        If thdLiveTasks Is Nothing Then
+                            ReDim thdLiveTasks(0)
+                        ElseIf thdLiveTasks.Length = 1 Then
+                            ReDim Preserve thdLiveTasks(1)
                         Else
-                            ReDim Preserve htblResumed(htblResumed.Length)
+                            ReDim Preserve thdLiveTasks(thdLiveTasks.Length)
                         End If
-                        htblResumed(htblResumed.Length - 1) = thdTasks(iCnt)
+                        thdLiveTasks(thdLiveTasks.Length - 1) = thdTasks(iCnt)
                         ' Resume only when the state is exactly Suspended. A thread still in
                         ' SuspendRequested is not resumed here, and Resume on a thread that is not
                         ' suspended throws, hence the local catch.
-                        If htblResumed(htblResumed.Length - 1).ThreadState = Threading.ThreadState.Suspended Then
+                        If thdLiveTasks(thdLiveTasks.Length - 1).ThreadState = Threading.ThreadState.Suspended Then
                             Try
-                                htblResumed(htblResumed.Length - 1).Resume()
+                                thdLiveTasks(thdLiveTasks.Length - 1).Resume()
                             Catch exp As Exception
                                 Debug.WriteLine("Error occurred in Thread ReArrange")
                             End Try
@@ -418,29 +418,29 @@ Public Class cThreading
                 Next iCnt
 
                 thdTasks = Nothing
-                If Not htblResumed Is Nothing Then
-                    ReDim thdTasks(htblResumed.Length - 1)
-                    Array.Copy(htblResumed, thdTasks, htblResumed.Length)
+                If Not thdLiveTasks Is Nothing Then
+                    ReDim thdTasks(thdLiveTasks.Length - 1)
+                    Array.Copy(thdLiveTasks, thdTasks, thdLiveTasks.Length)
                 Else
                 End If
             Else
                 For iCnt = 0 To thdTasks.Length - 1
                     If thdTasks(iCnt).IsAlive And Not iCnt = iThreadNumber Then
                         thdTasks(iCnt).Suspend()
-                        If htblResumed Is Nothing Then
-                            ReDim htblResumed(0)
-                        ElseIf htblResumed.Length = 1 Then
-                            ReDim Preserve htblResumed(1)
-                        ElseIf htblResumed.Length = 2 Then
-                            ReDim Preserve htblResumed(2)
+                        If thdLiveTasks Is Nothing Then
+                            ReDim thdLiveTasks(0)
+                        ElseIf thdLiveTasks.Length = 1 Then
+                            ReDim Preserve thdLiveTasks(1)
+                        ElseIf thdLiveTasks.Length = 2 Then
+                            ReDim Preserve thdLiveTasks(2)
                         Else
-                            ReDim Preserve htblResumed(htblResumed.Length)
+                            ReDim Preserve thdLiveTasks(thdLiveTasks.Length)
                         End If
-                        If Not htblResumed Is Nothing Then
-                            htblResumed(htblResumed.Length - 1) = thdTasks(iCnt)
-                            If htblResumed(htblResumed.Length - 1).ThreadState = Threading.ThreadState.Suspended Then
+                        If Not thdLiveTasks Is Nothing Then
+                            thdLiveTasks(thdLiveTasks.Length - 1) = thdTasks(iCnt)
+                            If thdLiveTasks(thdLiveTasks.Length - 1).ThreadState = Threading.ThreadState.Suspended Then
                                 Try
-                                    htblResumed(htblResumed.Length - 1).Resume()
+                                    thdLiveTasks(thdLiveTasks.Length - 1).Resume()
                                 Catch exp As Exception
                                     Debug.WriteLine("Error occurred in Thread ReArrange")
                                 End Try
@@ -451,9 +451,9 @@ Public Class cThreading
                 Next iCnt
 
                 thdTasks = Nothing
-                If Not htblResumed Is Nothing Then
-                    ReDim thdTasks(htblResumed.Length - 1)
-                    Array.Copy(htblResumed, thdTasks, htblResumed.Length)
+                If Not thdLiveTasks Is Nothing Then
+                    ReDim thdTasks(thdLiveTasks.Length - 1)
+                    Array.Copy(thdLiveTasks, thdTasks, thdLiveTasks.Length)
                 Else
                 End If
 
@@ -1147,21 +1147,21 @@ Public Class cThreading
 
     Private Function RearrangeThreadArray(ByVal iThreadThatFinishedNumber As Integer)
         Dim iCnt As Integer
-        Dim htblResumed As Threading.Thread()
+        Dim thdLiveTasks As Threading.Thread()
 
         Try
             For iCnt = 0 To iThreadThatFinishedNumber - 1
                 If thdTasks(iCnt).IsAlive Then
                     thdTasks(iCnt).Suspend()
-                    If htblResumed Is Nothing Then
-                        ReDim htblResumed(0)
+                    If thdLiveTasks Is Nothing Then
+                        ReDim thdLiveTasks(0)
                     Else
-                        ReDim Preserve htblResumed(htblResumed.Length - 2)
+                        ReDim Preserve thdLiveTasks(thdLiveTasks.Length - 2)
                     End If
-                    htblResumed(htblResumed.Length - 1) = thdTasks(iCnt)
-                    If htblResumed(htblResumed.Length - 1).ThreadState = Threading.ThreadState.Suspended Then
+                    thdLiveTasks(thdLiveTasks.Length - 1) = thdTasks(iCnt)
+                    If thdLiveTasks(thdLiveTasks.Length - 1).ThreadState = Threading.ThreadState.Suspended Then
                         Try
-                            htblResumed(htblResumed.Length - 1).Resume()
+                            thdLiveTasks(thdLiveTasks.Length - 1).Resume()
                         Catch exp As Exception
                             Debug.WriteLine("Error occurred in Thread ReArrange")
                         End Try
@@ -1172,15 +1172,15 @@ Public Class cThreading
             For iCnt = iThreadThatFinishedNumber + 1 To thdTasks.Length - 1
                 If thdTasks(iCnt).IsAlive Then
                     thdTasks(iCnt).Suspend()
-                    If htblResumed Is Nothing Then
-                        ReDim htblResumed(0)
+                    If thdLiveTasks Is Nothing Then
+                        ReDim thdLiveTasks(0)
                     Else
-                        ReDim Preserve htblResumed(htblResumed.Length - 2)
+                        ReDim Preserve thdLiveTasks(thdLiveTasks.Length - 2)
                     End If
-                    htblResumed(htblResumed.Length - 1) = thdTasks(iCnt)
-                    If htblResumed(htblResumed.Length - 1).ThreadState = Threading.ThreadState.Suspended Then
+                    thdLiveTasks(thdLiveTasks.Length - 1) = thdTasks(iCnt)
+                    If thdLiveTasks(thdLiveTasks.Length - 1).ThreadState = Threading.ThreadState.Suspended Then
                         Try
-                            htblResumed(htblResumed.Length - 1).Resume()
+                            thdLiveTasks(thdLiveTasks.Length - 1).Resume()
                         Catch exp As Exception
                             Debug.WriteLine("Error occurred in Thread ReArrange")
                         End Try
@@ -1189,9 +1189,9 @@ Public Class cThreading
             Next iCnt
 
             Array.Clear(thdTasks, 0, thdTasks.Length)
-            If Not htblResumed Is Nothing Then
-                ReDim thdTasks(htblResumed.Length - 1)
-                Array.Copy(htblResumed, thdTasks, htblResumed.Length)
+            If Not thdLiveTasks Is Nothing Then
+                ReDim thdTasks(thdLiveTasks.Length - 1)
+                Array.Copy(thdLiveTasks, thdTasks, thdLiveTasks.Length)
             Else
                 ReDim thdTasks(0)
 
@@ -1224,11 +1224,11 @@ Public Class cThreading
                     'Code to get the IPAddresses
                     Dim udtProfile As udtProfileRec = ProfileRead(sProfileList(iCnt))
                     Dim sHostName() As String = Split(udtProfile.m_sHostName, "(")
-                    Dim sIPAddress As Net.IPAddress
+                    Dim oIPAddress As Net.IPAddress
 
                     If Not IPAddressHash.Contains(sProfileList(iCnt)) Then
                         Try
-                            sIPAddress = Net.Dns.Resolve(sHostName(0)).AddressList(0)
+                            oIPAddress = Net.Dns.Resolve(sHostName(0)).AddressList(0)
 
                             If oIPAddressStruct Is Nothing Then
                                 ReDim oIPAddressStruct(0)
@@ -1237,7 +1237,7 @@ Public Class cThreading
                             Else
                                 ReDim Preserve oIPAddressStruct(oIPAddressStruct.Length)
                             End If
-                            oIPAddressStruct(UBound(oIPAddressStruct)).m_oIPAddress = sIPAddress
+                            oIPAddressStruct(UBound(oIPAddressStruct)).m_oIPAddress = oIPAddress
 
                             'Add to Hashtable
                             IPAddressHash.Add(sProfileList(iCnt), oIPAddressStruct(UBound(oIPAddressStruct)))
