@@ -147,8 +147,8 @@ Public Class clsSynchThreading
             If (iScheduleIndex <> -1) Then
                 If oThreading.oThreadInfos(iScheduleIndex).m_iOperation = Schedule_Operation.SYNCHRONIZEOPERATION Then
 
-                    Dim sMsg1 As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
-                    If sMsg1 = MsgBoxResult.Yes Then
+                    Dim eAnswer As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
+                    If eAnswer = MsgBoxResult.Yes Then
                         If Not IsNothing(oThreading) Then
                             If Not IsNothing(oThreading.oThreadInfos) Then
                                 ' The index is fetched again after the modal box, because the
@@ -169,9 +169,9 @@ Public Class clsSynchThreading
                     End If
 
                 ElseIf oThreading.oThreadInfos(iScheduleIndex).m_iOperation = Schedule_Operation.DOWNLOADINSTALL Then
-                    Dim sMsg1 As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_and_Install, ModuleMain.gfrm_main)
+                    Dim eAnswer As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_and_Install, ModuleMain.gfrm_main)
 
-                    If sMsg1 = MsgBoxResult.Yes Then
+                    If eAnswer = MsgBoxResult.Yes Then
                         If Not IsNothing(oThreading) Then
                             If Not IsNothing(oThreading.oThreadInfos) Then
                                 iScheduleIndex = oThreading.GetIndexOfProfile(szProfile)
@@ -189,8 +189,8 @@ Public Class clsSynchThreading
                         Exit Sub
                     End If
                 ElseIf oThreading.oThreadInfos(iScheduleIndex).m_iOperation = Schedule_Operation.DOWNLOAD_ONLY Then
-                    Dim sMsg1 As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_Only, ModuleMain.gfrm_main)
-                    If sMsg1 = MsgBoxResult.Yes Then
+                    Dim eAnswer As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_Only, ModuleMain.gfrm_main)
+                    If eAnswer = MsgBoxResult.Yes Then
                         oThreading.oThreadInfos(iScheduleIndex).m_lTotBytes = -1
                         g_oFrmMain.EnableStop(False)
                     Else
@@ -254,16 +254,16 @@ Public Class clsSynchThreading
                     'Save the current profile name.
                     szTempProfile = frmMain.arUdtSynch(iSynchIndex).szSynchProfile
 
-                    Dim sMsg0 As MsgBoxResult = MsgBoxResult.Cancel
+                    Dim eAnswer As MsgBoxResult = MsgBoxResult.Cancel
 
                     If frmMain.arUdtSynch(iSynchIndex).iSynchType = 0 Then
-                        sMsg0 = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
+                        eAnswer = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
                     Else
-                        sMsg0 = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_stop_preview, ModuleMain.gfrm_main)
+                        eAnswer = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_stop_preview, ModuleMain.gfrm_main)
                     End If
 
 
-                    If sMsg0 = MsgBoxResult.Yes Then
+                    If eAnswer = MsgBoxResult.Yes Then
 
                         ' While the box was open, removeThread may have compacted the array. Index
                         ' iSynchIndex can then point at another profile or be out of range, and the Catch
@@ -418,12 +418,12 @@ Public Class clsSynchThreading
 
         Try
 
-            Dim iphosteentry As System.Net.IPHostEntry = Dns.GetHostByName(szName)
+            Dim oHostEntry As System.Net.IPHostEntry = Dns.GetHostByName(szName)
             ' The Long constructor and the Address property only handle IPv4. An IPv6 first
             ' address throws, and the Catch turns that into Nothing.
-            Dim iplocaladdress As New System.Net.IPAddress(iphosteentry.AddressList(0).Address)
+            Dim oIPAddress As New System.Net.IPAddress(oHostEntry.AddressList(0).Address)
 
-            getIPAddress = iplocaladdress.ToString
+            getIPAddress = oIPAddress.ToString
 
         Catch
 
@@ -439,7 +439,7 @@ Public Class clsSynchThreading
     ''' </summary>
     Private Function checkForConflictingIPs(ByVal szProfileName As String, ByVal szHostName As String) As Boolean
 
-        Dim iphosteentry As System.Collections.DictionaryEntry
+        Dim oHashEntry As System.Collections.DictionaryEntry
         Dim szIPAddress As String
 
         If Not m_hashIPs.Contains(szProfileName) Then
@@ -458,21 +458,21 @@ Public Class clsSynchThreading
 
         ' This compares against every profile cached since this object was created, whether it is
         ' still running or not. Entries are never removed from m_hashIPs.
-        Dim ienumerator As System.Collections.IDictionaryEnumerator = m_hashIPs.GetEnumerator
+        Dim oHashEnumerator As System.Collections.IDictionaryEnumerator = m_hashIPs.GetEnumerator
 
-        While (ienumerator.MoveNext)
+        While (oHashEnumerator.MoveNext)
 
-            iphosteentry = ienumerator.Current
+            oHashEntry = oHashEnumerator.Current
 
-            System.Diagnostics.Debug.WriteLine(iphosteentry.Key)
-            System.Diagnostics.Debug.WriteLine(iphosteentry.Value)
+            System.Diagnostics.Debug.WriteLine(oHashEntry.Key)
+            System.Diagnostics.Debug.WriteLine(oHashEntry.Value)
 
             ' The first other profile with the same cached value decides the result. If either
             ' side failed to resolve, that counts as no conflict rather than moving on to later
             ' entries.
-            If iphosteentry.Key <> szProfileName And iphosteentry.Value = szIPAddress Then
+            If oHashEntry.Key <> szProfileName And oHashEntry.Value = szIPAddress Then
 
-                If iphosteentry.Value = Nothing Or szIPAddress = Nothing Then
+                If oHashEntry.Value = Nothing Or szIPAddress = Nothing Then
 
                     Return False
 
