@@ -336,23 +336,23 @@ Public Class cCleanUpCache
         Dim dirInfo As DirectoryInfo
         Dim dirSourceSubInfo As DirectoryInfo
         Dim fileInfo As FileInfo
-        Dim szSRCTemp As String
-        Dim szDESTTemp As String
+        Dim szRemoteDir As String
+        Dim szRemoteFile As String
 
         Try
             dirInfo = New DirectoryInfo(szLocalPath)
             For Each dirSourceSubInfo In dirInfo.GetDirectories("*")
 
-                szSRCTemp = m_szRemoteRootFolder & "/" & dirSourceSubInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
-                szSRCTemp = szSRCTemp.Replace("\", "/")
+                szRemoteDir = m_szRemoteRootFolder & "/" & dirSourceSubInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
+                szRemoteDir = szRemoteDir.Replace("\", "/")
 
-                arLstRemoteDirsToCreate.Add(szSRCTemp)
+                arLstRemoteDirsToCreate.Add(szRemoteDir)
                 TraverseDestAbsent(dirSourceSubInfo.FullName, szLocalRootPath, szRemoteRootPath)
             Next
             For Each fileInfo In dirInfo.GetFiles("*")
-                szDESTTemp = szRemoteRootPath & "/" & fileInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
-                szDESTTemp = szDESTTemp.Replace("\", "/")
-                arLstUploadFiles.Add(szDESTTemp)
+                szRemoteFile = szRemoteRootPath & "/" & fileInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
+                szRemoteFile = szRemoteFile.Replace("\", "/")
+                arLstUploadFiles.Add(szRemoteFile)
                 lTotalUpload = lTotalUpload + fileInfo.Length
 
             Next
@@ -375,8 +375,8 @@ Public Class cCleanUpCache
         Dim dirInfo As DirectoryInfo
         Dim dirSourceSubInfo As DirectoryInfo
         Dim fileInfo As FileInfo
-        Dim szSRCTemp As String
-        Dim szDESTTemp As String
+        Dim szRemoteDir As String
+        Dim szRemoteFile As String
 
         dirInfo = New DirectoryInfo(szLocalPath)
         If (bDirExists) Then
@@ -393,9 +393,9 @@ Public Class cCleanUpCache
                     objDir = objFTP.GetDirectoryListing("")
                     Call TraverseLocalAndRemoteDirs(dirSourceSubInfo.FullName, True)
                 Catch
-                    szSRCTemp = m_szRemoteRootFolder & "/" & dirSourceSubInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
-                    szSRCTemp = szSRCTemp.Replace("\", "/")
-                    arLstRemoteDirsToCreate.Add(szSRCTemp)
+                    szRemoteDir = m_szRemoteRootFolder & "/" & dirSourceSubInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
+                    szRemoteDir = szRemoteDir.Replace("\", "/")
+                    arLstRemoteDirsToCreate.Add(szRemoteDir)
 
                     Call TraverseLocalAndRemoteDirs(dirSourceSubInfo.FullName, False)
                 End Try
@@ -420,10 +420,10 @@ Public Class cCleanUpCache
                     ' root. With root "C:\Data", file "C:\Data\a\b.txt" gives "a\b.txt"; under
                     ' remote "/pub" it becomes "/pub/a/b.txt". The path must begin with
                     ' m_szLocalRootFolder exactly.
-                    szDESTTemp = m_szRemoteRootFolder & "/" & fileInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
-                    szDESTTemp = szDESTTemp.Replace("\", "/")
+                    szRemoteFile = m_szRemoteRootFolder & "/" & fileInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
+                    szRemoteFile = szRemoteFile.Replace("\", "/")
 
-                    arLstUploadFiles.Add(szDESTTemp)
+                    arLstUploadFiles.Add(szRemoteFile)
                     lTotalUpload = lTotalUpload + fileInfo.Length
                 End If
 
@@ -435,9 +435,9 @@ Public Class cCleanUpCache
             objDir = objFTP.GetDirectoryListing("")
         Else
             For Each fileInfo In dirInfo.GetFiles("*")
-                szDESTTemp = m_szRemoteRootFolder & "/" & fileInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
-                szDESTTemp = szDESTTemp.Replace("\", "/")
-                arLstUploadFiles.Add(szDESTTemp)
+                szRemoteFile = m_szRemoteRootFolder & "/" & fileInfo.FullName.Substring(Len(m_szLocalRootFolder) + 1)
+                szRemoteFile = szRemoteFile.Replace("\", "/")
+                arLstUploadFiles.Add(szRemoteFile)
                 lTotalUpload = lTotalUpload + fileInfo.Length
 
             Next
@@ -558,38 +558,38 @@ Public Class cCleanUpCache
 
     Private Sub displayAll()
         Dim iCount As Integer
-        Dim szStr As String
-        Dim szStrDir As String
+        Dim szUploadList As String
+        Dim szListText As String
 
         Try
             MsgBox("Completed Synchronization for " & szProfile, MsgBoxStyle.Information, "Synchronization Completion")
             For iCount = 0 To arLstLocalDirsToCreate.Count - 1
-                szStrDir = szStrDir & arLstLocalDirsToCreate(iCount) & vbNewLine
+                szListText = szListText & arLstLocalDirsToCreate(iCount) & vbNewLine
             Next
-            MsgBox(szStrDir, MsgBoxStyle.OkOnly, "Folders to Create At Local site")
+            MsgBox(szListText, MsgBoxStyle.OkOnly, "Folders to Create At Local site")
             System.Diagnostics.Debug.WriteLine("Folders to Create At Local site")
-            System.Diagnostics.Debug.WriteLine(szStrDir)
-            szStrDir = ""
+            System.Diagnostics.Debug.WriteLine(szListText)
+            szListText = ""
             For iCount = 0 To arLstDownloadFiles.Count - 1
-                szStrDir = szStrDir & arLstDownloadFiles(iCount) & vbNewLine
+                szListText = szListText & arLstDownloadFiles(iCount) & vbNewLine
             Next
-            MsgBox(szStrDir, MsgBoxStyle.OkOnly, "List of Download Files")
+            MsgBox(szListText, MsgBoxStyle.OkOnly, "List of Download Files")
             System.Diagnostics.Debug.WriteLine("List of Download Files")
-            System.Diagnostics.Debug.WriteLine(szStrDir)
-            szStrDir = ""
+            System.Diagnostics.Debug.WriteLine(szListText)
+            szListText = ""
             For iCount = 0 To arLstRemoteDirsToCreate.Count - 1
-                szStrDir = szStrDir & arLstRemoteDirsToCreate(iCount) & vbNewLine
+                szListText = szListText & arLstRemoteDirsToCreate(iCount) & vbNewLine
             Next
-            MsgBox(szStrDir, MsgBoxStyle.OkOnly, "Folders to Create At Remote site")
+            MsgBox(szListText, MsgBoxStyle.OkOnly, "Folders to Create At Remote site")
             System.Diagnostics.Debug.WriteLine("Folders to Create At Remote site")
-            System.Diagnostics.Debug.WriteLine(szStrDir)
+            System.Diagnostics.Debug.WriteLine(szListText)
 
             For iCount = 0 To arLstUploadFiles.Count - 1
-                szStr = szStr & arLstUploadFiles(iCount) & vbNewLine
+                szUploadList = szUploadList & arLstUploadFiles(iCount) & vbNewLine
             Next
-            MsgBox(szStr, MsgBoxStyle.OkOnly, "List of Upload Files")
+            MsgBox(szUploadList, MsgBoxStyle.OkOnly, "List of Upload Files")
             System.Diagnostics.Debug.WriteLine("List of Upload Files")
-            System.Diagnostics.Debug.WriteLine(szStr)
+            System.Diagnostics.Debug.WriteLine(szUploadList)
         Catch oEx As ThreadAbortException
 
         Catch oExp As Exception
