@@ -16,20 +16,20 @@ Public Class cFTPDirList
         ByVal lFileSize As Long, ByVal sFileName As String, _
         ByVal sParDir As String, _
         ByVal bIsDir As Boolean) As cFTPDirItem
-        Dim Item As New cFTPDirItem
-        Dim aArray() As String
-        Dim sDummy As String
+        Dim oItem As New cFTPDirItem
+        Dim sLinkParts() As String
+        Dim sModeString As String
 
 
         ' Keeps the attribute text after the first line feed; with no line feed InStr gives 0 and
         ' the whole text is kept. For "ab" & vbLf & "cd", 5 - 3 = 2 characters give "cd".
-        sDummy = Right(sAttrib, Len(sAttrib) - InStr(1, sAttrib, vbLf))
+        sModeString = Right(sAttrib, Len(sAttrib) - InStr(1, sAttrib, vbLf))
 
         ' Entries without a name are never added.
         If sFileName = "" Then Return Nothing
 
 
-        With Item
+        With oItem
             If bIsDir Then
                 .m_bDirectory = True
             Else
@@ -37,7 +37,7 @@ Public Class cFTPDirList
             End If
 
             ' A leading "l" in the mode string marks a symbolic link.
-            If Left(sDummy, 1) = "l" Then
+            If Left(sModeString, 1) = "l" Then
                 .m_bIsLink = True
             Else
                 .m_bIsLink = False
@@ -66,13 +66,13 @@ Public Class cFTPDirList
             ' after, with ">" removed, is the target. "docs -> /var/docs" gives "docs" and
             ' "/var/docs".
             If .m_bIsLink = True Then
-                aArray = sFileName.Split("-".ToCharArray)
-                .m_sLinkString = Trim(aArray(1)).Replace(">", "").Trim
+                sLinkParts = sFileName.Split("-".ToCharArray)
+                .m_sLinkString = Trim(sLinkParts(1)).Replace(">", "").Trim
                 ' For a relative target, doubled slashes are collapsed to one.
                 If .m_sLinkString.StartsWith("/") = False Then
-                    .m_sLinkString = Trim(aArray(1)).Replace(">", "").Trim().Replace("//", "/")
+                    .m_sLinkString = Trim(sLinkParts(1)).Replace(">", "").Trim().Replace("//", "/")
                 End If
-                .m_sFileName = Trim(aArray(0)).Replace(">", "").Trim
+                .m_sFileName = Trim(sLinkParts(0)).Replace(">", "").Trim
             Else
                 .m_sFileName = sFileName
             End If
@@ -82,7 +82,7 @@ Public Class cFTPDirList
         
         If sFileName = "" Then Exit Function
 
-        mCol.Add(Item)
+        mCol.Add(oItem)
     End Function
     Public Function Clear()
         If mCol.Count > 0 Then
@@ -309,16 +309,13 @@ Public Class cFTPDirList
     ''' 24-hour "HH:mm"; hour 9 and minute 5 give "09:05".
     ''' </summary>
     Private Function GetTimeString(ByVal dtDate As Date) As String
-        Dim sTime As String
-        sTime = Format(dtDate.Hour, "00") & ":" & Format(dtDate.Minute, "00")
-
-        Return sTime
+        Return Format(dtDate.Hour, "00") & ":" & Format(dtDate.Minute, "00")
     End Function
     Private Function GetUniqueKey(ByVal sFileName As String) As String
-        Dim Item As Object
-        Item = mCol.Item(sFileName)
+        Dim oItem As Object
+        oItem = mCol.Item(sFileName)
 
-        If Item Is Nothing Then
+        If oItem Is Nothing Then
             Return sFileName
         Else
             Return GetUniqueKey(sFileName & "K1")
