@@ -64,7 +64,7 @@ Public Class cSynchControls
     Private Sub PlaceSynchControls(ByRef oTabPage As Crownwood.Magic.Controls.TabPage, _
                                    ByVal sProfileName As String, _
                                    ByVal oOperation As Operations)
-        oTabPage.Name = CStr(m_sProfileName & "_m_oTabPage")
+        oTabPage.Name = m_sProfileName & "_m_oTabPage"
         oTabPage.Controls.Add(pnlSynchMain)
         pnlSynchMain.Dock = DockStyle.Fill
         stbSynch_Resize(stbSynch, New System.EventArgs)
