@@ -516,17 +516,17 @@ Public Class cThreading
             End If
             ' Only 1, 2 and 3 create a thread. Any other value leaves the new slot Nothing.
             Select Case iOperationType
-                Case 1
+                Case Schedule_Operation.SYNCHRONIZEOPERATION
                     sProfileName = GetProfileNameForDesc(sProfileName)
                     gfrm_main.AddSynchTabBySched(GetProfileDescForName(sProfileName))
                     thdTasks(thdTasks.Length - 1) = _
                     cNewThread.CreateThread(AddressOf CallSynchronize, sProfileName)
 
-                Case 2
+                Case Schedule_Operation.BACKUPOPERATION
                     sBackupLabel = GetRealBackUpLabel(sProfileName)
                     thdTasks(thdTasks.Length - 1) = _
                     cNewThread.CreateThread(AddressOf CallBackup, sBackupLabel)
-                Case 3
+                Case Schedule_Operation.CLEANUPOPERATION
                     sProfileName = GetProfileNameForDesc(sProfileName)
                     thdTasks(thdTasks.Length - 1) = _
                     cNewThread.CreateThread(AddressOf CallCleanUP, sProfileName)
@@ -557,7 +557,7 @@ Public Class cThreading
             ' CallSynchronize reads the task number from the last record as soon as it runs, so
             ' every field is filled before Start.
             oThreadInfos(oThreadInfos.Length - 1).m_iOperation = iOperationType
-            If iOperationType = 2 Then
+            If iOperationType = Schedule_Operation.BACKUPOPERATION Then
                 'Process for ad-hoc backup
                 Dim objBackupFileHandling As New clsBackupFileHandling
                 Dim sBckpProfileName As String = _
