@@ -205,7 +205,7 @@ Module modQuickConnect
 			tmprec.m_iLfNewer = 0
 			tmprec.m_ilsize = 0
 			tmprec.m_irsize = 0
-			tmprec.m_actionrule = 0
+			tmprec.m_actionrule = AutoFTPManager.AFMProfileFunctions.modProfile.eActionRules.TIME_STAMP
 			tmprec.m_bChangeModificationTimeAfterUpload = True
             Return tmprec
 
