@@ -91,11 +91,11 @@ Namespace AutoFTPManager
         'Declarations for globally accessible variables
         Public gExtensionHash As New Hashtable
 
-        Public Const OPEARTION_FILE_MANAGER As Integer = 0
-        Public Const OPEARTION_SYNCHRONIZATION As Integer = 1
-        Public Const OPEARTION_BACKUP As Integer = 2
-        Public Const OPEARTION_COMPARATOR As Integer = 3
-        Public Const OPEARTION_CLEANUP As Integer = 4
+        Public Const OPERATION_FILE_MANAGER As Integer = 0
+        Public Const OPERATION_SYNCHRONIZATION As Integer = 1
+        Public Const OPERATION_BACKUP As Integer = 2
+        Public Const OPERATION_COMPARATOR As Integer = 3
+        Public Const OPERATION_CLEANUP As Integer = 4
         Public Const OPERATION_SCHEDULER As Integer = 5
 
         Public Const PROFILE_LIMIT As Integer = 50
