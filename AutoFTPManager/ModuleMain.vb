@@ -91,11 +91,11 @@ Namespace AutoFTPManager
         'Declarations for globally accessible variables
         Public gExtensionHash As New Hashtable
 
-        Public Const OPEARTION_FILE_MANAGER As Integer = 0
-        Public Const OPEARTION_SYNCHRONIZATION As Integer = 1
-        Public Const OPEARTION_BACKUP As Integer = 2
-        Public Const OPEARTION_COMPARATOR As Integer = 3
-        Public Const OPEARTION_CLEANUP As Integer = 4
+        Public Const OPERATION_FILE_MANAGER As Integer = 0
+        Public Const OPERATION_SYNCHRONIZATION As Integer = 1
+        Public Const OPERATION_BACKUP As Integer = 2
+        Public Const OPERATION_COMPARATOR As Integer = 3
+        Public Const OPERATION_CLEANUP As Integer = 4
         Public Const OPERATION_SCHEDULER As Integer = 5
 
         Public Const PROFILE_LIMIT As Integer = 50
@@ -441,8 +441,8 @@ Namespace AutoFTPManager
                 For Each Proc In Procs
                     If Proc.Id <> System.Diagnostics.Process.GetCurrentProcess.Id Then
                         ' The delegate only needs to live for the synchronous EnumWindows call.
-                        Dim foo As New EnumWindowProcDelegate(AddressOf EnumWindowProc)
-                        EnumWindows(foo, Proc.Id)
+                        Dim enumWindowCallback As New EnumWindowProcDelegate(AddressOf EnumWindowProc)
+                        EnumWindows(enumWindowCallback, Proc.Id)
                         found = True
                     End If
                 Next

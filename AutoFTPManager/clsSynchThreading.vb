@@ -147,10 +147,8 @@ Public Class clsSynchThreading
             If (iScheduleIndex <> -1) Then
                 If oThreading.oThreadInfos(iScheduleIndex).m_iOperation = Schedule_Operation.SYNCHRONIZEOPERATION Then
 
-                    Dim sMsg1 As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
-                    'Fix for bug Id  = 495
-                    If sMsg1 = MsgBoxResult.Yes Then
-                        'Fix end for bug ID = 495
+                    Dim eAnswer As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
+                    If eAnswer = MsgBoxResult.Yes Then
                         If Not IsNothing(oThreading) Then
                             If Not IsNothing(oThreading.oThreadInfos) Then
                                 ' The index is fetched again after the modal box, because the
@@ -171,11 +169,9 @@ Public Class clsSynchThreading
                     End If
 
                 ElseIf oThreading.oThreadInfos(iScheduleIndex).m_iOperation = Schedule_Operation.DOWNLOADINSTALL Then
-                    Dim sMsg1 As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_and_Install, ModuleMain.gfrm_main)
+                    Dim eAnswer As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_and_Install, ModuleMain.gfrm_main)
 
-                    'Fix end for bug ID = 495
-                    If sMsg1 = MsgBoxResult.Yes Then
-                        'Fix end for bug ID = 495
+                    If eAnswer = MsgBoxResult.Yes Then
                         If Not IsNothing(oThreading) Then
                             If Not IsNothing(oThreading.oThreadInfos) Then
                                 iScheduleIndex = oThreading.GetIndexOfProfile(szProfile)
@@ -193,10 +189,8 @@ Public Class clsSynchThreading
                         Exit Sub
                     End If
                 ElseIf oThreading.oThreadInfos(iScheduleIndex).m_iOperation = Schedule_Operation.DOWNLOAD_ONLY Then
-                    Dim sMsg1 As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_Only, ModuleMain.gfrm_main)
-                    'Fix for bug Id  = 495
-                    If sMsg1 = MsgBoxResult.Yes Then
-                        'Fix end for bug ID = 495
+                    Dim eAnswer As MsgBoxResult = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Stop_Scheduled_Download_Only, ModuleMain.gfrm_main)
+                    If eAnswer = MsgBoxResult.Yes Then
                         oThreading.oThreadInfos(iScheduleIndex).m_lTotBytes = -1
                         g_oFrmMain.EnableStop(False)
                     Else
@@ -218,7 +212,7 @@ Public Class clsSynchThreading
 
             bFromScheduler = False
 
-            Dim y As Integer = -1
+            Dim iSynchIndex As Integer = -1
             ' The lock is released before the confirmation box, so other threads are not blocked
             ' while the user decides. The index found here is only re-checked afterwards.
             frmMain.oSynchMutex.WaitOne()
@@ -236,7 +230,7 @@ Public Class clsSynchThreading
 
                 If StrComp(szTProfileName, szProfile) = 0 Then
 
-                    y = i
+                    iSynchIndex = i
                     Exit For
 
                 End If
@@ -245,34 +239,34 @@ Public Class clsSynchThreading
 
             frmMain.oSynchMutex.ReleaseMutex()
 
-            If Not y = -1 Then
+            If Not iSynchIndex = -1 Then
 
-                'y will be always valid??????
-                If frmMain.arUdtSynch(y).threadSynch Is Nothing Then
+                'iSynchIndex will be always valid??????
+                If frmMain.arUdtSynch(iSynchIndex).threadSynch Is Nothing Then
 
                     'Go ahead ... come out of stop
                     Exit Sub
 
                 End If
 
-                If frmMain.arUdtSynch(y).threadSynch.IsAlive Then
+                If frmMain.arUdtSynch(iSynchIndex).threadSynch.IsAlive Then
 
                     'Save the current profile name.
-                    szTempProfile = frmMain.arUdtSynch(y).szSynchProfile
+                    szTempProfile = frmMain.arUdtSynch(iSynchIndex).szSynchProfile
 
-                    Dim sMsg0 As MsgBoxResult = MsgBoxResult.Cancel
+                    Dim eAnswer As MsgBoxResult = MsgBoxResult.Cancel
 
-                    If frmMain.arUdtSynch(y).iSynchType = 0 Then
-                        sMsg0 = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
+                    If frmMain.arUdtSynch(iSynchIndex).iSynchType = 0 Then
+                        eAnswer = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_Cancel_Synchronization, ModuleMain.gfrm_main)
                     Else
-                        sMsg0 = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_stop_preview, ModuleMain.gfrm_main)
+                        eAnswer = ShowMsgBox(AFM_Message.AFM_Messages.ask_To_stop_preview, ModuleMain.gfrm_main)
                     End If
 
 
-                    If sMsg0 = MsgBoxResult.Yes Then
+                    If eAnswer = MsgBoxResult.Yes Then
 
                         ' While the box was open, removeThread may have compacted the array. Index
-                        ' y can then point at another profile or be out of range, and the Catch
+                        ' iSynchIndex can then point at another profile or be out of range, and the Catch
                         ' handles the second case by leaving without stopping anything.
                         Try
 
@@ -280,7 +274,7 @@ Public Class clsSynchThreading
                             'the array before. If this is not the case, then it is highly possible that the user
                             'has stopped the thread while he was at the message box and another thread has come
                             'in the place of the current thread stopped. In this case, we should not stop this thread
-                            If Not szTempProfile = frmMain.arUdtSynch(y).szSynchProfile Then
+                            If Not szTempProfile = frmMain.arUdtSynch(iSynchIndex).szSynchProfile Then
 
                                 ShowMsgBox(AFM_Message.AFM_Messages.Addl_Message__Synchronization_has_Stopped, ModuleMain.gfrm_main)
                                 Exit Sub
@@ -298,17 +292,17 @@ Public Class clsSynchThreading
                         ' while the array is rebuilt. (The thread may be waiting for it: Mono does
                         ' not abort a thread out of a mutex wait, so the abort may come once it
                         ' holds the mutex.)
-                        frmMain.arUdtSynch(y).lTotalLength = -1
+                        frmMain.arUdtSynch(iSynchIndex).lTotalLength = -1
 
-                        frmMain.arUdtSynch(y).lblProgress.Visible = False
-                        frmMain.arUdtSynch(y).lblTextProgress.Visible = False
-                        frmMain.arUdtSynch(y).picProgress.Visible = False
-                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(y).lblProgress)
-                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(y).lblTextProgress)
-                        frmMain.arUdtSynch(y).lblProgress = Nothing
-                        frmMain.arUdtSynch(y).lblTextProgress = Nothing
-                        frmMain.arUdtSynch(y).threadSynch.Abort()
-                        frmMain.arUdtSynch(y).threadSynch.Join()
+                        frmMain.arUdtSynch(iSynchIndex).lblProgress.Visible = False
+                        frmMain.arUdtSynch(iSynchIndex).lblTextProgress.Visible = False
+                        frmMain.arUdtSynch(iSynchIndex).picProgress.Visible = False
+                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblProgress)
+                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblTextProgress)
+                        frmMain.arUdtSynch(iSynchIndex).lblProgress = Nothing
+                        frmMain.arUdtSynch(iSynchIndex).lblTextProgress = Nothing
+                        frmMain.arUdtSynch(iSynchIndex).threadSynch.Abort()
+                        frmMain.arUdtSynch(iSynchIndex).threadSynch.Join()
                         Try
                             frmMain.oSynchMutex.WaitOne()
                         Catch ex As AbandonedMutexException
@@ -316,7 +310,6 @@ Public Class clsSynchThreading
                         End Try
                         removeThread(szProfile, False)
 
-                        'Implemented for Bug Id = 504
                         'After the profile is stopped by the user, the stop menu button is to be disabled for all scheduled works of the corresponding profile
                         g_oFrmMain.ChangeStopEnablityForTransfer()
 
@@ -333,14 +326,14 @@ Public Class clsSynchThreading
                     ' slot stays in arUdtSynch because removeThread is not called here.
                     ShowMsgBox(AFM_Message.AFM_Messages.Addl_Message__Synchronization_is_already_stopped, ModuleMain.gfrm_main)
                     frmMain.oSynchMutex.WaitOne()
-                    frmMain.arUdtSynch(y).lTotalLength = -1
-                    frmMain.arUdtSynch(y).lblProgress.Visible = False
-                    frmMain.arUdtSynch(y).lblTextProgress.Visible = False
-                    frmMain.arUdtSynch(y).picProgress.Visible = False
-                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(y).lblProgress)
-                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(y).lblTextProgress)
-                    frmMain.arUdtSynch(y).lblProgress = Nothing
-                    frmMain.arUdtSynch(y).lblTextProgress = Nothing
+                    frmMain.arUdtSynch(iSynchIndex).lTotalLength = -1
+                    frmMain.arUdtSynch(iSynchIndex).lblProgress.Visible = False
+                    frmMain.arUdtSynch(iSynchIndex).lblTextProgress.Visible = False
+                    frmMain.arUdtSynch(iSynchIndex).picProgress.Visible = False
+                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblProgress)
+                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblTextProgress)
+                    frmMain.arUdtSynch(iSynchIndex).lblProgress = Nothing
+                    frmMain.arUdtSynch(iSynchIndex).lblTextProgress = Nothing
                     frmMain.oSynchMutex.ReleaseMutex()
                 End If
 
@@ -391,10 +384,8 @@ Public Class clsSynchThreading
         Next
 
 
-        'FIX for bug ID 495
         frmMain.oSynchMutex.ReleaseMutex()
         Return False
-        'FIX for bug ID 495
 
     End Function
 
@@ -427,12 +418,12 @@ Public Class clsSynchThreading
 
         Try
 
-            Dim iphosteentry As System.Net.IPHostEntry = Dns.GetHostByName(szName)
+            Dim oHostEntry As System.Net.IPHostEntry = Dns.GetHostByName(szName)
             ' The Long constructor and the Address property only handle IPv4. An IPv6 first
             ' address throws, and the Catch turns that into Nothing.
-            Dim iplocaladdress As New System.Net.IPAddress(iphosteentry.AddressList(0).Address)
+            Dim oIPAddress As New System.Net.IPAddress(oHostEntry.AddressList(0).Address)
 
-            getIPAddress = iplocaladdress.ToString
+            getIPAddress = oIPAddress.ToString
 
         Catch
 
@@ -448,7 +439,7 @@ Public Class clsSynchThreading
     ''' </summary>
     Private Function checkForConflictingIPs(ByVal szProfileName As String, ByVal szHostName As String) As Boolean
 
-        Dim iphosteentry As System.Collections.DictionaryEntry
+        Dim oHashEntry As System.Collections.DictionaryEntry
         Dim szIPAddress As String
 
         If Not m_hashIPs.Contains(szProfileName) Then
@@ -467,21 +458,21 @@ Public Class clsSynchThreading
 
         ' This compares against every profile cached since this object was created, whether it is
         ' still running or not. Entries are never removed from m_hashIPs.
-        Dim ienumerator As System.Collections.IDictionaryEnumerator = m_hashIPs.GetEnumerator
+        Dim oHashEnumerator As System.Collections.IDictionaryEnumerator = m_hashIPs.GetEnumerator
 
-        While (ienumerator.MoveNext)
+        While (oHashEnumerator.MoveNext)
 
-            iphosteentry = ienumerator.Current
+            oHashEntry = oHashEnumerator.Current
 
-            System.Diagnostics.Debug.WriteLine(iphosteentry.Key)
-            System.Diagnostics.Debug.WriteLine(iphosteentry.Value)
+            System.Diagnostics.Debug.WriteLine(oHashEntry.Key)
+            System.Diagnostics.Debug.WriteLine(oHashEntry.Value)
 
             ' The first other profile with the same cached value decides the result. If either
             ' side failed to resolve, that counts as no conflict rather than moving on to later
             ' entries.
-            If iphosteentry.Key <> szProfileName And iphosteentry.Value = szIPAddress Then
+            If oHashEntry.Key <> szProfileName And oHashEntry.Value = szIPAddress Then
 
-                If iphosteentry.Value = Nothing Or szIPAddress = Nothing Then
+                If oHashEntry.Value = Nothing Or szIPAddress = Nothing Then
 
                     Return False
 
@@ -656,8 +647,8 @@ Public Class clsSynchThreading
         Dim i As Integer
 
         Dim arTemp() As udtSynch
-        Dim x As Integer = 0
-        Dim y As Integer = -1
+        Dim iKeptCount As Integer = 0
+        Dim iRemovedIndex As Integer = -1
 
         'GIVE CHANCE TO OTHER THREADS ... THIS IS UNSAFE
         If frmMain.arUdtSynch Is Nothing Then
@@ -694,15 +685,15 @@ Public Class clsSynchThreading
 
                 If Not StrComp(arTemp(i).szSynchProfile, szProfile) = 0 Then
 
-                    ReDim Preserve frmMain.arUdtSynch(x)
+                    ReDim Preserve frmMain.arUdtSynch(iKeptCount)
 
-                    frmMain.arUdtSynch(x) = arTemp(i)
+                    frmMain.arUdtSynch(iKeptCount) = arTemp(i)
 
-                    x = x + 1
+                    iKeptCount = iKeptCount + 1
 
                 Else
 
-                    y = i
+                    iRemovedIndex = i
 
                 End If
 

@@ -28,7 +28,6 @@ Public Module modProfile
 
     Public g_sCleanUpCaheDir As String
 
-    'fix for R500829
     'Separator used in profile file
     Public Const g_sProfileFileSep As String = "?"
 
@@ -202,7 +201,7 @@ Public Module modProfile
         Dim sTemp As String
         Dim sProfileRecords() As String
         Dim sProfileRecord() As String
-        Dim Range() As System.Char
+        Dim chSeparator() As System.Char
         Dim sTempRecord As String
         Dim oBugReport As frmSendError
 
@@ -268,8 +267,8 @@ Public Module modProfile
 
             oAsyncFile.Close()
 
-            Range = New System.Char() {g_sProfileFileSep}
-            sProfileRecord = sTempRecord.Split(Range)
+            chSeparator = New System.Char() {g_sProfileFileSep}
+            sProfileRecord = sTempRecord.Split(chSeparator)
             System.Threading.Monitor.Exit(oAsyncFile)
 
             ' Index 30 is the description, because index 0 of sTempRecord is the record number.
@@ -959,7 +958,6 @@ Public Module modProfile
         End Try
     End Function
 
-    'fix for R500829
     'Function to get all profile record
     Public Function GetProfileList() As String()
         ' Returns "user@host" (fields 2 and 1, host with any suffix) at indexes 1 to count; index
@@ -1162,7 +1160,7 @@ Public Module modProfile
         Dim bFileOp As Boolean
         Dim oAsyncFile As New cAsyncFile
         Dim sProfileRecord() As String
-        Dim Range() As System.Char
+        Dim chSeparator() As System.Char
         Dim oBugReport As frmSendError
         Try
             If CheckProfileFileForChange() Then Return Nothing
@@ -1225,8 +1223,8 @@ Public Module modProfile
             Next
 
             oAsyncFile.Close()
-            Range = New System.Char() {g_sProfileFileSep}
-            sProfileRecord = sTempProfileData.Split(Range)
+            chSeparator = New System.Char() {g_sProfileFileSep}
+            sProfileRecord = sTempProfileData.Split(chSeparator)
             System.Threading.Monitor.Exit(oAsyncFile)
             Return sProfileRecord(30)
         Catch oThreadException As Threading.ThreadAbortException
@@ -1300,7 +1298,6 @@ Public Module modProfile
                 CheckProfileFileForChange = True
             End If
 
-            'fix for R500829
             'When we try to open a profile file which will not have any data the open method will throw an error
             'as the file size is zero i do not want to write the file size as zero. that will kill the whole purpose
             'of the file as in our case it would result in a file with zero profiles and we have no data available.
@@ -1796,15 +1793,15 @@ Public Module modProfile
     ''' </summary>
     Public Function GetIgnoreList(ByVal sIgnoreString As String) As cIgnoreList
         Dim i As Integer
-        Dim sgnoreListString() As String
+        Dim sIgnoreFields() As String
         Dim udtGetIgnoreRec As udtIgnoreRec
-        Dim oIgoreList As cIgnoreList
+        Dim oIgnoreList As cIgnoreList
         Dim sTempRec() As String
         Dim oBugReport As frmSendError
 
         Try
 
-            oIgoreList = New cIgnoreList
+            oIgnoreList = New cIgnoreList
 
             ' In VB an empty string compares equal to Nothing. An empty field therefore returns
             ' Nothing rather than an empty list, and readers store that Nothing in the profile.
@@ -1815,24 +1812,24 @@ Public Module modProfile
             For i = LBound(sTempRec) To UBound(sTempRec)
                 ' Each entry needs all four parts. An entry with fewer parts throws on the index,
                 ' and the handler shows the error dialog and returns Nothing.
-                sgnoreListString = sTempRec(i).Split(New Char() {CChar("<")})
-                udtGetIgnoreRec.m_sName = sgnoreListString(0)
-                If Val(sgnoreListString(1)) = IgnoreType.EXTENSION Then
+                sIgnoreFields = sTempRec(i).Split(New Char() {CChar("<")})
+                udtGetIgnoreRec.m_sName = sIgnoreFields(0)
+                If Val(sIgnoreFields(1)) = IgnoreType.EXTENSION Then
                     udtGetIgnoreRec.m_iType = IgnoreType.EXTENSION
-                ElseIf Val(sgnoreListString(1)) = IgnoreType.FILE Then
+                ElseIf Val(sIgnoreFields(1)) = IgnoreType.FILE Then
                     udtGetIgnoreRec.m_iType = IgnoreType.FILE
-                ElseIf Val(sgnoreListString(1)) = IgnoreType.FOLDER Then
+                ElseIf Val(sIgnoreFields(1)) = IgnoreType.FOLDER Then
                     udtGetIgnoreRec.m_iType = IgnoreType.FOLDER
                 End If
-                udtGetIgnoreRec.m_sPathOrDesc = sgnoreListString(2)
-                If Val(sgnoreListString(3)) = 1 Then
+                udtGetIgnoreRec.m_sPathOrDesc = sIgnoreFields(2)
+                If Val(sIgnoreFields(3)) = 1 Then
                     udtGetIgnoreRec.m_bIsLocal = True
                 Else
                     udtGetIgnoreRec.m_bIsLocal = False
                 End If
-                oIgoreList.Add(udtGetIgnoreRec)
+                oIgnoreList.Add(udtGetIgnoreRec)
             Next
-            Return oIgoreList
+            Return oIgnoreList
 
         Catch oException As Exception
             oBugReport = New frmSendError
@@ -1852,7 +1849,7 @@ Public Module modProfile
     ''' Inverse of GetIgnoreList. The list is walked from 1 to Count, and a Nothing or empty list
     ''' gives Nothing, which GetProfileInput writes as an empty field.
     ''' </summary>
-    Public Function GetIgnoreString(ByVal IncludeList As cIgnoreList) As String
+    Public Function GetIgnoreString(ByVal oIgnoreList As cIgnoreList) As String
         Dim i As Integer
         Dim sIgnore As String
         Dim sTemp As String
@@ -1861,14 +1858,14 @@ Public Module modProfile
 
         Try
             sTemp = Nothing
-            If IncludeList Is Nothing Then Return Nothing
+            If oIgnoreList Is Nothing Then Return Nothing
 
-            For i = 1 To IncludeList.Count
-                udtIgnoreRec = IncludeList.Item(i)
+            For i = 1 To oIgnoreList.Count
+                udtIgnoreRec = oIgnoreList.Item(i)
                 sIgnore = udtIgnoreRec.m_sName & "<"
-                sIgnore = sIgnore & Trim(Str(IncludeList.Item(i).m_iType)) & "<"
-                sIgnore = sIgnore & IncludeList.Item(i).m_sPathOrDesc & "<"
-                If IncludeList.Item(i).m_bIsLocal Then
+                sIgnore = sIgnore & Trim(Str(oIgnoreList.Item(i).m_iType)) & "<"
+                sIgnore = sIgnore & oIgnoreList.Item(i).m_sPathOrDesc & "<"
+                If oIgnoreList.Item(i).m_bIsLocal Then
                     sIgnore = sIgnore & "1"
                 Else
                     sIgnore = sIgnore & "0"
@@ -2020,7 +2017,6 @@ Public Module modProfile
                 udtProfiles(UBound(udtProfiles)) = udtProfileReturn
             Next
             oAsyncFile.Close()
-            'modifications for R504274 call close only once
 
             System.Threading.Monitor.Exit(oAsyncFile)
             Return udtProfiles
@@ -2044,7 +2040,6 @@ Public Module modProfile
         End Try
     End Function
 
-    'fix for R500829
     'Function to get profile name for corresponding profile descriptiion
     Public Function GetProfileNameForDesc(ByVal sProfileDescription As String) As String
         ' The lookup is exact and case-sensitive, and an unknown description gives Nothing.
@@ -2053,7 +2048,6 @@ Public Module modProfile
         Return CType(gProfDescToName.Item(sProfileDescription), String)
     End Function
 
-    'fix for R500829
     'Function to get all profile records folders
     Public Function GetLocalFolder() As String()
         ' Returns field 4, the local folder, at indexes 1 to count; index 0 stays Nothing. The
@@ -2099,8 +2093,6 @@ Public Module modProfile
                 sProfileList(i) = sProfileDetails(4)
             Next
             oAsyncFile.Close()
-            'fix for R501159
-            'Remote folder wrong return values
 
             System.Threading.Monitor.Exit(oAsyncFile)
             Return sProfileList
@@ -2125,7 +2117,6 @@ Public Module modProfile
 
     End Function
 
-    'fix for R500829
     'Function to get all profile records folders
     Public Function GetRemoteFolder() As String()
         ' Returns field 5, the remote folder, at indexes 1 to count; index 0 stays Nothing. The
@@ -2171,8 +2162,6 @@ Public Module modProfile
                 sProfileList(i) = sProfileDetails(5)
             Next
             oAsyncFile.Close()
-            'fix for R501159
-            'Remote folder wrong return values
 
             System.Threading.Monitor.Exit(oAsyncFile)
             Return sProfileList
@@ -2198,7 +2187,6 @@ Public Module modProfile
 
     End Function
 
-    'fix for R500829
     'Function to get profile desc for corresponding profile name
     Public Function GetProfileDescForName(ByVal sProfileName As String) As String
         ' The lookup is exact and case-sensitive, and an unknown name gives Nothing. Calling this
@@ -2253,8 +2241,6 @@ Public Module modProfile
             Next
             oAsyncFile.Close()
 
-            'fix for R501159
-            'Remote folder wrong return values
 
             System.Threading.Monitor.Exit(oAsyncFile)
             Return sProfileList
@@ -2393,44 +2379,44 @@ Public Module modProfile
 
 
     ''' <summary>
-    ''' Parses the include field the same way as GetIgnoreList. The literals 1 to 3 are the
-    ''' IgnoreType values FILE, FOLDER and EXTENSION, and an empty field again returns Nothing.
+    ''' Parses the include field the same way as GetIgnoreList, with the same IgnoreType
+    ''' values FILE, FOLDER and EXTENSION, and an empty field again returns Nothing.
     ''' </summary>
     Public Function GetIncludeList(ByVal sIncludeString As String) As cIncludeList
         Dim i As Integer
-        Dim sgnoreListString() As String
+        Dim sIncludeFields() As String
         Dim udtGetIgnoreRec As udtIgnoreRec
-        Dim oIgoreList As cIncludeList
+        Dim oIncludeList As cIncludeList
         Dim sTempRec() As String
         Dim oBugReport As frmSendError
 
         Try
 
-            oIgoreList = New cIncludeList
+            oIncludeList = New cIncludeList
 
             If sIncludeString = Nothing Then Return Nothing
 
             sTempRec = sIncludeString.Split(New Char() {CChar(">")})
 
             For i = LBound(sTempRec) To UBound(sTempRec)
-                sgnoreListString = sTempRec(i).Split(New Char() {CChar("<")})
-                udtGetIgnoreRec.m_sName = sgnoreListString(0)
-                If Val(sgnoreListString(1)) = 3 Then
-                    udtGetIgnoreRec.m_iType = 3
-                ElseIf Val(sgnoreListString(1)) = 1 Then
-                    udtGetIgnoreRec.m_iType = 1
-                ElseIf Val(sgnoreListString(1)) = 2 Then
-                    udtGetIgnoreRec.m_iType = 2
+                sIncludeFields = sTempRec(i).Split(New Char() {CChar("<")})
+                udtGetIgnoreRec.m_sName = sIncludeFields(0)
+                If Val(sIncludeFields(1)) = IgnoreType.EXTENSION Then
+                    udtGetIgnoreRec.m_iType = IgnoreType.EXTENSION
+                ElseIf Val(sIncludeFields(1)) = IgnoreType.FILE Then
+                    udtGetIgnoreRec.m_iType = IgnoreType.FILE
+                ElseIf Val(sIncludeFields(1)) = IgnoreType.FOLDER Then
+                    udtGetIgnoreRec.m_iType = IgnoreType.FOLDER
                 End If
-                udtGetIgnoreRec.m_sPathOrDesc = sgnoreListString(2)
-                If Val(sgnoreListString(3)) = 1 Then
+                udtGetIgnoreRec.m_sPathOrDesc = sIncludeFields(2)
+                If Val(sIncludeFields(3)) = 1 Then
                     udtGetIgnoreRec.m_bIsLocal = True
                 Else
                     udtGetIgnoreRec.m_bIsLocal = False
                 End If
-                oIgoreList.Add(udtGetIgnoreRec)
+                oIncludeList.Add(udtGetIgnoreRec)
             Next
-            Return oIgoreList
+            Return oIncludeList
 
         Catch oException As Exception
             oBugReport = New frmSendError
