@@ -99,16 +99,16 @@ Partial Public Class frmFileProps
                 'now let's do something for the icons
                 'add the folder icon
                 Dim sExt() As String = Me.m_sPath.Split("."c)
-                Dim bibFiletype As System.Drawing.Icon = modGetLocalIcon.getDirIcon(Application.UserAppDataPath, True)
+                Dim folderIcon As System.Drawing.Icon = modGetLocalIcon.getDirIcon(Application.UserAppDataPath, True)
                 ' The list is cleared first, so index 0 below is always the icon just added.
                 Me.imlPropMain.Images.Clear()
-                Me.imlPropMain.Images.Add(bibFiletype)
+                Me.imlPropMain.Images.Add(folderIcon)
 
                 Me.picRemoteIcon.Image = imlPropMain.Images.Item(0)
 
                 Me.Text = GetFileTitle(Me.m_sPath, "/") & " properties"
 
-                Me.Icon = bibFiletype
+                Me.Icon = folderIcon
 
             Else
                 'we are dealing with a file
@@ -132,7 +132,7 @@ Partial Public Class frmFileProps
                     If sParts(0)(9) = "x" Then : Me.chkRemoteOtX.Checked = True : End If
                 End If
 
-                Dim bibFiletype1 As Icon
+                Dim fileIcon As Icon
 
                 Dim lngDoneIcon As System.IntPtr
                 ' The extension is the text after the last dot anywhere in the full path. With no
@@ -142,16 +142,16 @@ Partial Public Class frmFileProps
                     ' Any failure to get a handle or build an icon from it falls back to the
                     ' default icon, so the dialog still gets an icon.
                     lngDoneIcon = modIconFromReg.getHndToIcon("." & sExt(UBound(sExt)), True)
-                    bibFiletype1 = System.Drawing.Icon.FromHandle(lngDoneIcon)
+                    fileIcon = System.Drawing.Icon.FromHandle(lngDoneIcon)
                 Catch ex As Exception
-                    bibFiletype1 = modGetLocalIcon.getDefaultIcon(True)
+                    fileIcon = modGetLocalIcon.getDefaultIcon(True)
                 End Try
                 Me.imlPropMain.Images.Clear()
-                Me.imlPropMain.Images.Add(bibFiletype1)
+                Me.imlPropMain.Images.Add(fileIcon)
                 Me.picRemoteIcon.Image = imlPropMain.Images.Item(0)
                 Me.Text = GetFileTitle(Me.m_sPath, "/") & " properties"
 
-                Me.Icon = bibFiletype1
+                Me.Icon = fileIcon
 
             End If
 
