@@ -51,11 +51,11 @@ Friend Class frmSendError
         osi.dwOSVersionInfoSize = Runtime.InteropServices.Marshal.SizeOf(osi)
         ' The Boolean result is stored as an Integer, so the report shows "Version: -1" on success
         ' and 0 on failure.
-        Dim bytex As Integer = GetVersionEx(osi)
+        Dim versionExResult As Integer = GetVersionEx(osi)
         Dim os As OperatingSystem = System.Environment.OSVersion
         Dim OsVersion As String = GetOSVersionName(os)
         'Get os version
-        Return "[" & OsVersion & "] Version: " & CStr(bytex) & " Major: " & osi.dwMajorVersion & " Minor: " & osi.dwMinorVersion & " Platform: " & osi.dwPlatformId
+        Return "[" & OsVersion & "] Version: " & CStr(versionExResult) & " Major: " & osi.dwMajorVersion & " Minor: " & osi.dwMinorVersion & " Platform: " & osi.dwPlatformId
 L0:
     End Function
 
@@ -441,32 +441,32 @@ errhandl:
         On Error GoTo errhandl
         Dim exepath As String
         ' Opened with append = True, so earlier records that were never sent are kept.
-        Dim bugfile6 As System.IO.StreamWriter = New System.IO.StreamWriter(Application.StartupPath & "\log.vce", True)
+        Dim logWriter As System.IO.StreamWriter = New System.IO.StreamWriter(Application.StartupPath & "\log.vce", True)
         exepath = Application.StartupPath & "\log.vce"
-        bugfile6.WriteLine("PID : 15")
+        logWriter.WriteLine("PID : 15")
         Dim strVersion As String
         ' GetProductVersion is given a 20-space buffer. Trim removes the padding it leaves.
         strVersion = New String(" "c, 20)
         Call GetProductVersion(strVersion, 20)
         strVersion = strVersion.Trim()
-        bugfile6.WriteLine(" <br>" & "Version : " & strVersion)
+        logWriter.WriteLine(" <br>" & "Version : " & strVersion)
         ' Fields are not zero-padded, so minute 5 is written as "5", not "05".
-        bugfile6.WriteLine(" <br>" & "Date : " & CStr(Date.Now.Month) & "/" & CStr(Date.Now.Day) & "/" & CStr(Date.Now.Year) & " " & CStr(Date.Now.Hour) & ":" & CStr(Date.Now.Minute))
-        bugfile6.WriteLine(" <br>" & "OS : " & os)
-        bugfile6.WriteLine(" <br>" & "Number : " & errnumber)
-        bugfile6.WriteLine(" <br>" & "Function : " & subname)
-        bugfile6.WriteLine(" <br>" & "Module : " & frmname)
+        logWriter.WriteLine(" <br>" & "Date : " & CStr(Date.Now.Month) & "/" & CStr(Date.Now.Day) & "/" & CStr(Date.Now.Year) & " " & CStr(Date.Now.Hour) & ":" & CStr(Date.Now.Minute))
+        logWriter.WriteLine(" <br>" & "OS : " & os)
+        logWriter.WriteLine(" <br>" & "Number : " & errnumber)
+        logWriter.WriteLine(" <br>" & "Function : " & subname)
+        logWriter.WriteLine(" <br>" & "Module : " & frmname)
         ' Only the description and the language name go through ParseStringForHtmlFormat. The
         ' other fields are written as passed in.
-        bugfile6.WriteLine(" <br>" & "Description : " & ParseStringForHtmlFormat(desc))
+        logWriter.WriteLine(" <br>" & "Description : " & ParseStringForHtmlFormat(desc))
         ' This is the CLR version, not a file version. On .NET Framework 4.5 it reads "4, 0".
-        bugfile6.WriteLine(" <br>" & "File Vers : " & CStr(System.Environment.Version.Major) & ", " & CStr(System.Environment.Version.Minor))
-        bugfile6.WriteLine(" <br>" & "Mem Status : " & GetSysMemDetails)
-        bugfile6.WriteLine(" <br>" & "Lang ID : " & ParseStringForHtmlFormat(LangName))
-        bugfile6.WriteLine(" <br>" & "Stack Trace : " & errStackTr)
+        logWriter.WriteLine(" <br>" & "File Vers : " & CStr(System.Environment.Version.Major) & ", " & CStr(System.Environment.Version.Minor))
+        logWriter.WriteLine(" <br>" & "Mem Status : " & GetSysMemDetails)
+        logWriter.WriteLine(" <br>" & "Lang ID : " & ParseStringForHtmlFormat(LangName))
+        logWriter.WriteLine(" <br>" & "Stack Trace : " & errStackTr)
         ' The line holding a single space ends the record before the next "PID : 15" line.
-        bugfile6.WriteLine(" ")
-        bugfile6.Close()
+        logWriter.WriteLine(" ")
+        logWriter.Close()
         Exit Function
 errhandl:
         ' A failure here shows the error text in a message box. sendingbugreport still goes on to
