@@ -876,7 +876,7 @@ labelDirExists:
     Public Sub finishedRestoration(ByVal ar As System.IAsyncResult)
         If m_oFrmRestoreProgress.bCancel Then
             objFTP.FTPDisconnect()
-            Dim abo As New cAbortException("Restoration Aborted")
+            Dim abortException As New cAbortException("Restoration Aborted")
             Me.Close()
         End If
     End Sub
