@@ -1113,7 +1113,7 @@ Public Class frmIgnore
     Private Sub FillRemoteTree(ByVal bRefresh As Boolean)
         Try
             Dim oFakeNode As New TreeNode
-            Dim oFaceTree As New TreeView
+            Dim oFakeTree As New TreeView
             Dim udtParams As udtParams
             Try
                 Me.trvList.Cursor = Cursors.AppStarting
