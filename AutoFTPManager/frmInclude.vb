@@ -711,32 +711,32 @@ Public Class frmInclude
         Try
             Dim k As Integer
             Dim i As Integer
-            Dim iKarr() As Integer
+            Dim arrintIndexes() As Integer
             For i = 0 To (Me.lstExtIgnore.Items.Count - 1)
                 If Me.lstExtIgnore.Items(i).Checked Then
                     ' The array grows by one slot for each checked row, so UBound always points at
                     ' the slot for the current index.
-                    If iKarr Is Nothing Then
-                        ReDim iKarr(0)
-                    ElseIf iKarr.Length = 1 Then
-                        ReDim Preserve iKarr(0 To 1)
+                    If arrintIndexes Is Nothing Then
+                        ReDim arrintIndexes(0)
+                    ElseIf arrintIndexes.Length = 1 Then
+                        ReDim Preserve arrintIndexes(0 To 1)
                     Else
-                        ReDim Preserve iKarr(0 To iKarr.Length)
+                        ReDim Preserve arrintIndexes(0 To arrintIndexes.Length)
                     End If
                     ' The entry leaves m_oIncludeList at once, but its row stays until the loop
                     ' ends, so the index i still matches the visible rows during the scan.
                     m_oIncludeList.Remove(Me.lstExtIgnore.Items(i).Text, IgnoreType.EXTENSION)
-                    iKarr(UBound(iKarr)) = i
+                    arrintIndexes(UBound(arrintIndexes)) = i
                 End If
             Next
-            If Not iKarr Is Nothing Then
+            If Not arrintIndexes Is Nothing Then
                 k = 0
 
-                For i = LBound(iKarr) To UBound(iKarr)
-                    ' The indexes in iKarr are ascending, and each removal shifts later rows up by
+                For i = LBound(arrintIndexes) To UBound(arrintIndexes)
+                    ' The indexes in arrintIndexes are ascending, and each removal shifts later rows up by
                     ' one, so k corrects for rows already removed. For example, checked rows 1, 3
                     ' and 4 are removed as 1, then 3-1=2, then 4-2=2.
-                    Me.lstExtIgnore.Items(iKarr(i) - k).Remove()
+                    Me.lstExtIgnore.Items(arrintIndexes(i) - k).Remove()
                     k = k + 1
                 Next
             End If
@@ -783,27 +783,27 @@ Public Class frmInclude
         Try
             Dim k As Integer
             Dim i As Integer
-            Dim iKarr() As Integer
+            Dim arrintIndexes() As Integer
             For i = 0 To Me.lstFileIgnore.Items.Count - 1
                 If Me.lstFileIgnore.Items(i).Checked Then
-                    If iKarr Is Nothing Then
-                        ReDim iKarr(0)
-                    ElseIf iKarr.Length = 1 Then
-                        ReDim Preserve iKarr(0 To 1)
+                    If arrintIndexes Is Nothing Then
+                        ReDim arrintIndexes(0)
+                    ElseIf arrintIndexes.Length = 1 Then
+                        ReDim Preserve arrintIndexes(0 To 1)
                     Else
-                        ReDim Preserve iKarr(0 To iKarr.Length)
+                        ReDim Preserve arrintIndexes(0 To arrintIndexes.Length)
                     End If
                     m_oIncludeList.Remove(Me.lstFileIgnore.Items(i).SubItems(2).Text, IgnoreType.FILE)
-                    iKarr(UBound(iKarr)) = i
+                    arrintIndexes(UBound(arrintIndexes)) = i
                 End If
             Next
-            If Not iKarr Is Nothing Then
+            If Not arrintIndexes Is Nothing Then
                 k = 0
 
-                For i = LBound(iKarr) To UBound(iKarr)
+                For i = LBound(arrintIndexes) To UBound(arrintIndexes)
                     ' Same offset removal as in mnuDelExtAll_Click. For example, checked rows 0
                     ' and 2 are removed as 0, then 2-1=1.
-                    Me.lstFileIgnore.Items(iKarr(i) - k).Remove()
+                    Me.lstFileIgnore.Items(arrintIndexes(i) - k).Remove()
                     k = k + 1
                 Next
             End If
