@@ -1507,7 +1507,7 @@ Public Class frmScheduleManager
     End Function
 
     Private Function GetScheduleCount() As Integer
-        Dim itemp As Int16
+        Dim iScheduleCount As Int16
         Dim szLine As String
         Dim oASReader As New cAsyncFile
         Dim bIsFilefree As Boolean
@@ -1530,9 +1530,9 @@ Public Class frmScheduleManager
             End While
             ' Only the header line is read, and it is taken as the number of tasks.
             szLine = modUtilFuns.CryptString(oASReader.ReadLine(), False)
-            itemp = Val(szLine)
+            iScheduleCount = Val(szLine)
             oASReader.Close()
-            Return itemp
+            Return iScheduleCount
 
         Catch ex As Exception
             oASReader.Close()
