@@ -344,7 +344,7 @@ Public Class frmInclude
                     ' IsExisting returns -1 when absent, so any index above -1 means the full path
                     ' is already listed for this type.
                     If m_oIncludeList.IsExisting(oSelLocalTreeNode.FullPath, IgnoreType.FILE) > -1 Then
-                        ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IGNORE_EXISTING, CType(oSelLocalTreeNode.FullPath, String), Me)
+                        ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IGNORE_EXISTING, oSelLocalTreeNode.FullPath, Me)
                         Exit Sub
                     End If
                     oListItem = lstFileIgnore.Items.Add(oSelLocalTreeNode.Text)
@@ -366,7 +366,7 @@ Public Class frmInclude
                     Exit Sub
                 Else
                     If m_oIncludeList.IsExisting(oSelTreeNode.FullPath, IgnoreType.FILE) > -1 Then
-                        ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IGNORE_EXISTING, CType(oSelTreeNode.FullPath, String), Me)
+                        ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IGNORE_EXISTING, oSelTreeNode.FullPath, Me)
                         Exit Sub
                     End If
                     oListItem = lstFileIgnore.Items.Add(oSelTreeNode.Text)
@@ -542,7 +542,7 @@ Public Class frmInclude
             End If
 
             If m_oIncludeList.IsExisting(oSelExtItem.Text, IgnoreType.EXTENSION) > -1 Then
-                ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IGNORE_EXISTING, CType(oSelExtItem.Text, String), Me)
+                ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IGNORE_EXISTING, oSelExtItem.Text, Me)
                 Exit Sub
             End If
 
@@ -1140,7 +1140,7 @@ Public Class frmInclude
             ' of the error form.
             Process.Start(oSelLocalTreeNode.FullPath)
         Catch eEx As Exception
-            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FILE_NOT_OPENED_WITH, CType(eEx.Message, String), Me)
+            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FILE_NOT_OPENED_WITH, eEx.Message, Me)
         End Try
     End Sub
 
@@ -1410,10 +1410,10 @@ Public Class frmInclude
         Catch eExUnauth As UnauthorizedAccessException
             ' An unreadable folder shows a message and stops only this branch of the recursion.
             ' The nodes already added stay in the tree.
-            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.DIR_READ_ERROR, CType(eExUnauth.Message, String), Me)
+            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.DIR_READ_ERROR, eExUnauth.Message, Me)
         Catch eEx As Exception
             If modExceptionHandling.IsGenIOException(eEx) Then
-                ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.DIR_READ_ERROR, CType(eEx.Message, String), Me)
+                ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.DIR_READ_ERROR, eEx.Message, Me)
             Else
                 Dim oFrmBug As New frmSendError
                 With oFrmBug
@@ -1473,7 +1473,7 @@ Public Class frmInclude
             llblWait.Invoke(New frmInclude.llblHidedelegate(AddressOf Me.llblHide))
         Catch eEx As Exception
             Me.trvList.Cursor = Cursors.Arrow 'Default
-            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_CANT_GET_LIST, CType(eEx.Message, String), Me)
+            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_CANT_GET_LIST, eEx.Message, Me)
             Me.llblWait.Invoke(New frmInclude.llblHidedelegate(AddressOf Me.llblHide))
             System.Threading.Thread.CurrentThread.Abort()
         End Try
@@ -1592,7 +1592,7 @@ Public Class frmInclude
             ' An aborted connect returns False without any message.
             Return False
         Catch FTPEx As FtpException
-            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_CANT_CONNECT, CType(FTPEx.Message, String), Me)
+            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_CANT_CONNECT, FTPEx.Message, Me)
         Catch eEx As Exception
             Dim oFrmBug As New frmSendError
             With oFrmBug
