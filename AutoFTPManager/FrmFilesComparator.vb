@@ -779,12 +779,12 @@ Public Class FrmFilesComparator
             Dim ic As Icon
             ic = getDefaultIcon(False)
             imlIcons.Images.Add(ic)
-            m_hashTblImg.Add(szExt.ToLower, CInt(imlIcons.Images.Count - 1))
+            m_hashTblImg.Add(szExt.ToLower, imlIcons.Images.Count - 1)
             Exit Function
         Else
             Temp = Icon.FromHandle(m_icon)
             imlIcons.Images.Add(Temp)
-            m_hashTblImg.Add(szExt.ToLower, CInt(imlIcons.Images.Count - 1))
+            m_hashTblImg.Add(szExt.ToLower, imlIcons.Images.Count - 1)
         End If
     End Function
 

@@ -53,7 +53,7 @@ Public Class frmAssociationManager
             ' The first decrypted line holds the record count. Val turns text that isn't a number
             ' into 0, which gives an empty list.
             FileContents = CryptString(oFile.ReadLine, False)
-            sNumber = Trim(CStr(FileContents))
+            sNumber = Trim(FileContents)
             Dim dwLines As Double = Val(sNumber)
             For i = 1 To dwLines
                 FileContents = CryptString(oFile.ReadLine, False)

@@ -907,7 +907,7 @@ Public Class frmBackupWizard
         End If
 
         For iCount = 0 To lstRemote.Items.Count - 1
-            arLstChecked(comboRemote.SelectedIndex)(iCount) = CInt(lstRemote.Items(iCount).StateImageIndex)
+            arLstChecked(comboRemote.SelectedIndex)(iCount) = lstRemote.Items(iCount).StateImageIndex
         Next
     End Function
 

@@ -29,9 +29,9 @@ Public Class frmFMProgress
             If chkAutoClose.Checked = True Then
                 ' The auto-close choice is saved on every close, including cancel, and OnLoad
                 ' reads it back.
-                SetAppKeyValue(AFMRegData.PFC, CInt(1))
+                SetAppKeyValue(AFMRegData.PFC, 1)
             Else
-                SetAppKeyValue(AFMRegData.PFC, CInt(0))
+                SetAppKeyValue(AFMRegData.PFC, 0)
             End If
 
             ' With the button reading "&Close", closing never aborts the thread.
