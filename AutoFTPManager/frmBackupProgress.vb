@@ -142,19 +142,19 @@ Public Class frmBackupProgress
 
     Public Sub DisableCloseButton(ByVal hwnd As IntPtr)
         Dim hMenu As IntPtr
-        Dim n As Integer
+        Dim menuItemCount As Integer
 
         ' Get the system menu
         hMenu = GetSystemMenu(hwnd, False)
 
         ' Get the number of menu items
-        n = GetMenuItemCount(hMenu)
+        menuItemCount = GetMenuItemCount(hMenu)
 
         ' Remove the Close menu item AND the separator 
-        RemoveMenu(hMenu, n - 1, 1026)
+        RemoveMenu(hMenu, menuItemCount - 1, 1026)
         ' Items are removed by position. The last item goes first, so the second position is still
         ' valid.
-        RemoveMenu(hMenu, n - 2, 1026)
+        RemoveMenu(hMenu, menuItemCount - 2, 1026)
 
         'Redraw menubar.
         DrawMenuBar(hwnd)
