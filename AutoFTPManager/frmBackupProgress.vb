@@ -151,10 +151,10 @@ Public Class frmBackupProgress
         menuItemCount = GetMenuItemCount(hMenu)
 
         ' Remove the Close menu item AND the separator 
-        RemoveMenu(hMenu, menuItemCount - 1, 1026)
+        RemoveMenu(hMenu, menuItemCount - 1, MF_DISABLED Or MF_BYPOSITION)
         ' Items are removed by position. The last item goes first, so the second position is still
         ' valid.
-        RemoveMenu(hMenu, menuItemCount - 2, 1026)
+        RemoveMenu(hMenu, menuItemCount - 2, MF_DISABLED Or MF_BYPOSITION)
 
         'Redraw menubar.
         DrawMenuBar(hwnd)
