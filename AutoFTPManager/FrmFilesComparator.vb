@@ -592,11 +592,11 @@ Public Class FrmFilesComparator
     Private Function addItemToListView(ByRef lv As ListView, _
                                            ByVal szName As String, ByVal szPath As String, ByVal bFolder As Boolean, _
                                            Optional ByVal iCompareByName As Integer = -1, Optional ByVal bRemote As Boolean = False)
-        Dim i As Icon
+        Dim fileIcon As Icon
         Dim m As Integer
         Dim fNSplit As Integer
         Dim exten As String
-        Dim picdef As Icon
+        Dim defaultIcon As Icon
         ' The comparison runs on its own thread; the lists and their images are filled on the
         ' window's thread (Mono's controls are safe only on the thread that made them).
         If InvokeRequired Then
@@ -675,15 +675,15 @@ Public Class FrmFilesComparator
                 If bRemote = False Then
                     If iCompareByName = 1 Then
                         'As full path exists will not fail.
-                        i = getIcon(szPath & "\" & szName)
-                        If i Is Nothing Then
+                        fileIcon = getIcon(szPath & "\" & szName)
+                        If fileIcon Is Nothing Then
                             If m_iDefIndex <> -1 Then
                                 lv.Items(lv.Items.Count - 1).ImageIndex = m_iDefIndex
                                 Exit Function
                             Else
-                                picdef = getDefaultIcon(False)
-                                If Not picdef Is Nothing Then
-                                    imlIcons.Images.Add(picdef)
+                                defaultIcon = getDefaultIcon(False)
+                                If Not defaultIcon Is Nothing Then
+                                    imlIcons.Images.Add(defaultIcon)
                                     m_iDefIndex = imlIcons.Images.Count - 1
                                 Else
                                     If m_iDefIndex <> -1 Then
@@ -695,22 +695,22 @@ Public Class FrmFilesComparator
                             End If
                         Else
                             Try
-                                imlIcons.Images.Add(i.ToBitmap())
+                                imlIcons.Images.Add(fileIcon.ToBitmap())
                             Catch exp As Exception
                                 lv.Items(lv.Items.Count - 1).ImageIndex = m_iDefIndex
                                 Exit Function
                             End Try
                         End If
                     Else
-                        i = getIcon(szName)
-                        If i Is Nothing Then
+                        fileIcon = getIcon(szName)
+                        If fileIcon Is Nothing Then
                             If m_iDefIndex <> -1 Then
                                 lv.Items(lv.Items.Count - 1).ImageIndex = m_iDefIndex
                                 Exit Function
                             Else
-                                picdef = getDefaultIcon(False)
-                                If Not picdef Is Nothing Then
-                                    imlIcons.Images.Add(picdef)
+                                defaultIcon = getDefaultIcon(False)
+                                If Not defaultIcon Is Nothing Then
+                                    imlIcons.Images.Add(defaultIcon)
                                     m_iDefIndex = imlIcons.Images.Count - 1
                                 Else
                                     If m_iDefIndex <> -1 Then
@@ -722,7 +722,7 @@ Public Class FrmFilesComparator
                             End If
                         Else
                             Try
-                                imlIcons.Images.Add(i.ToBitmap())
+                                imlIcons.Images.Add(fileIcon.ToBitmap())
                             Catch exp As Exception
                                 lv.Items(lv.Items.Count - 1).ImageIndex = m_iDefIndex
                                 Exit Function
@@ -746,9 +746,9 @@ Public Class FrmFilesComparator
                             lv.Items(lv.Items.Count - 1).ImageIndex = m_hashTblImg(exten.ToLower)
                         End If
                     Else
-                        picdef = getDefaultIcon(False)
+                        defaultIcon = getDefaultIcon(False)
                         Try
-                            imlIcons.Images.Add(picdef)
+                            imlIcons.Images.Add(defaultIcon)
                         Catch
                         End Try
                         lv.Items(lv.Items.Count - 1).ImageIndex = imlIcons.Images.Count - 1
@@ -776,9 +776,9 @@ Public Class FrmFilesComparator
         Dim Temp As Icon
 
         If m_icon.ToInt32 = 0 Then
-            Dim ic As Icon
-            ic = getDefaultIcon(False)
-            imlIcons.Images.Add(ic)
+            Dim defaultIcon As Icon
+            defaultIcon = getDefaultIcon(False)
+            imlIcons.Images.Add(defaultIcon)
             m_hashTblImg.Add(szExt.ToLower, imlIcons.Images.Count - 1)
             Exit Function
         Else
