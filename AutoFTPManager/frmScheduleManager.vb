@@ -1221,18 +1221,18 @@ Public Class frmScheduleManager
     ''' </summary>
     Public Shared Function convert24hrNextLaunch(ByVal sztime As String, ByVal szAmPmsymbol As String) As String
         Dim szTempHrs As String
-        Dim m_ihours As Integer
+        Dim iHours As Integer
         szTempHrs = sztime.Substring(0, sztime.IndexOf(":"))
         If szAmPmsymbol = "PM" Then
             If szTempHrs = "12" Then
-                m_ihours = 12
+                iHours = 12
             Else
-                m_ihours = Val(szTempHrs) + 12
+                iHours = Val(szTempHrs) + 12
             End If
         Else
-            m_ihours = Val(szTempHrs)
+            iHours = Val(szTempHrs)
         End If
-        sztime = Format(m_ihours, "00").ToString + sztime.Substring(sztime.IndexOf(":"))
+        sztime = Format(iHours, "00").ToString + sztime.Substring(sztime.IndexOf(":"))
 
         Return sztime
 
