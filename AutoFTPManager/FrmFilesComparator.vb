@@ -769,21 +769,21 @@ Public Class FrmFilesComparator
     ''' called for new extensions.
     ''' </summary>
     Private Function getRemoteIcon(ByVal szExt As String)
-        Dim m_icon As IntPtr
-        m_icon = New IntPtr
-        m_icon = getHndToIcon(szExt, False)
+        Dim hIcon As IntPtr
+        hIcon = New IntPtr
+        hIcon = getHndToIcon(szExt, False)
 
-        Dim Temp As Icon
+        Dim oExtIcon As Icon
 
-        If m_icon.ToInt32 = 0 Then
+        If hIcon.ToInt32 = 0 Then
             Dim defaultIcon As Icon
             defaultIcon = getDefaultIcon(False)
             imlIcons.Images.Add(defaultIcon)
             m_hashTblImg.Add(szExt.ToLower, imlIcons.Images.Count - 1)
             Exit Function
         Else
-            Temp = Icon.FromHandle(m_icon)
-            imlIcons.Images.Add(Temp)
+            oExtIcon = Icon.FromHandle(hIcon)
+            imlIcons.Images.Add(oExtIcon)
             m_hashTblImg.Add(szExt.ToLower, imlIcons.Images.Count - 1)
         End If
     End Function
