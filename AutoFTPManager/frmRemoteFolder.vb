@@ -406,7 +406,7 @@ Public Class frmRemoteFolder
     Public Sub CallGetHierarchyOfRemote()
         '--------------------------------
         Dim sHost As String
-        Dim var As New TreeNode
+        Dim tvnEmptyNode As New TreeNode
         Try
             If Not objProfileFTP.IsConnected Then
                 ' Timeouts are set only before a fresh connect. An engine passed in already
@@ -445,7 +445,7 @@ Public Class frmRemoteFolder
             trvRemote.Invoke(New AddNodeDelegate(AddressOf AddNode), New Object() {sHost})
             trvRemote.Invoke(New SelectNodeDelegate(AddressOf SelectNode), New Object() {sHost})
 
-            GetHierarchyOfRemote(var, sHost)
+            GetHierarchyOfRemote(tvnEmptyNode, sHost)
 
             lblLoading.Hide()
             cmdOK.Enabled = True
