@@ -28,7 +28,7 @@ Public Class frmSiteBackUp
         szProfileName = szProfName
     End Sub
 
-    Private Function message() As Object
+    Private Function ShowCredits() As Object
         MsgBox("Project Manager" & vbCrLf & "    -Alex Morgan" & vbCrLf & vbCrLf & _
                       "Project Leader" & vbCrLf & "    -Jordan Ellis" & vbCrLf & vbCrLf & _
                       "Developers" & vbCrLf & "    -Casey Brooks" & vbCrLf & _
@@ -120,7 +120,7 @@ Public Class frmSiteBackUp
                 iCnt += 1
             End If
             If iCnt = 10 Then
-                message()
+                ShowCredits()
                 iCnt = 0
             End If
         Catch ex As Exception
