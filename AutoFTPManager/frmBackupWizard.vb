@@ -594,10 +594,10 @@ Public Class frmBackupWizard
                 'finding whether the folder has any child folder
                 If (lstRemote.Items(iCount).StateImageIndex = 1) Then
                     For iChld = 0 To Me.comboRemote.Items.Count - 1
-                        Dim s As String
-                        s = CStr(comboRemote.Items(iChld))
+                        Dim szComboFolder As String
+                        szComboFolder = CStr(comboRemote.Items(iChld))
                         'if the item contains szFolder in the begining then it is a child directory
-                        If (s.StartsWith(szfolder & "/")) Then
+                        If (szComboFolder.StartsWith(szfolder & "/")) Then
                             For intIndex = 0 To arLstChecked(iChld).Count - 1
                                 arLstChecked(iChld)(intIndex) = 1
                             Next
@@ -605,10 +605,10 @@ Public Class frmBackupWizard
                     Next
                 ElseIf (lstRemote.Items(iCount).StateImageIndex = 0) Then
                     For iChld = 0 To Me.comboRemote.Items.Count - 1
-                        Dim s As String
-                        s = CStr(comboRemote.Items(iChld))
+                        Dim szComboFolder As String
+                        szComboFolder = CStr(comboRemote.Items(iChld))
                         'if the item contains szFolder in the begining then it is a child directory
-                        If (s.StartsWith(szfolder & "/")) Then
+                        If (szComboFolder.StartsWith(szfolder & "/")) Then
                             For intIndex = 0 To arLstChecked(iChld).Count - 1
                                 arLstChecked(iChld)(intIndex) = 0
                             Next
