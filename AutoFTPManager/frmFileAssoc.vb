@@ -419,7 +419,7 @@ Public Class frmFileAssoc
     Private Function setCheckvalue()
 
         Dim thisvalue As Short
-        If (txtunixpermission.Text.ToString.Trim.Length <= 3) Then
+        If (txtunixpermission.Text.Trim.Length <= 3) Then
             ' The key filter admits only 0-7 and MaxLength is 3, so typed input fits in a Short.
             thisvalue = Convert.ToInt16(txtunixpermission.Text.Trim)
             chkOrR.Checked = False
@@ -524,7 +524,7 @@ Public Class frmFileAssoc
     End Sub
     Private Sub txtunixpermission_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) _
         Handles txtunixpermission.KeyUp
-        If (txtunixpermission.Text.ToString.Trim.Length = 0) Then
+        If (txtunixpermission.Text.Trim.Length = 0) Then
             chkOtR.Checked = False
             chkOtW.Checked = False
             chkOtX.Checked = False

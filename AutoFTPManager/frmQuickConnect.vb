@@ -288,11 +288,11 @@ Partial Public Class frmQuickConnect
 
     Private Sub txtHostName_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtHostName.Leave
         Try
-            If txtHostName.Text.ToString().Trim().Length > 0 Then
+            If txtHostName.Text.Trim().Length > 0 Then
 
                 ' This is a case-sensitive test on the trimmed text, but the prefix is added to
                 ' the text as typed.
-                If Not txtHostName.Text.ToString().Trim().StartsWith("ftp://") Then
+                If Not txtHostName.Text.Trim().StartsWith("ftp://") Then
 
                     txtHostName.Text = "ftp://" + txtHostName.Text
                 End If

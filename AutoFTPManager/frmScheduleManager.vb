@@ -1232,7 +1232,7 @@ Public Class frmScheduleManager
         Else
             iHours = Val(szTempHrs)
         End If
-        sztime = Format(iHours, "00").ToString + sztime.Substring(sztime.IndexOf(":"))
+        sztime = Format(iHours, "00") + sztime.Substring(sztime.IndexOf(":"))
 
         Return sztime
 
