@@ -551,7 +551,7 @@ Module modFileAssoc
         Dim bRecordDeleted As Boolean
         Dim iLoop As Integer
         Dim iRecFromFile As Integer
-        Dim sAssesocLestLines() As String
+        Dim sAssocFileLines() As String
         Dim sTmpArray() As String
         Dim sTmpEnabled() As Integer
         Dim iCounter As Integer
@@ -605,13 +605,13 @@ Module modFileAssoc
             If IsNumeric(sBuffer) = False Then
                 iRecFromFile = 0
                 Do While AssocAsyncFile.EOF() = False
-                    If sAssesocLestLines Is Nothing Then
-                        ReDim sAssesocLestLines(0)
+                    If sAssocFileLines Is Nothing Then
+                        ReDim sAssocFileLines(0)
                     Else
-                        ReDim Preserve sAssesocLestLines(sAssesocLestLines.Length)
+                        ReDim Preserve sAssocFileLines(sAssocFileLines.Length)
                     End If
                     sBuffer = CryptString(AssocAsyncFile.ReadLine, False)
-                    sAssesocLestLines(UBound(sAssesocLestLines)) = sBuffer
+                    sAssocFileLines(UBound(sAssocFileLines)) = sBuffer
                     iRecFromFile = iRecFromFile + 1
                 Loop
                 AssocAsyncFile.Close()
@@ -627,14 +627,14 @@ Module modFileAssoc
                 Loop
                 AssocAsyncFile.PrintLine(CryptString(Trim(Str(iRecFromFile + 1)), True))
 
-                If sAssesocLestLines IsNot Nothing Then
-                    For iLoop = 0 To UBound(sAssesocLestLines)
-                        AssocAsyncFile.PrintLine(CryptString(sAssesocLestLines(iLoop), True))
+                If sAssocFileLines IsNot Nothing Then
+                    For iLoop = 0 To UBound(sAssocFileLines)
+                        AssocAsyncFile.PrintLine(CryptString(sAssocFileLines(iLoop), True))
                     Next
                 End If
             End If
             iRecFromFile = -1
-            sAssesocLestLines = Nothing
+            sAssocFileLines = Nothing
             AssocAsyncFile.Close()
 
             'test the header for wrong values if there are wrong values fix them.
@@ -654,12 +654,12 @@ Module modFileAssoc
             Do While AssocAsyncFile.EOF() = False
                 sBuffer = CryptString(AssocAsyncFile.ReadLine, False)
                 If sBuffer <> "" Then
-                    If sAssesocLestLines Is Nothing Then
-                        ReDim sAssesocLestLines(0)
+                    If sAssocFileLines Is Nothing Then
+                        ReDim sAssocFileLines(0)
                     Else
-                        ReDim Preserve sAssesocLestLines(sAssesocLestLines.Length)
+                        ReDim Preserve sAssocFileLines(sAssocFileLines.Length)
                     End If
-                    sAssesocLestLines(iLoop) = sBuffer
+                    sAssocFileLines(iLoop) = sBuffer
                     iLoop = iLoop + 1
                 End If
             Loop
@@ -677,15 +677,15 @@ Module modFileAssoc
                     End Try
                 Loop
                 AssocAsyncFile.PrintLine(CryptString(Trim(Str(iLoop)), True))
-                If sAssesocLestLines IsNot Nothing Then
-                    For iLoop = 0 To UBound(sAssesocLestLines)
-                        AssocAsyncFile.PrintLine(CryptString(sAssesocLestLines(iLoop), True))
+                If sAssocFileLines IsNot Nothing Then
+                    For iLoop = 0 To UBound(sAssocFileLines)
+                        AssocAsyncFile.PrintLine(CryptString(sAssocFileLines(iLoop), True))
                     Next
                 End If
                 AssocAsyncFile.Close()
                 CheckAssociationFileForChange = True
             End If
-            sAssesocLestLines = Nothing
+            sAssocFileLines = Nothing
 
             'test all data lines to have 7 fields
             iRecFromFile = -1
@@ -704,12 +704,12 @@ Module modFileAssoc
             Do While AssocAsyncFile.EOF() = False
                 sBuffer = CryptString(AssocAsyncFile.ReadLine, False)
                 If sBuffer <> "" Then
-                    If sAssesocLestLines Is Nothing Then
-                        ReDim sAssesocLestLines(0)
+                    If sAssocFileLines Is Nothing Then
+                        ReDim sAssocFileLines(0)
                     Else
-                        ReDim Preserve sAssesocLestLines(sAssesocLestLines.Length)
+                        ReDim Preserve sAssocFileLines(sAssocFileLines.Length)
                     End If
-                    sAssesocLestLines(iLoop) = sBuffer
+                    sAssocFileLines(iLoop) = sBuffer
                     ' Lines that do not split into exactly seven fields are noted by index and
                     ' left out of the rewrite below.
                     If sBuffer.Split(New Char() {"?"c}).Length <> 7 Then
@@ -739,7 +739,7 @@ Module modFileAssoc
                 ' the step above made the header equal the number of lines. Example: 4 records
                 ' with one bad line leave a header of 3.
                 AssocAsyncFile.PrintLine(CryptString(Trim(Str(iRecFromFile - sTmpEnabled.Length)), True))
-                For iLoop = 0 To UBound(sAssesocLestLines)
+                For iLoop = 0 To UBound(sAssocFileLines)
                     bRecordDeleted = False
                     For iCounter = 0 To UBound(sTmpEnabled)
                         If iLoop = sTmpEnabled(iCounter) Then
@@ -748,15 +748,15 @@ Module modFileAssoc
                         End If
                     Next
                     If bRecordDeleted = False Then
-                        AssocAsyncFile.PrintLine(CryptString(sAssesocLestLines(iLoop), True))
+                        AssocAsyncFile.PrintLine(CryptString(sAssocFileLines(iLoop), True))
                     End If
                 Next
                 AssocAsyncFile.Close()
             End If
             sTmpEnabled = Nothing
-            sAssesocLestLines = Nothing
+            sAssocFileLines = Nothing
             sTmpEnabled = Nothing
-            sAssesocLestLines = Nothing
+            sAssocFileLines = Nothing
 
             'test all data lines to have a sequential values at the begining
             bFileOpened = False
@@ -773,12 +773,12 @@ Module modFileAssoc
             ' Only the header-counted lines are read; with a count of 0 the file is left as it is.
             For iLoop = 1 To iRecFromFile
                 sBuffer = CryptString(AssocAsyncFile.ReadLine, False)
-                If sAssesocLestLines Is Nothing Then
-                    ReDim sAssesocLestLines(0)
+                If sAssocFileLines Is Nothing Then
+                    ReDim sAssocFileLines(0)
                 Else
-                    ReDim Preserve sAssesocLestLines(sAssesocLestLines.Length)
+                    ReDim Preserve sAssocFileLines(sAssocFileLines.Length)
                 End If
-                sAssesocLestLines(UBound(sAssesocLestLines)) = sBuffer
+                sAssocFileLines(UBound(sAssocFileLines)) = sBuffer
             Next
             AssocAsyncFile.Close()
             If iRecFromFile > 0 Then
@@ -792,18 +792,18 @@ Module modFileAssoc
                     End Try
                 Loop
                 AssocAsyncFile.PrintLine(CryptString(Trim(Str(iRecFromFile)), True))
-                For iLoop = 0 To UBound(sAssesocLestLines)
-                    sTmpArray = sAssesocLestLines(iLoop).Split(New Char() {"?"c})
+                For iLoop = 0 To UBound(sAssocFileLines)
+                    sTmpArray = sAssocFileLines(iLoop).Split(New Char() {"?"c})
                     ' Example: records numbered 1, 3, 4 are rewritten as 1, 2, 3 with their other
                     ' fields unchanged, and True is returned.
                     If Val(sTmpArray(0)) <> iLoop + 1 Then
-                        sAssesocLestLines(iLoop) = Trim(Str(iLoop + 1))
+                        sAssocFileLines(iLoop) = Trim(Str(iLoop + 1))
                         For iCounter = 1 To UBound(sTmpArray)
-                            sAssesocLestLines(iLoop) = sAssesocLestLines(iLoop) & "?" & sTmpArray(iCounter)
+                            sAssocFileLines(iLoop) = sAssocFileLines(iLoop) & "?" & sTmpArray(iCounter)
                         Next
                         CheckAssociationFileForChange = True
                     End If
-                    AssocAsyncFile.PrintLine(CryptString(sAssesocLestLines(iLoop), True))
+                    AssocAsyncFile.PrintLine(CryptString(sAssocFileLines(iLoop), True))
                 Next
                 AssocAsyncFile.Close()
             End If
@@ -857,7 +857,7 @@ Module modFileAssoc
         Dim iRecingFile As Integer
         Dim sBuffer As String
         Dim sTmpBuff() As String
-        Dim oFtpSitesList() As udtFileAssoc
+        Dim oAssocList() As udtFileAssoc
         Dim iExtensions As Integer
         Dim iCounter2 As Integer
 
@@ -887,33 +887,33 @@ Module modFileAssoc
                 If oExtension IsNot Nothing Then
                     iCounter2 = UBound(oExtension)
                     For iExtensions = LBound(oExtension) To UBound(oExtension)
-                        If oFtpSitesList Is Nothing Then
-                            ReDim oFtpSitesList(0)
+                        If oAssocList Is Nothing Then
+                            ReDim oAssocList(0)
                         Else
-                            If oFtpSitesList.Length = 0 Then
-                                ReDim Preserve oFtpSitesList(1)
+                            If oAssocList.Length = 0 Then
+                                ReDim Preserve oAssocList(1)
                             Else
-                                ReDim Preserve oFtpSitesList(oFtpSitesList.Length)
+                                ReDim Preserve oAssocList(oAssocList.Length)
                             End If
                         End If
-                        oFtpSitesList(UBound(oFtpSitesList)).m_sAssocName = sTmpBuff(1)
-                        oFtpSitesList(UBound(oFtpSitesList)).m_sExtensions = oExtension(iExtensions)
+                        oAssocList(UBound(oAssocList)).m_sAssocName = sTmpBuff(1)
+                        oAssocList(UBound(oAssocList)).m_sExtensions = oExtension(iExtensions)
 
                         ' Only a value of 1 counts as enabled.
                         If Val(sTmpBuff(3)) = 1 Then
-                            oFtpSitesList(UBound(oFtpSitesList)).m_bEnabled = True
+                            oAssocList(UBound(oAssocList)).m_bEnabled = True
                         Else
-                            oFtpSitesList(UBound(oFtpSitesList)).m_bEnabled = False
+                            oAssocList(UBound(oAssocList)).m_bEnabled = False
                         End If
-                        oFtpSitesList(UBound(oFtpSitesList)).m_iTransferType = Val(sTmpBuff(4))
-                        oFtpSitesList(UBound(oFtpSitesList)).m_iPriority = Val(sTmpBuff(5))
-                        oFtpSitesList(UBound(oFtpSitesList)).m_iUnixPermissions = Val(sTmpBuff(6))
+                        oAssocList(UBound(oAssocList)).m_iTransferType = Val(sTmpBuff(4))
+                        oAssocList(UBound(oAssocList)).m_iPriority = Val(sTmpBuff(5))
+                        oAssocList(UBound(oAssocList)).m_iUnixPermissions = Val(sTmpBuff(6))
                     Next
                 End If
             Next
             AssocAsyncFile.Close()
             Monitor.Exit(AssocAsyncFile)
-            GetAssociationList = oFtpSitesList
+            GetAssociationList = oAssocList
 
         Catch ThreadEx As Threading.ThreadAbortException
             If AssocAsyncFile IsNot Nothing Then
