@@ -90,9 +90,9 @@ Module modFTPSetting
             Return ObjFTPSetting
         Catch ex As Exception
 
-            Dim frmSignup As New frmSendError
+            Dim frmBug As New frmSendError
 
-            With frmSignup
+            With frmBug
                 .FormNameForBug = "modFTPSetting"
                 .SubroutineNameForBug = "GetGeneralFTPSetting"
                 .ErrDescriptionForBug = ex.Message
@@ -102,7 +102,7 @@ Module modFTPSetting
 
             End With
 
-            frmSignup.ShowDialog()
+            frmBug.ShowDialog()
         End Try
     End Function
 
@@ -143,9 +143,9 @@ Module modFTPSetting
 
         Catch ex As Exception
 
-            Dim frmSignup As New frmSendError
+            Dim frmBug As New frmSendError
 
-            With frmSignup
+            With frmBug
                 .FormNameForBug = "modFTPSetting"
                 .SubroutineNameForBug = "SetFTPSetting"
                 .ErrDescriptionForBug = ex.Message
@@ -154,7 +154,7 @@ Module modFTPSetting
                 .Errp = ex.Source
 
             End With
-            frmSignup.ShowDialog()
+            frmBug.ShowDialog()
         End Try
     End Function
 End Module
