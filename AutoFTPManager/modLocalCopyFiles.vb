@@ -132,14 +132,14 @@ Module modLocalCopyFiles
 	''' passed back to the caller.
 	''' </summary>
 	Public Function LocalFileDelete(ByVal filepath As String)
-		Dim opfror As New SHFILEOPSTRUCT
+		Dim fileOp As New SHFILEOPSTRUCT
         filepath = filepath.Replace("\\", "\")
-        With opfror
+        With fileOp
             .wFunc = FO.DELETE
             .fFlags = FOF.ALLOWUNDO Or FOF.NOCONFIRMATION Or FOF.SILENT
             .pFrom = filepath & vbNullChar & vbNullChar
         End With
-		Dim value As Integer = SHFileOperation(opfror)
+		Dim value As Integer = SHFileOperation(fileOp)
 	End Function
 End Module
 End Namespace
