@@ -62,8 +62,8 @@ Module modTestFTPConnection
 
         Catch exp_TestConn As Exception
 
-            Dim errfrm4 As New frmSendError()
-            With errfrm4
+            Dim errfrm As New frmSendError()
+            With errfrm
                 .FormNameForBug = "modTestFTPConnection"
                 .SubroutineNameForBug = "TestConnection"
                 .ErrDescriptionForBug = exp_TestConn.Message()
@@ -72,7 +72,7 @@ Module modTestFTPConnection
                 .Errp = exp_TestConn.Source()
             End With
             ' ShowDialog blocks the calling thread until the report form closes.
-            errfrm4.ShowDialog()
+            errfrm.ShowDialog()
         End Try
     End Function
 
@@ -103,8 +103,8 @@ Module modTestFTPConnection
         Catch ftpEx As FtpException
             Throw ftpEx
         Catch ex1 As Exception
-            Dim errfrm12 As New frmSendError()
-            With errfrm12
+            Dim errfrm As New frmSendError()
+            With errfrm
                 .FormNameForBug = "modTestFTPConnection"
                 .SubroutineNameForBug = "TestConnection"
                 .ErrDescriptionForBug = ex1.Message()
@@ -112,7 +112,7 @@ Module modTestFTPConnection
                 .ErrStacktrace = ex1.StackTrace()
                 .Errp = ex1.Source()
             End With
-            errfrm12.ShowDialog()
+            errfrm.ShowDialog()
         End Try
 
     End Function
