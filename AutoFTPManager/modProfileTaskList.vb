@@ -18,7 +18,7 @@ Module modProfileTaskList
             Dim i As Short
             Dim FileMode As Short
 
-            Dim loop_Renamed As Boolean
+            Dim bFileOpened As Boolean
             Dim e As IOException
 
             Dim sInputString As String
@@ -30,14 +30,14 @@ Module modProfileTaskList
 
             ' Keeps retrying the open for as long as it throws IOException; only a successful open
             ' leaves this loop.
-            Do Until loop_Renamed = True
+            Do Until bFileOpened = True
                 Try
                     FileMode = CShort(FreeFile())
                     Call objProfileFile.Open(g_sProfileFileName, IO.FileMode.Open)
-                    loop_Renamed = True
+                    bFileOpened = True
                 Catch ex As IOException
                     e = ex
-                    loop_Renamed = False
+                    bFileOpened = False
                 End Try
             Loop
 
@@ -124,7 +124,7 @@ Module modProfileTaskList
     Public Function GetEnabledTaskList() As clsTaskInfo()
         ' Returns list of enabled task.
 
-        Dim loop_Renamed As Boolean
+        Dim bFileOpened As Boolean
         Dim e As IOException
 
         Dim FileNumber As Integer
@@ -138,15 +138,15 @@ Module modProfileTaskList
         ' A missing task file gives Nothing.
         If Dir(g_sTaskFileName) = "" Then Return Nothing
 
-        loop_Renamed = False
-        Do Until loop_Renamed = True
+        bFileOpened = False
+        Do Until bFileOpened = True
             Try
                 FileNumber = FreeFile()
                 Call objTaskFile.Open(g_sTaskFileName, IO.FileMode.Open)
-                loop_Renamed = True
+                bFileOpened = True
             Catch ex As IOException
                 e = ex
-                loop_Renamed = False
+                bFileOpened = False
             End Try
         Loop
         ' The first line is skipped, and records are then read until end of file.
