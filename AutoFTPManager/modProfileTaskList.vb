@@ -173,27 +173,27 @@ Module modProfileTaskList
                 Select Case Val(SplitTaskLine(4))
                     Case 1
                         If SplitTaskLine(9) <> "NoLaunch" Then
-                            objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(9) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(10), SplitTaskLine(11))))
+                            objTaskInfo.m_sFollowedLaunch = SplitTaskLine(9) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(10), SplitTaskLine(11)))
                         Else
                             objTaskInfo.m_sFollowedLaunch = "No Launch"
                         End If
                     Case 2 ' Weekly
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(6) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(7), SplitTaskLine(8))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(6) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(7), SplitTaskLine(8)))
                     Case 3 ' Monthly - 6th
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10)))
                     Case 4 ' Every few days
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(7) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(8), SplitTaskLine(9))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(7) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(8), SplitTaskLine(9)))
                     Case 5 ' Every few days after certain hour
 
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(7) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(8), SplitTaskLine(9))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(7) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(8), SplitTaskLine(9)))
 
                     Case 6 ' On particular day(s) of the week
 
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10)))
 
                     Case 7 ' On particular day(s) of the month
 
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10)))
                 End Select
 
                 ' Tasks with no next launch are left out, and ToLower makes the match
