@@ -21,13 +21,13 @@ Module modSynchronizeTree
         Dim szNodeName As String
         szNodes = szNodeData.Split(">")
 
-        szNodeName = CStr(szNodes(0))
-        trTempNode.szName = CStr(szNodes(0))
+        szNodeName = szNodes(0)
+        trTempNode.szName = szNodes(0)
         trTempNode.bDirectory = CBool(szNodes(1))
-        trTempNode.lSize = Val(CStr(szNodes(2)))
-        trTempNode.szAttributes = CStr(szNodes(3))
-        trTempNode.szDate = CStr(szNodes(4))
-        trTempNode.szTime = CStr(szNodes(5))
+        trTempNode.lSize = Val(szNodes(2))
+        trTempNode.szAttributes = szNodes(3)
+        trTempNode.szDate = szNodes(4)
+        trTempNode.szTime = szNodes(5)
 
         szNodeName = szNodeName.Substring(szNodeName.IndexOf("\") + 1)
         Dim trNode2 As cRemoteTreeNode
@@ -41,7 +41,7 @@ Module modSynchronizeTree
         Else
             trvRemote.SelectedNode = trvRemote.Nodes(0)
             While szNodeName.IndexOf("\") <> -1
-                Dim szRelName As String = CStr(szNodeName.Substring(0, szNodeName.IndexOf("\")))
+                Dim szRelName As String = szNodeName.Substring(0, szNodeName.IndexOf("\"))
                 For Each trNode2 In trvRemote.SelectedNode.Nodes
                     If trNode2.Text = szRelName Then
                         trvRemote.SelectedNode = trNode2
@@ -58,13 +58,13 @@ Module modSynchronizeTree
     End Function
     Public Function addNodeToTreeView(ByVal trTempNode As cRemoteTreeNode, ByRef trvRemote As TreeView)
         Dim bFound As Boolean
-        Dim szNodeName As String = CStr(trTempNode.Text())
+        Dim szNodeName As String = trTempNode.Text()
         ' Makes the path relative to the root's text. Root "/" turns "/a/b" into "a/b". Root
         ' "/home" drops its length plus the separator, so "/home/a/b" becomes "a/b".
         If String.Compare(trvRemote.Nodes(0).Text, "/") = 0 Then
             szNodeName = szNodeName.Substring(trvRemote.Nodes(0).Text.Length)
         Else
-            szNodeName = CStr(szNodeName.Substring(trvRemote.Nodes(0).Text.Length + 1))
+            szNodeName = szNodeName.Substring(trvRemote.Nodes(0).Text.Length + 1)
         End If
 
         Dim trNode2 As cRemoteTreeNode
@@ -73,7 +73,7 @@ Module modSynchronizeTree
         While szNodeName.IndexOf("/") <> -1
 
             bFound = False
-            Dim szRelName As String = CStr(szNodeName.Substring(0, szNodeName.IndexOf("/")))
+            Dim szRelName As String = szNodeName.Substring(0, szNodeName.IndexOf("/"))
             If szRelName = "" Then
                 Dim iFirstSlash As Int16 = InStr(1, szNodeName, "/")
 
@@ -138,14 +138,14 @@ Module modSynchronizeTree
             If String.Compare(trvRemote.Nodes(0).Text.Trim(), "/") = 0 Then
                 szPath = szPath.Substring(trvRemote.Nodes(0).Text.Length)
             Else
-                szPath = CStr(szPath.Substring(trvRemote.Nodes(0).Text.Length + 1))
+                szPath = szPath.Substring(trvRemote.Nodes(0).Text.Length + 1)
             End If
         End If
 
         trvRemote.SelectedNode = trvRemote.Nodes(0)
 
         Do While szPath.IndexOf("/") <> -1
-            Dim szRelName As String = CStr(szPath.Substring(0, szPath.IndexOf("/")))
+            Dim szRelName As String = szPath.Substring(0, szPath.IndexOf("/"))
             For Each trTempNode In trvRemote.SelectedNode.Nodes
 
                 If trTempNode.Text = szRelName Then
