@@ -1590,8 +1590,8 @@ Module modUtilFuns
 
     Public Sub DrawLine(ByRef objControl As Control, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal LineColor As Color)
 
-        Dim SolidBrush_Renamed As New SolidBrush(LineColor)
-        Dim objPen As New Pen(SolidBrush_Renamed)
+        Dim objBrush As New SolidBrush(LineColor)
+        Dim objPen As New Pen(objBrush)
         objPen.Width = 1
         ' CreateGraphics draws onto the screen only. The line is lost at the control's next
         ' repaint and must be drawn again after it.
@@ -1600,7 +1600,7 @@ Module modUtilFuns
         objGraphics.DrawLine(objPen, x1, y1, x2, y2)
 
         objPen.Dispose()
-        SolidBrush_Renamed.Dispose()
+        objBrush.Dispose()
 
     End Sub
 
