@@ -227,14 +227,14 @@ Namespace AutoFTPManager
             For i = 0 To (txtSource.Length - 1)
                 strChar = txtSource.Substring(i, 1)
                 Dim LabelSize, CharSize, GroupSize As SizeF
-                Dim test As Integer = CInt(tmplbl.Width)
+                Dim test As Integer = tmplbl.Width
                 LabelSize = g.MeasureString(tmplbl.Text, tmplbl.Font)
                 ' Text is measured before the character is appended. Once it reaches the width, a
                 ' line is counted and the current character starts the next line.
                 If test > Int(LabelSize.Width) Then
                     tmplbl.Text = tmplbl.Text & strChar
                 Else
-                    Dim test2 As Integer = CInt(tmplbl.Width)
+                    Dim test2 As Integer = tmplbl.Width
                     LabelSize = g.MeasureString(tmplbl.Text, tmplbl.Font)
                     If test2 <= Int(LabelSize.Width) Then
                         newline = newline + 1
