@@ -103,7 +103,7 @@ Module modGetLocalIcon
             Dim uflags As Integer = 257 'just small icon.. az ikon ba van állítva basic icon or large
             If blarge Then
                 ' ICON alone with LARGEICON = 0 requests the large icon.
-                uflags = &H100
+                uflags = SHGFI.ICON
             End If
             SHGetFileInfo(szFile, 0, fileinfo, cbFileinfo, uFlags)
             Return Icon.FromHandle(fileinfo.hIcon)
