@@ -56,7 +56,7 @@ Module modIconFromReg
 
     ''' <summary>
     ''' Returns the small icon unless bLarge is set. Nothing maps to shell32 icon 0, ".exe" maps to
-    ''' icon 2, and anything else goes through the registry. hhSmall is never assigned, so returning
+    ''' icon 2, and anything else goes through the registry. hNoIcon is never assigned, so returning
     ''' it gives IntPtr.Zero.
     ''' </summary>
     Public Function getHndToIcon(ByVal ext As String, Optional ByVal bLarge As Boolean = False) As IntPtr
@@ -70,7 +70,7 @@ Module modIconFromReg
         Dim hIconLarge As IntPtr = New IntPtr()
         Dim hIconSmall As IntPtr = New IntPtr()
         Dim hIconEx As IntPtr = New IntPtr()
-        Dim hhSmall As IntPtr
+        Dim hNoIcon As IntPtr
         Dim lRetKeyOpen, lRetKeyGetValue, lRetKeyClose, lRetEnumKeyEx As Long
         Dim mRegCLSID As RegistryKey
         Dim szCLSID, szAux, szSwapDLL As String
@@ -86,7 +86,7 @@ Module modIconFromReg
                 End If
                 Return hIconEx
             Catch ex As Exception
-                Return hhSmall
+                Return hNoIcon
             End Try
         End If
         ' ToUpper makes the match case-insensitive, so ".exe" and ".EXE" both skip the registry.
@@ -106,7 +106,7 @@ Module modIconFromReg
                 Return hIconEx
             Catch exg As Exception
                 mRegKey.Close()
-                Return hhSmall
+                Return hNoIcon
             End Try
         End Try
         Try
@@ -119,7 +119,7 @@ Module modIconFromReg
                 If bLarge Then hIconEx = hIconLarge Else hIconEx = hIconSmall
                 Return hIconEx
             Catch exh As Exception
-                Return hhSmall
+                Return hNoIcon
             End Try
         End Try
 
@@ -137,7 +137,7 @@ Module modIconFromReg
                 If bLarge Then hIconEx = hIconLarge Else hIconEx = hIconSmall
                 Return hIconEx
             Catch exj As Exception
-                Return hhSmall
+                Return hNoIcon
             End Try
         End Try
         mSubRegKey.Close()
@@ -169,7 +169,7 @@ Module modIconFromReg
                         End If
                         Return hIconEx
                     Catch inner As Exception
-                        Return hhSmall
+                        Return hNoIcon
                     End Try
                 End If
             Else
@@ -185,7 +185,7 @@ Module modIconFromReg
                         End If
                         Return hIconEx
                     Catch inner As Exception
-                        Return hhSmall
+                        Return hNoIcon
                     End Try
                 End If
             End If
@@ -200,7 +200,7 @@ Module modIconFromReg
                 End If
                 Return hIconEx
             Catch inner As Exception
-                Return hhSmall
+                Return hNoIcon
             End Try
         End If
 
@@ -291,7 +291,7 @@ Module modIconFromReg
         Dim hIconLarge As IntPtr = New IntPtr()
         Dim hIconSmall As IntPtr = New IntPtr()
         Dim hIconEx As IntPtr = New IntPtr()
-        Dim hhSmall As IntPtr
+        Dim hNoIcon As IntPtr
         Dim lRetKeyOpen, lRetKeyGetValue, lRetKeyClose, lRetEnumKeyEx As Long
         Dim mRegCLSID As RegistryKey
         Dim szCLSID, szAux, szSwapDLL As String
@@ -307,7 +307,7 @@ Module modIconFromReg
                 End If
                 Return hIconEx
             Catch ex As Exception
-                Return hhSmall
+                Return hNoIcon
             End Try
         End If
         If ext.ToUpper = ".EXE" Then
@@ -328,7 +328,7 @@ Module modIconFromReg
                 Return hIconEx
             Catch exg As Exception
                 mRegKey.Close()
-                Return hhSmall
+                Return hNoIcon
             End Try
         End Try
         Try
@@ -343,7 +343,7 @@ Module modIconFromReg
                 End If
                 Return hIconEx
             Catch exh As Exception
-                Return hhSmall
+                Return hNoIcon
             End Try
         End Try
 
@@ -359,7 +359,7 @@ Module modIconFromReg
                 If bLarge Then hIconEx = hIconLarge Else hIconEx = hIconSmall
                 Return hIconEx
             Catch exj As Exception
-                Return hhSmall
+                Return hNoIcon
             End Try
         End Try
         mSubRegKey.Close()
@@ -388,7 +388,7 @@ Module modIconFromReg
                         End If
                         Return hIconEx
                     Catch inner As Exception
-                        Return hhSmall
+                        Return hNoIcon
                     End Try
                 End If
             Else
@@ -404,7 +404,7 @@ Module modIconFromReg
                         End If
                         Return hIconEx
                     Catch inner As Exception
-                        Return hhSmall
+                        Return hNoIcon
                     End Try
                 End If
             End If
@@ -455,7 +455,7 @@ Module modIconFromReg
                                 End If
                                 Return hIconEx
                             Catch inner As Exception
-                                Return hhSmall
+                                Return hNoIcon
                             End Try
 
                         End If
@@ -471,7 +471,7 @@ Module modIconFromReg
                     Return hIconEx
                 End If
             Catch ex As Exception
-                Return hhSmall
+                Return hNoIcon
             End Try
         End If
     End Function
