@@ -268,10 +268,10 @@ Module modUtilFuns
             Dim hostIPAddress As System.Net.IPAddress = System.Net.Dns.Resolve(sHostName).AddressList(0)
 
             Dim remoteEndPoint As System.Net.EndPoint
-            Dim IPEngpoint As System.Net.IPEndPoint = New System.Net.IPEndPoint(hostIPAddress, 80)
-            remoteEndPoint = IPEngpoint
+            Dim hostEndPoint As System.Net.IPEndPoint = New System.Net.IPEndPoint(hostIPAddress, 80)
+            remoteEndPoint = hostEndPoint
 
-            GetIPAddressFromHostName = IPEngpoint.Address.ToString
+            GetIPAddressFromHostName = hostEndPoint.Address.ToString
 
         Catch excep As Exception
             Dim new_excep As New frmSendError
