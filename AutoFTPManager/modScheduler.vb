@@ -1577,7 +1577,7 @@ Module modScheduler
         Dim aTempTab() As Integer
         Dim temparray() As String
         Dim bLineExists As Boolean
-        Dim iScRtType As Double
+        Dim iScheduleType As Double
         Dim bIsFileOpen As Boolean
         Dim iCheckFile As Integer
         Dim iCrtLine As Integer
@@ -1806,8 +1806,8 @@ Module modScheduler
                     If temparray.Length < 5 Then
                         bLineExists = True
                     Else
-                        iScRtType = Val(temparray(4))
-                        If iScRtType = SchedulerStates.INVOKED Then
+                        iScheduleType = Val(temparray(4))
+                        If iScheduleType = SchedulerStates.INVOKED Then
                             ' Expected field counts per schedule type are 1→13, 2→10, 3→12, 4→11,
                             ' 5→11, 6→12 and 7→12. They must match the positions read in
                             ' GetFollowUpLaunch, BuildScheduleStack and ModifyStateString and
@@ -1817,31 +1817,31 @@ Module modScheduler
                             If temparray.Length <> 13 Then
                                 bLineExists = True
                             End If
-                        ElseIf iScRtType = SchedulerStates.COMPLETED Then
+                        ElseIf iScheduleType = SchedulerStates.COMPLETED Then
                             If temparray.Length <> 10 Then
                                 bLineExists = True
                             End If
 
 
-                        ElseIf iScRtType = SchedulerStates.ABORTEDBYUSER Then
+                        ElseIf iScheduleType = SchedulerStates.ABORTEDBYUSER Then
                             If temparray.Length <> 12 Then
                                 bLineExists = True
                             End If
-                        ElseIf iScRtType = SchedulerStates.OTHEREXCEPTION Then
+                        ElseIf iScheduleType = SchedulerStates.OTHEREXCEPTION Then
                             If temparray.Length <> 11 Then
                                 bLineExists = True
                             End If
-                        ElseIf iScRtType = SchedulerStates.CONFLICTED Then
+                        ElseIf iScheduleType = SchedulerStates.CONFLICTED Then
                             If temparray.Length <> 11 Then
                                 bLineExists = True
                             End If
 
-                        ElseIf iScRtType = SchedulerStates.APPLICATIONCLOSED Then
+                        ElseIf iScheduleType = SchedulerStates.APPLICATIONCLOSED Then
                             If temparray.Length <> 12 Then
                                 bLineExists = True
                             End If
 
-                        ElseIf iScRtType = SchedulerStates.LIMITOPERATION Then
+                        ElseIf iScheduleType = SchedulerStates.LIMITOPERATION Then
                             If temparray.Length <> 12 Then
                                 bLineExists = True
                             End If
@@ -1993,7 +1993,7 @@ Module modScheduler
         Dim cAFile As New cAsyncFile
         Dim iCrt3 As Integer
         Dim temparray() As String
-        Dim iScRtType As Double
+        Dim iScheduleType As Double
         Dim bIsFileOpen As Boolean
 
         Try
@@ -2030,9 +2030,9 @@ Module modScheduler
             cAFile.PrintLine(CryptString(Trim(Str(iFileSize)), True))
             For iCrt2 = 1 To iFileSize
                 temparray = SearchTaskBuffer(iCrt2 - 1).Split(CChar("?"))
-                iScRtType = Val(temparray(4))
+                iScheduleType = Val(temparray(4))
 
-                If iScRtType = SchedulerStates.INVOKED Then
+                If iScheduleType = SchedulerStates.INVOKED Then
                     If temparray(12) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2040,7 +2040,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.COMPLETED Then
+                ElseIf iScheduleType = SchedulerStates.COMPLETED Then
                     If temparray(9) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2048,7 +2048,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.ABORTEDBYUSER Then
+                ElseIf iScheduleType = SchedulerStates.ABORTEDBYUSER Then
                     If temparray(11) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2056,7 +2056,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.OTHEREXCEPTION Then
+                ElseIf iScheduleType = SchedulerStates.OTHEREXCEPTION Then
                     If temparray(10) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2064,7 +2064,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.CONFLICTED Then
+                ElseIf iScheduleType = SchedulerStates.CONFLICTED Then
                     If temparray(10) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2073,7 +2073,7 @@ Module modScheduler
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
 
-                ElseIf iScRtType = SchedulerStates.APPLICATIONCLOSED Then
+                ElseIf iScheduleType = SchedulerStates.APPLICATIONCLOSED Then
                     If temparray(11) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2081,7 +2081,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.LIMITOPERATION Then
+                ElseIf iScheduleType = SchedulerStates.LIMITOPERATION Then
                     If temparray(11) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
 
