@@ -1574,9 +1574,9 @@ Module modScheduler
         Dim iCrt3 As Integer
         Dim bIsLineMal As Boolean
 
-        Dim aTempTab() As Integer
+        Dim aDroppedLines() As Integer
         Dim temparray() As String
-        Dim bLineExists As Boolean
+        Dim bDropLine As Boolean
         Dim iScheduleType As Double
         Dim bIsFileOpen As Boolean
         Dim iCheckFile As Integer
@@ -1800,11 +1800,11 @@ Module modScheduler
                     End If
                     SearchTaskBuffer(iCrtLine) = SearchTaskType
                     temparray = SearchTaskBuffer(iCrtLine).Split(CChar("?"))
-                    bLineExists = False
+                    bDropLine = False
                     ' With fewer than five fields no schedule type can be read, so the line is
                     ' dropped. A type value outside 1 to 7 passes without any count check.
                     If temparray.Length < 5 Then
-                        bLineExists = True
+                        bDropLine = True
                     Else
                         iScheduleType = Val(temparray(4))
                         If iScheduleType = SchedulerStates.INVOKED Then
@@ -1815,47 +1815,47 @@ Module modScheduler
                             ' removed from the file, so adding a field to one type means changing
                             ' all of these.
                             If temparray.Length <> 13 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
                         ElseIf iScheduleType = SchedulerStates.COMPLETED Then
                             If temparray.Length <> 10 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
 
 
                         ElseIf iScheduleType = SchedulerStates.ABORTEDBYUSER Then
                             If temparray.Length <> 12 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
                         ElseIf iScheduleType = SchedulerStates.OTHEREXCEPTION Then
                             If temparray.Length <> 11 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
                         ElseIf iScheduleType = SchedulerStates.CONFLICTED Then
                             If temparray.Length <> 11 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
 
                         ElseIf iScheduleType = SchedulerStates.APPLICATIONCLOSED Then
                             If temparray.Length <> 12 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
 
                         ElseIf iScheduleType = SchedulerStates.LIMITOPERATION Then
                             If temparray.Length <> 12 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
                         End If
 
                     End If
-                    If bLineExists Then
+                    If bDropLine Then
 
-                        If aTempTab Is Nothing Then
-                            ReDim aTempTab(0)
+                        If aDroppedLines Is Nothing Then
+                            ReDim aDroppedLines(0)
                         Else
-                            ReDim Preserve aTempTab(UBound(aTempTab) + 1)
+                            ReDim Preserve aDroppedLines(UBound(aDroppedLines) + 1)
                         End If
-                        aTempTab(UBound(aTempTab)) = iCrtLine
+                        aDroppedLines(UBound(aDroppedLines)) = iCrtLine
                         CheckSchedulerFileForChange = True
                     End If
 
@@ -1864,7 +1864,7 @@ Module modScheduler
             End While
             cAFile.Close()
 
-            If Not aTempTab Is Nothing Then
+            If Not aDroppedLines Is Nothing Then
                 iCheckFile = FreeFile()
 
                 bIsFileOpen = False
@@ -1879,26 +1879,26 @@ Module modScheduler
                 End While
                 ' The header drops by the number of removed lines. Removed lines are matched by
                 ' their position among the non-blank lines.
-                cAFile.PrintLine(CryptString(Trim(Str(iFileSize - (UBound(aTempTab) + 1))), True))
+                cAFile.PrintLine(CryptString(Trim(Str(iFileSize - (UBound(aDroppedLines) + 1))), True))
                 For iCrt2 = 0 To UBound(SearchTaskBuffer)
-                    bLineExists = False
-                    For iCrt3 = 0 To UBound(aTempTab)
-                        If iCrt2 = aTempTab(iCrt3) Then
-                            bLineExists = True
+                    bDropLine = False
+                    For iCrt3 = 0 To UBound(aDroppedLines)
+                        If iCrt2 = aDroppedLines(iCrt3) Then
+                            bDropLine = True
                             Exit For
                         End If
                     Next
-                    If Not bLineExists Then
+                    If Not bDropLine Then
                         cAFile.PrintLine(CryptString(SearchTaskBuffer(iCrt2), True))
                     End If
                 Next
                 cAFile.Close()
             End If
 
-            aTempTab = Nothing
+            aDroppedLines = Nothing
             SearchTaskBuffer = Nothing
             temparray = Nothing
-            aTempTab = Nothing
+            aDroppedLines = Nothing
             SearchTaskBuffer = Nothing
 
             'Start: Task numbers and file count match
