@@ -18,7 +18,7 @@ Module modProfileTaskList
             Dim i As Short
             Dim FileMode As Short
 
-            Dim loop_Renamed As Boolean
+            Dim bFileOpened As Boolean
             Dim e As IOException
 
             Dim sInputString As String
@@ -30,14 +30,14 @@ Module modProfileTaskList
 
             ' Keeps retrying the open for as long as it throws IOException; only a successful open
             ' leaves this loop.
-            Do Until loop_Renamed = True
+            Do Until bFileOpened = True
                 Try
                     FileMode = CShort(FreeFile())
                     Call objProfileFile.Open(g_sProfileFileName, IO.FileMode.Open)
-                    loop_Renamed = True
+                    bFileOpened = True
                 Catch ex As IOException
                     e = ex
-                    loop_Renamed = False
+                    bFileOpened = False
                 End Try
             Loop
 
@@ -124,7 +124,7 @@ Module modProfileTaskList
     Public Function GetEnabledTaskList() As clsTaskInfo()
         ' Returns list of enabled task.
 
-        Dim loop_Renamed As Boolean
+        Dim bFileOpened As Boolean
         Dim e As IOException
 
         Dim FileNumber As Integer
@@ -138,15 +138,15 @@ Module modProfileTaskList
         ' A missing task file gives Nothing.
         If Dir(g_sTaskFileName) = "" Then Return Nothing
 
-        loop_Renamed = False
-        Do Until loop_Renamed = True
+        bFileOpened = False
+        Do Until bFileOpened = True
             Try
                 FileNumber = FreeFile()
                 Call objTaskFile.Open(g_sTaskFileName, IO.FileMode.Open)
-                loop_Renamed = True
+                bFileOpened = True
             Catch ex As IOException
                 e = ex
-                loop_Renamed = False
+                bFileOpened = False
             End Try
         Loop
         ' The first line is skipped, and records are then read until end of file.
@@ -173,27 +173,27 @@ Module modProfileTaskList
                 Select Case Val(SplitTaskLine(4))
                     Case 1
                         If SplitTaskLine(9) <> "NoLaunch" Then
-                            objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(9) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(10), SplitTaskLine(11))))
+                            objTaskInfo.m_sFollowedLaunch = SplitTaskLine(9) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(10), SplitTaskLine(11)))
                         Else
                             objTaskInfo.m_sFollowedLaunch = "No Launch"
                         End If
                     Case 2 ' Weekly
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(6) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(7), SplitTaskLine(8))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(6) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(7), SplitTaskLine(8)))
                     Case 3 ' Monthly - 6th
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10)))
                     Case 4 ' Every few days
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(7) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(8), SplitTaskLine(9))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(7) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(8), SplitTaskLine(9)))
                     Case 5 ' Every few days after certain hour
 
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(7) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(8), SplitTaskLine(9))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(7) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(8), SplitTaskLine(9)))
 
                     Case 6 ' On particular day(s) of the week
 
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10)))
 
                     Case 7 ' On particular day(s) of the month
 
-                        objTaskInfo.m_sFollowedLaunch = CStr(SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10))))
+                        objTaskInfo.m_sFollowedLaunch = SplitTaskLine(8) & " " & frmScheduleManager.RemoveSSFromTime(frmScheduleManager.convert24hrNextLaunch(SplitTaskLine(9), SplitTaskLine(10)))
                 End Select
 
                 ' Tasks with no next launch are left out, and ToLower makes the match

@@ -1574,10 +1574,10 @@ Module modScheduler
         Dim iCrt3 As Integer
         Dim bIsLineMal As Boolean
 
-        Dim aTempTab() As Integer
+        Dim aDroppedLines() As Integer
         Dim temparray() As String
-        Dim bLineExists As Boolean
-        Dim iScRtType As Double
+        Dim bDropLine As Boolean
+        Dim iScheduleType As Double
         Dim bIsFileOpen As Boolean
         Dim iCheckFile As Integer
         Dim iCrtLine As Integer
@@ -1800,14 +1800,14 @@ Module modScheduler
                     End If
                     SearchTaskBuffer(iCrtLine) = SearchTaskType
                     temparray = SearchTaskBuffer(iCrtLine).Split(CChar("?"))
-                    bLineExists = False
+                    bDropLine = False
                     ' With fewer than five fields no schedule type can be read, so the line is
                     ' dropped. A type value outside 1 to 7 passes without any count check.
                     If temparray.Length < 5 Then
-                        bLineExists = True
+                        bDropLine = True
                     Else
-                        iScRtType = Val(temparray(4))
-                        If iScRtType = SchedulerStates.INVOKED Then
+                        iScheduleType = Val(temparray(4))
+                        If iScheduleType = SchedulerStates.INVOKED Then
                             ' Expected field counts per schedule type are 1→13, 2→10, 3→12, 4→11,
                             ' 5→11, 6→12 and 7→12. They must match the positions read in
                             ' GetFollowUpLaunch, BuildScheduleStack and ModifyStateString and
@@ -1815,47 +1815,47 @@ Module modScheduler
                             ' removed from the file, so adding a field to one type means changing
                             ' all of these.
                             If temparray.Length <> 13 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
-                        ElseIf iScRtType = SchedulerStates.COMPLETED Then
+                        ElseIf iScheduleType = SchedulerStates.COMPLETED Then
                             If temparray.Length <> 10 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
 
 
-                        ElseIf iScRtType = SchedulerStates.ABORTEDBYUSER Then
+                        ElseIf iScheduleType = SchedulerStates.ABORTEDBYUSER Then
                             If temparray.Length <> 12 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
-                        ElseIf iScRtType = SchedulerStates.OTHEREXCEPTION Then
+                        ElseIf iScheduleType = SchedulerStates.OTHEREXCEPTION Then
                             If temparray.Length <> 11 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
-                        ElseIf iScRtType = SchedulerStates.CONFLICTED Then
+                        ElseIf iScheduleType = SchedulerStates.CONFLICTED Then
                             If temparray.Length <> 11 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
 
-                        ElseIf iScRtType = SchedulerStates.APPLICATIONCLOSED Then
+                        ElseIf iScheduleType = SchedulerStates.APPLICATIONCLOSED Then
                             If temparray.Length <> 12 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
 
-                        ElseIf iScRtType = SchedulerStates.LIMITOPERATION Then
+                        ElseIf iScheduleType = SchedulerStates.LIMITOPERATION Then
                             If temparray.Length <> 12 Then
-                                bLineExists = True
+                                bDropLine = True
                             End If
                         End If
 
                     End If
-                    If bLineExists Then
+                    If bDropLine Then
 
-                        If aTempTab Is Nothing Then
-                            ReDim aTempTab(0)
+                        If aDroppedLines Is Nothing Then
+                            ReDim aDroppedLines(0)
                         Else
-                            ReDim Preserve aTempTab(UBound(aTempTab) + 1)
+                            ReDim Preserve aDroppedLines(UBound(aDroppedLines) + 1)
                         End If
-                        aTempTab(UBound(aTempTab)) = iCrtLine
+                        aDroppedLines(UBound(aDroppedLines)) = iCrtLine
                         CheckSchedulerFileForChange = True
                     End If
 
@@ -1864,7 +1864,7 @@ Module modScheduler
             End While
             cAFile.Close()
 
-            If Not aTempTab Is Nothing Then
+            If Not aDroppedLines Is Nothing Then
                 iCheckFile = FreeFile()
 
                 bIsFileOpen = False
@@ -1879,26 +1879,26 @@ Module modScheduler
                 End While
                 ' The header drops by the number of removed lines. Removed lines are matched by
                 ' their position among the non-blank lines.
-                cAFile.PrintLine(CryptString(Trim(Str(iFileSize - (UBound(aTempTab) + 1))), True))
+                cAFile.PrintLine(CryptString(Trim(Str(iFileSize - (UBound(aDroppedLines) + 1))), True))
                 For iCrt2 = 0 To UBound(SearchTaskBuffer)
-                    bLineExists = False
-                    For iCrt3 = 0 To UBound(aTempTab)
-                        If iCrt2 = aTempTab(iCrt3) Then
-                            bLineExists = True
+                    bDropLine = False
+                    For iCrt3 = 0 To UBound(aDroppedLines)
+                        If iCrt2 = aDroppedLines(iCrt3) Then
+                            bDropLine = True
                             Exit For
                         End If
                     Next
-                    If Not bLineExists Then
+                    If Not bDropLine Then
                         cAFile.PrintLine(CryptString(SearchTaskBuffer(iCrt2), True))
                     End If
                 Next
                 cAFile.Close()
             End If
 
-            aTempTab = Nothing
+            aDroppedLines = Nothing
             SearchTaskBuffer = Nothing
             temparray = Nothing
-            aTempTab = Nothing
+            aDroppedLines = Nothing
             SearchTaskBuffer = Nothing
 
             'Start: Task numbers and file count match
@@ -1993,7 +1993,7 @@ Module modScheduler
         Dim cAFile As New cAsyncFile
         Dim iCrt3 As Integer
         Dim temparray() As String
-        Dim iScRtType As Double
+        Dim iScheduleType As Double
         Dim bIsFileOpen As Boolean
 
         Try
@@ -2030,9 +2030,9 @@ Module modScheduler
             cAFile.PrintLine(CryptString(Trim(Str(iFileSize)), True))
             For iCrt2 = 1 To iFileSize
                 temparray = SearchTaskBuffer(iCrt2 - 1).Split(CChar("?"))
-                iScRtType = Val(temparray(4))
+                iScheduleType = Val(temparray(4))
 
-                If iScRtType = SchedulerStates.INVOKED Then
+                If iScheduleType = SchedulerStates.INVOKED Then
                     If temparray(12) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2040,7 +2040,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.COMPLETED Then
+                ElseIf iScheduleType = SchedulerStates.COMPLETED Then
                     If temparray(9) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2048,7 +2048,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.ABORTEDBYUSER Then
+                ElseIf iScheduleType = SchedulerStates.ABORTEDBYUSER Then
                     If temparray(11) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2056,7 +2056,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.OTHEREXCEPTION Then
+                ElseIf iScheduleType = SchedulerStates.OTHEREXCEPTION Then
                     If temparray(10) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2064,7 +2064,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.CONFLICTED Then
+                ElseIf iScheduleType = SchedulerStates.CONFLICTED Then
                     If temparray(10) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2073,7 +2073,7 @@ Module modScheduler
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
 
-                ElseIf iScRtType = SchedulerStates.APPLICATIONCLOSED Then
+                ElseIf iScheduleType = SchedulerStates.APPLICATIONCLOSED Then
                     If temparray(11) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
                         For iCrt3 = LBound(temparray) To UBound(temparray) - 1
@@ -2081,7 +2081,7 @@ Module modScheduler
                         Next
                         SearchTaskBuffer(iCrt2 - 1) = SearchTaskBuffer(iCrt2 - 1) & Trim(Str(SchedulerStates.APPLICATIONCLOSED))
                     End If
-                ElseIf iScRtType = SchedulerStates.LIMITOPERATION Then
+                ElseIf iScheduleType = SchedulerStates.LIMITOPERATION Then
                     If temparray(11) = Trim(Str(SchedulerStates.INVOKED)) Then
                         SearchTaskBuffer(iCrt2 - 1) = ""
 

@@ -268,10 +268,10 @@ Module modUtilFuns
             Dim hostIPAddress As System.Net.IPAddress = System.Net.Dns.Resolve(sHostName).AddressList(0)
 
             Dim remoteEndPoint As System.Net.EndPoint
-            Dim IPEngpoint As System.Net.IPEndPoint = New System.Net.IPEndPoint(hostIPAddress, 80)
-            remoteEndPoint = IPEngpoint
+            Dim hostEndPoint As System.Net.IPEndPoint = New System.Net.IPEndPoint(hostIPAddress, 80)
+            remoteEndPoint = hostEndPoint
 
-            GetIPAddressFromHostName = IPEngpoint.Address.ToString
+            GetIPAddressFromHostName = hostEndPoint.Address.ToString
 
         Catch excep As Exception
             Dim new_excep As New frmSendError
@@ -1590,8 +1590,8 @@ Module modUtilFuns
 
     Public Sub DrawLine(ByRef objControl As Control, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal LineColor As Color)
 
-        Dim SolidBrush_Renamed As New SolidBrush(LineColor)
-        Dim objPen As New Pen(SolidBrush_Renamed)
+        Dim objBrush As New SolidBrush(LineColor)
+        Dim objPen As New Pen(objBrush)
         objPen.Width = 1
         ' CreateGraphics draws onto the screen only. The line is lost at the control's next
         ' repaint and must be drawn again after it.
@@ -1600,7 +1600,7 @@ Module modUtilFuns
         objGraphics.DrawLine(objPen, x1, y1, x2, y2)
 
         objPen.Dispose()
-        SolidBrush_Renamed.Dispose()
+        objBrush.Dispose()
 
     End Sub
 
