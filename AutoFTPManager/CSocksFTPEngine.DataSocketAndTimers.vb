@@ -462,16 +462,16 @@ Partial Public Class CSocksFTPEngine
             End If
         End Try
     End Sub
-    Private Function GetFolder(ByVal sFileName As String, ByVal cChar_Renamed As String) As String
+    Private Function GetFolder(ByVal sFileName As String, ByVal sSeparator As String) As String
         'Return folder name. i.e all but last item.
         Try
             Dim sFolder As String
             Dim side As Short
             Dim sTemparr() As String
             ' "a/b/c.txt" split on "/" gives "a/b". A name with no separator returns Nothing.
-            sTemparr = Split(sFileName, cChar_Renamed)
+            sTemparr = Split(sFileName, sSeparator)
             For side = LBound(sTemparr) To UBound(sTemparr) - 1
-                If side <> LBound(sTemparr) Then sFolder = sFolder & cChar_Renamed
+                If side <> LBound(sTemparr) Then sFolder = sFolder & sSeparator
                 sFolder = sFolder & sTemparr(side)
             Next
             GetFolder = sFolder

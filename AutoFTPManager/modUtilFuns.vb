@@ -45,11 +45,11 @@ Module modUtilFuns
 
 
     ''' <summary>
-    ''' Returns the text after the last cChar_Renamed. Example: "C:\a\b.txt" with "\" gives "b.txt".
+    ''' Returns the text after the last sSeparator. Example: "C:\a\b.txt" with "\" gives "b.txt".
     ''' With no separator the whole string comes back. On failure the dialog is shown and Nothing is
     ''' returned. Without a separator argument the local "\" is used.
     ''' </summary>
-    Public Function GetFileTitle(ByVal sFileName As String, Optional ByVal cChar_Renamed As String = "\") As String
+    Public Function GetFileTitle(ByVal sFileName As String, Optional ByVal sSeparator As String = "\") As String
 
         Try
             Dim sResult As String
@@ -58,11 +58,11 @@ Module modUtilFuns
             Dim sSplitChar() As String
             Dim sString As String
 
-            sSplitChar = Split(sFileName, cChar_Renamed)
+            sSplitChar = Split(sFileName, sSeparator)
 
             For iCount = LBound(sSplitChar) To UBound(sSplitChar) - 1
 
-                If iCount <> LBound(sSplitChar) Then sString = sString & cChar_Renamed
+                If iCount <> LBound(sSplitChar) Then sString = sString & sSeparator
                 sString = sString & sSplitChar(iCount)
 
             Next
