@@ -1555,10 +1555,10 @@ Public Class cDownLoader
 
     End Function
 
-    Private Function IsRemoteFolderForQuickConnect(ByVal m_strrootfolder As String) As Boolean
+    Private Function IsRemoteFolderForQuickConnect(ByVal sRootFolder As String) As Boolean
         ' A blank or whitespace-only folder counts as quick connect, so no change of directory is
         ' made.
-        If m_strrootfolder.Trim.Trim = "" Then
+        If sRootFolder.Trim.Trim = "" Then
             Return True
         Else
             Return False

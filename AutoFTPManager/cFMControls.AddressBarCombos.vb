@@ -73,11 +73,11 @@ Partial Public Class cFMControls
         Return strInput
     End Function
 
-    Private Function IsRemoteFolderForQuickConnect(ByVal m_strrootfolder As String) As Boolean
+    Private Function IsRemoteFolderForQuickConnect(ByVal sRootFolder As String) As Boolean
 
         ' A blank or whitespace-only root folder counts as quick connect. The argument must not be
         ' Nothing.
-        If (m_strrootfolder.Trim().Trim() = "") Then
+        If (sRootFolder.Trim().Trim() = "") Then
             Return True
         Else
             Return False
