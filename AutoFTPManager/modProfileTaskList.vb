@@ -12,11 +12,11 @@ Module modProfileTaskList
     ''' Any file that fails to open with IOException is retried without limit, and every other
     ''' exception goes to the outer handlers, so callers get Nothing rather than an exception.
     ''' </summary>
-    Public Function GetAutomationProfileList(ByVal g_sProfileFileName As String, ByVal g_sProfileFileSep As String) As clsProfileConflict()
+    Public Function GetAutomationProfileList(ByVal sProfileFileName As String, ByVal sProfileFileSep As String) As clsProfileConflict()
         Dim objProfileFile As New cAsyncFile
         Try
             Dim i As Short
-            Dim FileMode As Short
+            Dim iFileNumber As Short
 
             Dim bFileOpened As Boolean
             Dim e As IOException
@@ -32,8 +32,8 @@ Module modProfileTaskList
             ' leaves this loop.
             Do Until bFileOpened = True
                 Try
-                    FileMode = CShort(FreeFile())
-                    Call objProfileFile.Open(g_sProfileFileName, IO.FileMode.Open)
+                    iFileNumber = CShort(FreeFile())
+                    Call objProfileFile.Open(sProfileFileName, IO.FileMode.Open)
                     bFileOpened = True
                 Catch ex As IOException
                     e = ex
@@ -47,7 +47,7 @@ Module modProfileTaskList
             For i = 1 To CShort(Val(sInputString))
 
                 sInputString = CryptString(objProfileFile.ReadLine, False)
-                sProfileSplit = Split(sInputString, g_sProfileFileSep)
+                sProfileSplit = Split(sInputString, sProfileFileSep)
 
                 ' objProf is set to Nothing after each record, so every record gets a fresh
                 ' instance and stored entries are not overwritten.
