@@ -150,19 +150,19 @@ Namespace AutoFTPManager
 
                 strChar = txtSource.Text.Substring(0, c)
 
-                Dim test As Single = lblDestination.Width
+                Dim fLabelWidth As Single = lblDestination.Width
 
                 GroupSize = g.MeasureString(lblDestination.Text & strChar, _
                                             lblDestination.Font)
 
-                Dim test2 As Single = GroupSize.Width
+                Dim fTextWidth As Single = GroupSize.Width
 
 
                 CharSize = g.MeasureString("...", lblDestination.Font)
 
                 ' Room for "..." is reserved. If even the empty prefix does not fit, strPrevGroup
                 ' is Nothing and only "..." is appended.
-                If test > (test2 + CharSize.Width) Then
+                If fLabelWidth > (fTextWidth + CharSize.Width) Then
                     strPrevGroup = strChar
 
                 Else
@@ -192,14 +192,14 @@ Namespace AutoFTPManager
             For i = 0 To txtSource.Length
                 strChar = txtSource.Substring(0, i)
 
-                Dim test As Single = lblDestination.Width
+                Dim fLabelWidth As Single = lblDestination.Width
                 GroupSize = g.MeasureString(lblDestination.Text & strChar, _
                                             lblDestination.Font)
-                Dim test2 As Single = GroupSize.Width
+                Dim fTextWidth As Single = GroupSize.Width
                 CharSize = g.MeasureString("...", lblDestination.Font)
 
                 ' Strict comparison: a width equal to the label's counts as not fitting.
-                If test > (test2 + CharSize.Width) Then
+                If fLabelWidth > (fTextWidth + CharSize.Width) Then
                     strPrevGroup = strChar
                 Else
                     lblDestination.Text = lblDestination.Text & _
