@@ -461,22 +461,22 @@ Partial Public Class CSocksFTPEngine
 
     End Function
 
-    Dim f As Integer
+    Dim iLastPort As Integer
     Private Function GetFreePort() As Integer
 
 
         ' The first call picks a random port from 20000 to 60000 inclusive, since Rnd is below 1
         ' and Int gives 0 to 40000. Later calls step up by one from there.
-        If f = 0 Then
+        If iLastPort = 0 Then
             Randomize()
 
-            f = CInt(Int(((60000 - 20000 + 1) * Rnd()) + 20000))
+            iLastPort = CInt(Int(((60000 - 20000 + 1) * Rnd()) + 20000))
         Else
-            f = f + 1
+            iLastPort = iLastPort + 1
 
         End If
 
-        Return f
+        Return iLastPort
 
     End Function
 
@@ -897,8 +897,8 @@ Partial Public Class CSocksFTPEngine
     End Sub
 
     Private Sub IterateToGetCurrentDir()
-        Dim b As Boolean
-        Do Until b
+        Dim bPathFound As Boolean
+        Do Until bPathFound
             ' The second space-separated token is taken with quotes removed, e.g. 257 "/pub" is
             ' current gives /pub, and further replies are read until that token starts with "/". A
             ' reply with no space throws IndexOutOfRangeException, and a server that never sends a
@@ -906,10 +906,10 @@ Partial Public Class CSocksFTPEngine
             Dim tokens() As String = sGlobalControl.Split(CType(" ", Char))
             tokens(1) = tokens(1).Replace("""", "")
             If tokens(1).StartsWith("/") Then
-                b = True
+                bPathFound = True
             Else
                 sGlobalControl = GetReply()
-                b = False
+                bPathFound = False
             End If
         Loop
     End Sub
