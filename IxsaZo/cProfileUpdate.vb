@@ -109,27 +109,27 @@ Public Class CProfileUpdate
                     profiledata(26) = 1
                     ' Each "_WITH_CONF" code in fields 22, 23, 32, 33, 35 and 36 becomes its
                     ' "_WITHOUT_CONF" code, for example 6 to 5 and 8 to 7.
-                    If profiledata(22) = 6 Then profiledata(22) = 5
-                    If profiledata(22) = 2 Then profiledata(22) = 1
+                    If profiledata(22) = O_DELETE_LOCAL_WITH_CONF Then profiledata(22) = O_DELETE_LOCAL_WITHOUT_CONF
+                    If profiledata(22) = O_UPLOAD_WITH_CONF Then profiledata(22) = O_UPLOAD_WITHOUT_CONF
 
-                    If profiledata(23) = 8 Then profiledata(23) = 7
-                    If profiledata(23) = 4 Then profiledata(23) = 3
+                    If profiledata(23) = O_DELETE_REMOTE_WITH_CONF Then profiledata(23) = O_DELETE_REMOTE_WITHOUT_CONF
+                    If profiledata(23) = O_DOWNLOAD_WITH_CONF Then profiledata(23) = O_DOWNLOAD_WITHOUT_CONF
 
                     profiledata(24) = O_DOWNLOAD_FOLDER_WITHOUT_CONF
                     profiledata(25) = O_UPLOAD_FOLDER_WITHOUT_CONF
 
 
-                    If profiledata(32) = 6 Then profiledata(32) = 5
-                    If profiledata(32) = 2 Then profiledata(32) = 1
+                    If profiledata(32) = O_DELETE_LOCAL_WITH_CONF Then profiledata(32) = O_DELETE_LOCAL_WITHOUT_CONF
+                    If profiledata(32) = O_UPLOAD_WITH_CONF Then profiledata(32) = O_UPLOAD_WITHOUT_CONF
 
-                    If profiledata(33) = 8 Then profiledata(33) = 7
-                    If profiledata(33) = 4 Then profiledata(33) = 3
+                    If profiledata(33) = O_DELETE_REMOTE_WITH_CONF Then profiledata(33) = O_DELETE_REMOTE_WITHOUT_CONF
+                    If profiledata(33) = O_DOWNLOAD_WITH_CONF Then profiledata(33) = O_DOWNLOAD_WITHOUT_CONF
 
-                    If profiledata(35) = 6 Then profiledata(35) = 5
-                    If profiledata(35) = 2 Then profiledata(35) = 1
+                    If profiledata(35) = O_DELETE_LOCAL_WITH_CONF Then profiledata(35) = O_DELETE_LOCAL_WITHOUT_CONF
+                    If profiledata(35) = O_UPLOAD_WITH_CONF Then profiledata(35) = O_UPLOAD_WITHOUT_CONF
 
-                    If profiledata(36) = 8 Then profiledata(36) = 7
-                    If profiledata(36) = 4 Then profiledata(36) = 3
+                    If profiledata(36) = O_DELETE_REMOTE_WITH_CONF Then profiledata(36) = O_DELETE_REMOTE_WITHOUT_CONF
+                    If profiledata(36) = O_DOWNLOAD_WITH_CONF Then profiledata(36) = O_DOWNLOAD_WITHOUT_CONF
 
                 End If
                 profiles(X) = ""
