@@ -87,9 +87,7 @@ Public Class CBackupconverter
 			temp = objreader.ReadLine
 			'read the overwrite flag
 			Try
-				Dim overwrite As Boolean
-				overwrite = CBool(temp)
-				retbackup.overwriteflag = overwrite
+				retbackup.overwriteflag = CBool(temp)
 
 			Catch ex As Exception
 				retbackup.overwriteflag = False

@@ -57,7 +57,7 @@ Public Class cScheduledTask
             ' This pass only decides whether a rewrite is needed. Field 1 is compared without
             ' regard to case.
             For X = 1 To NumRecs
-                profiledata = CType(Split(temp(X), g_sTaskFileSep, -1), String())
+                profiledata = Split(temp(X), g_sTaskFileSep, -1)
 
                 If String.Compare(profiledata(1).ToLower(), "<all>") = 0 Then
                     bIsAll = True
@@ -69,7 +69,7 @@ Public Class cScheduledTask
             If (bIsAll = True) Then
                 OutRecord = 1
                 For X = 1 To UBound(temp) - 1
-                    profiledata = CType(Split(temp(X), g_sTaskFileSep, -1), String())
+                    profiledata = Split(temp(X), g_sTaskFileSep, -1)
                     If String.Compare(profiledata(1).ToLower(), "<all>") = 0 Then
                         Continue For
                     Else
@@ -89,7 +89,7 @@ Public Class cScheduledTask
                         Else
                             ' Length is the old upper bound plus one, so this grows the array by
                             ' exactly one slot.
-                            ReDim Preserve profiles(profiles.Length + 0)
+                            ReDim Preserve profiles(profiles.Length)
                         End If
                         profiles(profiles.Length - 1) = tempstr
                         OutRecord = OutRecord + 1
@@ -159,7 +159,7 @@ Public Class cScheduledTask
             ' find out the backups
             ' need to do this only once and also only if there is any backup task.
             For X = 1 To NumRecs
-                profiledata = CType(Split(temp(X), g_sTaskFileSep, -1), String())
+                profiledata = Split(temp(X), g_sTaskFileSep, -1)
                 ' The backup file is read at most once, and only when a backup task exists among
                 ' the counted records.
                 If profiledata(2) = "2" Then
@@ -169,7 +169,7 @@ Public Class cScheduledTask
                 End If
             Next X
             For X = 1 To UBound(temp) - 1
-                profiledata = CType(Split(temp(X), g_sTaskFileSep, -1), String())
+                profiledata = Split(temp(X), g_sTaskFileSep, -1)
                 If profiledata(2) <> "2" Then
                     ' Ordinary tasks match the profile name without regard to case.
                     If String.Compare(profiledata(1).ToLower(), profilename.ToLower()) <> 0 Then
@@ -196,7 +196,7 @@ Public Class cScheduledTask
                 If profiles Is Nothing Then
                     ReDim profiles(0)
                 Else
-                    ReDim Preserve profiles(profiles.Length + 0)
+                    ReDim Preserve profiles(profiles.Length)
                 End If
                 profiles(profiles.Length - 1) = tempstr
                 OutRecord = OutRecord + 1
@@ -240,7 +240,6 @@ Public Class cScheduledTask
         ' Init the structure
         Dim info As New CBackupconverter.structBackupInfo()
         Dim szTemp As String
-        Dim overwriteflag As Boolean
 
         ' Any failure stops reading and returns the partly filled record, with the reader left
         ' wherever it stopped.
@@ -291,8 +290,7 @@ Public Class cScheduledTask
 
                 ' A last line that does not convert to Boolean gives False instead of failing the
                 ' record.
-                overwriteflag = CBool(szTemp)
-                info.overwriteflag = overwriteflag
+                info.overwriteflag = CBool(szTemp)
             Catch ex As Exception
                 info.overwriteflag = False
             End Try
@@ -364,7 +362,7 @@ Public Class cScheduledTask
             OutRecord = 1
 
             For X = 1 To UBound(temp) - 1
-                profiledata = CType(Split(temp(X), g_sTaskFileSep, -1), String())
+                profiledata = Split(temp(X), g_sTaskFileSep, -1)
                 If profiledata(2) <> "3" Then
                     tempstr = ""
                     tempstr = Convert.ToString(OutRecord) & g_sTaskFileSep
@@ -376,7 +374,7 @@ Public Class cScheduledTask
                     If profiles Is Nothing Then
                         ReDim profiles(0)
                     Else
-                        ReDim Preserve profiles(profiles.Length + 0)
+                        ReDim Preserve profiles(profiles.Length)
                     End If
                     profiles(profiles.Length - 1) = tempstr
                     OutRecord = OutRecord + 1
