@@ -83,15 +83,15 @@ Public Class CBackupconverter
 			End If
 			
 			previousstring = ""
-			Dim temp As String
-			temp = objreader.ReadLine
+			Dim nextLine As String
+			nextLine = objreader.ReadLine
 			'read the overwrite flag
 			Try
-				retbackup.overwriteflag = CBool(temp)
+				retbackup.overwriteflag = CBool(nextLine)
 
 			Catch ex As Exception
 				retbackup.overwriteflag = False
-				previousstring = temp
+				previousstring = nextLine
 			End Try
 		Catch ex As Exception
 		

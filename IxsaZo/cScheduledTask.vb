@@ -12,14 +12,14 @@ Public Class cScheduledTask
 
     Private objreader As StreamReader
     Private backupinfo() As CBackupconverter.structBackupInfo
-    Private i As Integer
+    Private backupCount As Integer
 
 
 
     Public Function ConvertTaskFile(ByVal szfilename As String)
 
-        Dim temp() As String, profiledata() As String, bIsAll As Boolean
-        Dim Index As Integer, NumRecs As Integer, tempstr As String, rdbTaskFile As StreamReader
+        Dim taskLines() As String, profiledata() As String, bIsAll As Boolean
+        Dim Index As Integer, NumRecs As Integer, newRecord As String, rdbTaskFile As StreamReader
         Dim X As Integer, OutRecord As Integer, tfWrite As StreamWriter
         Dim Y As Integer
         Dim profiles() As String
@@ -31,33 +31,33 @@ Public Class cScheduledTask
 
             rdbTaskFile = New StreamReader(szfilename)
             ' The array is always one slot larger than the lines read. After k records the last
-            ' index is k+1, so the record loops stop at UBound(temp) - 1.
-            ReDim Preserve temp(1)
+            ' index is k+1, so the record loops stop at UBound(taskLines) - 1.
+            ReDim Preserve taskLines(1)
 
             bIsAll = False
-            'temp(0) is the number of tasks scheduled.
+            'taskLines(0) is the number of tasks scheduled.
             Index = 1
-            temp(0) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
+            taskLines(0) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
             ' A count of zero or less leaves the file untouched. A non-numeric count throws, the
             ' Catch below swallows it, and the file is not rewritten.
-            If (Convert.ToInt32(temp(0)) <= 0) Then
+            If (Convert.ToInt32(taskLines(0)) <= 0) Then
                 rdbTaskFile.Close()
                 Exit Function
             End If
 
             While rdbTaskFile.Peek() <> -1
-                ReDim Preserve temp(Index + 1)
+                ReDim Preserve taskLines(Index + 1)
                 Index = Index + 1
-                temp(Index - 1) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
+                taskLines(Index - 1) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
             End While
             rdbTaskFile.Close()
 
-            NumRecs = Convert.ToInt32(temp(0))
+            NumRecs = Convert.ToInt32(taskLines(0))
 
             ' This pass only decides whether a rewrite is needed. Field 1 is compared without
             ' regard to case.
             For X = 1 To NumRecs
-                profiledata = Split(temp(X), g_sTaskFileSep, -1)
+                profiledata = Split(taskLines(X), g_sTaskFileSep, -1)
 
                 If String.Compare(profiledata(1).ToLower(), "<all>") = 0 Then
                     bIsAll = True
@@ -68,21 +68,21 @@ Public Class cScheduledTask
             ' Without an "<all>" record the file is never rewritten.
             If (bIsAll = True) Then
                 OutRecord = 1
-                For X = 1 To UBound(temp) - 1
-                    profiledata = Split(temp(X), g_sTaskFileSep, -1)
+                For X = 1 To UBound(taskLines) - 1
+                    profiledata = Split(taskLines(X), g_sTaskFileSep, -1)
                     If String.Compare(profiledata(1).ToLower(), "<all>") = 0 Then
                         Continue For
                     Else
-                        tempstr = ""
+                        newRecord = ""
                         ' Kept records are renumbered from 1. For example, records 1, 2 and 3,
                         ' with 2 being "<all>", are written as 1 and 2.
-                        tempstr = Convert.ToString(OutRecord) & g_sTaskFileSep
+                        newRecord = Convert.ToString(OutRecord) & g_sTaskFileSep
                         For Y = 1 To UBound(profiledata) - 1
-                            tempstr = tempstr & profiledata(Y) & g_sTaskFileSep
+                            newRecord = newRecord & profiledata(Y) & g_sTaskFileSep
                         Next
                         ' After the loop Y equals UBound(profiledata), so the last field is
                         ' appended without a trailing separator.
-                        tempstr = tempstr & profiledata(Y)
+                        newRecord = newRecord & profiledata(Y)
 
                         If profiles Is Nothing Then
                             ReDim profiles(0)
@@ -91,7 +91,7 @@ Public Class cScheduledTask
                             ' exactly one slot.
                             ReDim Preserve profiles(profiles.Length)
                         End If
-                        profiles(profiles.Length - 1) = tempstr
+                        profiles(profiles.Length - 1) = newRecord
                         OutRecord = OutRecord + 1
                     End If
                 Next
@@ -123,8 +123,8 @@ Public Class cScheduledTask
     ''' </summary>
     Public Function DisableTasksForProfiles(ByVal profilename As String, ByVal szFilename As String, ByVal backupfileName As String, ByVal DescProfilename As String)
 
-        Dim temp() As String, profiledata() As String, bIsAll As Boolean
-        Dim Index As Integer, NumRecs As Integer, tempstr As String, rdbTaskFile As StreamReader
+        Dim taskLines() As String, profiledata() As String, bIsAll As Boolean
+        Dim Index As Integer, NumRecs As Integer, newRecord As String, rdbTaskFile As StreamReader
         Dim X As Integer, OutRecord As Integer, tfWrite As StreamWriter
         Dim Y As Integer, backuplabel As String
         Dim profiles() As String
@@ -135,31 +135,31 @@ Public Class cScheduledTask
             End If
 
             rdbTaskFile = New StreamReader(szFilename)
-            ReDim Preserve temp(1)
+            ReDim Preserve taskLines(1)
 
             bIsAll = False
-            'temp(0) is the number of tasks scheduled.
+            'taskLines(0) is the number of tasks scheduled.
             Index = 1
-            temp(0) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
-            If (Convert.ToInt32(temp(0)) <= 0) Then
+            taskLines(0) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
+            If (Convert.ToInt32(taskLines(0)) <= 0) Then
                 rdbTaskFile.Close()
                 Exit Function
             End If
 
             While rdbTaskFile.Peek() <> -1
-                ReDim Preserve temp(Index + 1)
+                ReDim Preserve taskLines(Index + 1)
                 Index = Index + 1
-                temp(Index - 1) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
+                taskLines(Index - 1) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
             End While
             rdbTaskFile.Close()
 
-            NumRecs = Convert.ToInt32(temp(0))
+            NumRecs = Convert.ToInt32(taskLines(0))
             OutRecord = 1
 
             ' find out the backups
             ' need to do this only once and also only if there is any backup task.
             For X = 1 To NumRecs
-                profiledata = Split(temp(X), g_sTaskFileSep, -1)
+                profiledata = Split(taskLines(X), g_sTaskFileSep, -1)
                 ' The backup file is read at most once, and only when a backup task exists among
                 ' the counted records.
                 If profiledata(2) = "2" Then
@@ -168,8 +168,8 @@ Public Class cScheduledTask
                     Exit For
                 End If
             Next X
-            For X = 1 To UBound(temp) - 1
-                profiledata = Split(temp(X), g_sTaskFileSep, -1)
+            For X = 1 To UBound(taskLines) - 1
+                profiledata = Split(taskLines(X), g_sTaskFileSep, -1)
                 If profiledata(2) <> "2" Then
                     ' Ordinary tasks match the profile name without regard to case.
                     If String.Compare(profiledata(1).ToLower(), profilename.ToLower()) <> 0 Then
@@ -185,20 +185,20 @@ Public Class cScheduledTask
 
                     End If
                 End If
-                tempstr = ""
+                newRecord = ""
                 ' Every record is kept and renumbered from 1 in its original order.
-                tempstr = Convert.ToString(OutRecord) & g_sTaskFileSep
+                newRecord = Convert.ToString(OutRecord) & g_sTaskFileSep
                 For Y = 1 To UBound(profiledata) - 1
-                    tempstr = tempstr & profiledata(Y) & g_sTaskFileSep
+                    newRecord = newRecord & profiledata(Y) & g_sTaskFileSep
                 Next
-                tempstr = tempstr & profiledata(Y)
+                newRecord = newRecord & profiledata(Y)
 
                 If profiles Is Nothing Then
                     ReDim profiles(0)
                 Else
                     ReDim Preserve profiles(profiles.Length)
                 End If
-                profiles(profiles.Length - 1) = tempstr
+                profiles(profiles.Length - 1) = newRecord
                 OutRecord = OutRecord + 1
             Next
             ' Now write the new profiles to the task file.
@@ -218,12 +218,12 @@ Public Class cScheduledTask
     End Function
     ''' <summary>
     ''' Linear search: the first entry with a matching label wins, and Nothing is returned when none
-    ''' matches. Only the first i entries are searched, which skips the empty slot GetBackups leaves
+    ''' matches. Only the first backupCount entries are searched, which skips the empty slot GetBackups leaves
     ''' at the end.
     ''' </summary>
     Private Function GetProfileNameForBackup(ByVal backuplabel As String) As String
         Dim X As Short
-        For X = 0 To i - 1
+        For X = 0 To backupCount - 1
             If backupinfo(X).szBackupLabel = backuplabel Then
                 Return backupinfo(X).szProfileName
             End If
@@ -305,19 +305,19 @@ Public Class cScheduledTask
     End Function
 
     ''' <summary>
-    ''' Fills backupinfo until the end of the stream and leaves i as the number of records read. The
+    ''' Fills backupinfo until the end of the stream and leaves backupCount as the number of records read. The
     ''' array ends with one unused slot. The reader is closed afterwards, so it cannot be read
     ''' again.
     ''' </summary>
     Private Function GetBackups()
 
-        i = 0
+        backupCount = 0
         While objreader.Peek <> -1
 
-            ReDim Preserve backupinfo(i + 1)
-            i = i + 1
+            ReDim Preserve backupinfo(backupCount + 1)
+            backupCount = backupCount + 1
 
-            backupinfo(i - 1) = readbackup()
+            backupinfo(backupCount - 1) = readbackup()
 
         End While
         objreader.Close()
@@ -328,8 +328,8 @@ Public Class cScheduledTask
     ''' </summary>
     Public Function RemoveTasksForCleanup(ByVal szFileName As String)
 
-        Dim temp() As String, profiledata() As String, bIsAll As Boolean
-        Dim Index As Integer, NumRecs As Integer, tempstr As String, rdbTaskFile As StreamReader
+        Dim taskLines() As String, profiledata() As String, bIsAll As Boolean
+        Dim Index As Integer, NumRecs As Integer, newRecord As String, rdbTaskFile As StreamReader
         Dim X As Integer, OutRecord As Integer, tfWrite As StreamWriter
         Dim Y As Integer
         Dim profiles() As String
@@ -340,43 +340,43 @@ Public Class cScheduledTask
             End If
 
             rdbTaskFile = New StreamReader(szFileName)
-            ReDim Preserve temp(1)
+            ReDim Preserve taskLines(1)
 
             bIsAll = False
-            'temp(0) is the number of tasks scheduled.
+            'taskLines(0) is the number of tasks scheduled.
             Index = 1
-            temp(0) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
-            If (Convert.ToInt32(temp(0)) <= 0) Then
+            taskLines(0) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
+            If (Convert.ToInt32(taskLines(0)) <= 0) Then
                 rdbTaskFile.Close()
                 Exit Function
             End If
 
             While rdbTaskFile.Peek() <> -1
-                ReDim Preserve temp(Index + 1)
+                ReDim Preserve taskLines(Index + 1)
                 Index = Index + 1
-                temp(Index - 1) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
+                taskLines(Index - 1) = modEncryptDecrypt.CryptString(rdbTaskFile.ReadLine, False)
             End While
             rdbTaskFile.Close()
 
-            NumRecs = Convert.ToInt32(temp(0))
+            NumRecs = Convert.ToInt32(taskLines(0))
             OutRecord = 1
 
-            For X = 1 To UBound(temp) - 1
-                profiledata = Split(temp(X), g_sTaskFileSep, -1)
+            For X = 1 To UBound(taskLines) - 1
+                profiledata = Split(taskLines(X), g_sTaskFileSep, -1)
                 If profiledata(2) <> "3" Then
-                    tempstr = ""
-                    tempstr = Convert.ToString(OutRecord) & g_sTaskFileSep
+                    newRecord = ""
+                    newRecord = Convert.ToString(OutRecord) & g_sTaskFileSep
                     For Y = 1 To UBound(profiledata) - 1
-                        tempstr = tempstr & profiledata(Y) & g_sTaskFileSep
+                        newRecord = newRecord & profiledata(Y) & g_sTaskFileSep
                     Next
-                    tempstr = tempstr & profiledata(Y)
+                    newRecord = newRecord & profiledata(Y)
 
                     If profiles Is Nothing Then
                         ReDim profiles(0)
                     Else
                         ReDim Preserve profiles(profiles.Length)
                     End If
-                    profiles(profiles.Length - 1) = tempstr
+                    profiles(profiles.Length - 1) = newRecord
                     OutRecord = OutRecord + 1
                 End If
             Next
