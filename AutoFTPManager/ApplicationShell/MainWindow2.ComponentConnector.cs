@@ -292,8 +292,7 @@ namespace ApplicationShell
             // Each id matches one named element or event hookup in the window markup, in markup
             // order. Adding, removing or reordering elements there shifts these ids, so this
             // switch has to change with the markup.
-            int num = connectionId;
-            switch (num)
+            switch (connectionId)
             {
                 case 1:
                     // Id 1 is the window itself. Its lifecycle events are attached here, once,

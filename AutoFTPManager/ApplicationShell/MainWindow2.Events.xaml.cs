@@ -394,8 +394,7 @@ namespace ApplicationShell
 				return;
 			this.SetMenuForProfile(itranferProfile);
 			// An existing tab is reused so the same profile is not opened twice.
-			bool flag = this.transferTabControl.IsTabOpen(e.ProfileGuid);
-			if (flag)
+			if (this.transferTabControl.IsTabOpen(e.ProfileGuid))
 			{
 				this.transferTabControl.SelectTabItem(e.ProfileGuid);
 				this.RefreshTransferLayout();

@@ -318,15 +318,15 @@ namespace ApplicationShell
             RestoreIfMinimized();
             Topmost = false;
 
-            object sigh = null;
+            object lockObject = null;
 
-            bool sighTaken = false;
+            bool lockTaken = false;
             try
             {
                 // Monitor.Enter with the ref flag lets the finally block release the lock only if
                 // it was actually taken, so an exception thrown while acquiring never causes Exit
                 // on a lock this thread does not hold.
-                Monitor.Enter(sigh = scheduleLock, ref sighTaken);
+                Monitor.Enter(lockObject = scheduleLock, ref lockTaken);
 
                 // The tab decision and the LastRuntime stamp happen under the same lock, so two
                 // triggers arriving together cannot both find no tab and each open one for the
@@ -338,9 +338,9 @@ namespace ApplicationShell
             }
             finally
             {
-                if (sighTaken)
+                if (lockTaken)
                 {
-                    Monitor.Exit(sigh);
+                    Monitor.Exit(lockObject);
                 }
             }
         }

@@ -477,7 +477,7 @@ namespace ApplicationShell
 		{
 			// The flag is assigned only on the path that reaches the check after the using block.
 			// Every early return leaves before it is read.
-			bool flag;
+			bool languageChanged;
 			using (ApplicationSettingsForm ApplicationSettingsForm = new ApplicationSettingsForm(tab, true))
 			{
 				if (ApplicationSettingsForm.ShowDialog() != System.Windows.Forms.DialogResult.OK)
@@ -486,17 +486,16 @@ namespace ApplicationShell
 				}
 				IApplicationSettings UpdatedSettings = ApplicationSettingsForm.GetUpdatedSettings();
 				// Unchanged settings are not written back, and no restart message is shown.
-				bool flag2 = UpdatedSettings.Equals(ApplicationSettingsManager.Instance.ApplicationSettings);
-				if (flag2)
+				if (UpdatedSettings.Equals(ApplicationSettingsManager.Instance.ApplicationSettings))
 				{
 					return;
 				}
 				// The language change has to be detected before the update, because afterwards the
 				// stored settings already equal the new ones.
-				flag = IsLanguageChanged(UpdatedSettings);
+				languageChanged = IsLanguageChanged(UpdatedSettings);
 				ApplicationSettingsManager.Instance.UpdateApplicationSettings(UpdatedSettings);
 			}
-			if (flag)
+			if (languageChanged)
 			{
 				// The restart message is shown after the settings form is disposed.
 				ShowLanguageChangeRestartMessage();
