@@ -114,8 +114,7 @@ namespace ApplicationShell
         }
 
         /// <summary>
-        /// Holds a profile guid so the owner can start monitoring that profile's automated transfer
-        /// later.
+        /// Holds the profile guid for the owner's WaitForTransfersToTurnOffComputer call.
         /// </summary>
         private sealed class AutomatedTransferContext
         {
@@ -126,7 +125,7 @@ namespace ApplicationShell
             [MethodImpl(MethodImplOptions.NoInlining)]
             public void ApplyProfileGuidAction()
             {
-                Owner.MonitorAutomatedTransfer(this.profileGuid);
+                Owner.WaitForTransfersToTurnOffComputer(this.profileGuid);
             }
         }
 
@@ -147,7 +146,7 @@ namespace ApplicationShell
         }
 
         /// <summary>
-        /// Holds the profile guid for the owner's WaitForShutdown call.
+        /// Holds the profile guid for the owner's WaitForTransfersToCloseApplication call.
         /// </summary>
         private sealed class ProfileGuidOperationContext
         {
@@ -158,7 +157,7 @@ namespace ApplicationShell
             [MethodImpl(MethodImplOptions.NoInlining)]
             public void RunProfileGuidOperation()
             {
-                Owner.WaitForShutdown(this.profileGuid);
+                Owner.WaitForTransfersToCloseApplication(this.profileGuid);
             }
         }
 

@@ -53,32 +53,32 @@ namespace ApplicationShell
 
         private void HandleTurnOffComputerRequested(object sender, ProfileInfoEventArgs e)
         {
-            if (IsAutomatedTransferRunning())
+            if (IsTurnOffComputerWatcherRunning())
             {
                 return;
             }
             
-            StartAutomatedTransfer(e.ProfileGuid);
+            StartTurnOffComputerWatcher(e.ProfileGuid);
         }
 
-        private bool IsAutomatedTransferRunning()
+        private bool IsTurnOffComputerWatcherRunning()
         {
-            return this.automatedTransferThread != null && this.automatedTransferThread.IsAlive; 
+            return this.turnOffComputerThread != null && this.turnOffComputerThread.IsAlive; 
         }
 
-        #region StartAutomatedTransfer
+        #region StartTurnOffComputerWatcher
         
-        private void StartAutomatedTransfer(string profileGuid)
+        private void StartTurnOffComputerWatcher(string profileGuid)
         {
             // The watcher runs as a background STA thread, so it never keeps the process alive on
             // exit. BringTransferToFront hands the confirmation dialog to the UI thread.
-            this.automatedTransferThread = new Thread(() => MonitorAutomatedTransfer(profileGuid))
+            this.turnOffComputerThread = new Thread(() => WaitForTransfersToTurnOffComputer(profileGuid))
             {
                 Name = "Turn Off Computer After Transfer Start",
                 IsBackground = true
             };
-            automatedTransferThread.SetApartmentState(ApartmentState.STA);
-            this.automatedTransferThread.Start();
+            turnOffComputerThread.SetApartmentState(ApartmentState.STA);
+            this.turnOffComputerThread.Start();
         }
 
         /// <summary>
@@ -86,7 +86,7 @@ namespace ApplicationShell
         /// deleted meanwhile. Once transfers end and the profile still exists, it asks the user
         /// about shutting down.
         /// </summary>
-        private void MonitorAutomatedTransfer(string profileGuid)
+        private void WaitForTransfersToTurnOffComputer(string profileGuid)
         {
             while (TransferIsInProgress())
             {
@@ -98,7 +98,7 @@ namespace ApplicationShell
                 {
                     // The thread ends itself here. The return keeps the rest of the method from
                     // running if the abort is not immediate.
-                    this.automatedTransferThread.Abort();
+                    this.turnOffComputerThread.Abort();
                     return;
                 }
             }
@@ -111,7 +111,7 @@ namespace ApplicationShell
                 return;
             }
 
-            this.automatedTransferThread.Abort(); 
+            this.turnOffComputerThread.Abort(); 
         }
 
         private bool TransferIsInProgress()
@@ -143,7 +143,7 @@ namespace ApplicationShell
                 this.Focus();
                 // Runs on the UI thread, but it aborts the watcher thread stored in the field.
                 // That thread is blocked in Dispatcher.Invoke at this point.
-                this.automatedTransferThread.Abort();
+                this.turnOffComputerThread.Abort();
                 return;
             }
 
@@ -182,46 +182,46 @@ namespace ApplicationShell
         {
             // Only one close watcher runs at a time, and none starts while a shutdown watcher is
             // active. The shutdown request takes precedence over closing.
-            if (IsAutomatedTransferRunning() || IsShutdownRunning())
+            if (IsTurnOffComputerWatcherRunning() || IsCloseApplicationWatcherRunning())
             {
                 return;
             }
 
-            StartShutdownWatcher(e.ProfileGuid);
+            StartCloseApplicationWatcher(e.ProfileGuid);
         }
 
-        private bool IsShutdownRunning()
+        private bool IsCloseApplicationWatcherRunning()
         {
-            return this.secondaryThread != null && this.secondaryThread.IsAlive;
+            return this.closeApplicationThread != null && this.closeApplicationThread.IsAlive;
         }
 
-        #region StartShutdownWatcher
+        #region StartCloseApplicationWatcher
 
-        private void StartShutdownWatcher(string profileGuid)
+        private void StartCloseApplicationWatcher(string profileGuid)
         {
-            this.secondaryThread = new Thread(() => WaitForShutdown(profileGuid))
+            this.closeApplicationThread = new Thread(() => WaitForTransfersToCloseApplication(profileGuid))
             {
                 Name = "Close Application On Transfer End",
                 IsBackground = true
             };
             // Unlike the shutdown watcher, this thread keeps the default apartment state because
             // it shows no UI itself.
-            secondaryThread.Start();
+            closeApplicationThread.Start();
         }
 
-        private void WaitForShutdown(string profileGuid)
+        private void WaitForTransfersToCloseApplication(string profileGuid)
         {
             while (TransferIsInProgress())
             {
                 // The wait is abandoned if a shutdown watcher starts later or the profile is
                 // deleted. Either way the application stays open.
-                if (!IsAutomatedTransferRunning() && ProfileExists(profileGuid))
+                if (!IsTurnOffComputerWatcherRunning() && ProfileExists(profileGuid))
                 {
                     Thread.Sleep(500);
                 }
                 else
                 {
-                    this.secondaryThread.Abort();
+                    this.closeApplicationThread.Abort();
                     return;
                 }
             }
@@ -240,7 +240,7 @@ namespace ApplicationShell
             }
             
             // If closing is refused, the watcher ends so a later request can start a new one.
-            this.secondaryThread.Abort();
+            this.closeApplicationThread.Abort();
         }
          
         #endregion

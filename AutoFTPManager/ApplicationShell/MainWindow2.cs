@@ -209,10 +209,10 @@ namespace ApplicationShell
 		{
 			this.TimeLimitTimer.Stop();
 			this.StopAutomatedTransfer(this.selectedProfileName, true);
-			// Clear the running flag before StartShutdownWatcher, which is given the same profile
+			// Clear the running flag before StartCloseApplicationWatcher, which is given the same profile
 			// key that was stopped.
 			this.IsTaskRunning = false;
-			this.StartShutdownWatcher(this.selectedProfileName);
+			this.StartCloseApplicationWatcher(this.selectedProfileName);
 		}
 		/// <summary>
 		/// Retrieves last run time for scheduled transfer.

@@ -34,9 +34,9 @@ namespace ApplicationShell {
         
         private System.Windows.WindowState previousWindowState;
         
-        private System.Threading.Thread automatedTransferThread;
+        private System.Threading.Thread turnOffComputerThread;
         
-        private System.Threading.Thread secondaryThread;
+        private System.Threading.Thread closeApplicationThread;
         
         private System.Windows.Forms.NotifyIcon trayIcon;
         
