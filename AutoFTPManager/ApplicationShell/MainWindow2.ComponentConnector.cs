@@ -107,7 +107,7 @@ namespace ApplicationShell
             public ITransferSchedule schedule;
 
             [MethodImpl(MethodImplOptions.NoInlining)]
-            public void RemoveSchedule()
+            public void RegisterSchedule()
             {
                 Owner.RegisterAddedSchedule(this.schedule);
             }

@@ -157,9 +157,8 @@ namespace ApplicationShell
 					// Set up a timer to handle Windows task schedule scheduled to stop within a set duration.
 					this.TimeLimitTimer = new Timer(GetTimeLimitMilliseconds(Trigger.ExecutionTimeLimit));
 					this.TimeLimitTimer.Elapsed += this.OnTimeLimitElapsed;
-					// The name says profile name, but the field holds the schedule's profile GUID.
 					// OnTimeLimitElapsed passes it on as the key of the transfer to stop.
-					this.selectedProfileName = WindowsTaskSchedule.ProfileGuid;
+					this.timeLimitedProfileGuid = WindowsTaskSchedule.ProfileGuid;
 					this.TimeLimitTimer.Start();
 				}
 			}
@@ -208,11 +207,11 @@ namespace ApplicationShell
 		private void OnTimeLimitElapsed(object sender, ElapsedEventArgs e)
 		{
 			this.TimeLimitTimer.Stop();
-			this.StopAutomatedTransfer(this.selectedProfileName, true);
+			this.StopAutomatedTransfer(this.timeLimitedProfileGuid, true);
 			// Clear the running flag before StartCloseApplicationWatcher, which is given the same profile
 			// key that was stopped.
 			this.IsTaskRunning = false;
-			this.StartCloseApplicationWatcher(this.selectedProfileName);
+			this.StartCloseApplicationWatcher(this.timeLimitedProfileGuid);
 		}
 		/// <summary>
 		/// Retrieves last run time for scheduled transfer.

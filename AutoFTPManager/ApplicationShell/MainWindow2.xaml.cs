@@ -84,7 +84,7 @@ namespace ApplicationShell {
         
         private System.Timers.Timer TimeLimitTimer;
         
-        private string selectedProfileName;
+        private string timeLimitedProfileGuid;
         
         internal MainWindow2 MainWindowCtrl;
         
