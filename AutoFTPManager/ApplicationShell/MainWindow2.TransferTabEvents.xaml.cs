@@ -649,7 +649,7 @@ namespace ApplicationShell
         #endregion AdjustSortingLstViewRows
         #region configure windows position and size
 
-        private void RestoreWindowState2()
+        private void RestoreWindowPlacement()
         {
             IApplicationState appState = ApplicationSettingsManager.Instance.ApplicationSettings.ApplicationState;
 

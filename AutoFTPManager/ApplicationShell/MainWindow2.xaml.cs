@@ -175,7 +175,7 @@ namespace ApplicationShell {
             this.InitializeAppearanceMonitor();
             this.WireUpEvents();
             this.LoadProfileExplorerState();
-            this.RestoreWindowState2();
+            this.RestoreWindowPlacement();
             this.RestoreExplorerState();
             this.FinishInitialization();
             this.FinalizeStartup();
