@@ -271,9 +271,9 @@ namespace ApplicationShell
         {
             #region Implementation
 
-            // isDialogOpen works as a run-once guard: after the first call it is set to true, so
+            // isDisposed works as a run-once guard: after the first call it is set to true, so
             // Dispose and the finalizer never dispose the explorer twice.
-            if (isDialogOpen)
+            if (isDisposed)
             {
                 return;
             }
@@ -285,7 +285,7 @@ namespace ApplicationShell
 
             ProfileExplorerCtrl.Dispose();
 
-            isDialogOpen = true;
+            isDisposed = true;
 
             #endregion
         }

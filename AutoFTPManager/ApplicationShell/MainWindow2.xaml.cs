@@ -48,7 +48,7 @@ namespace ApplicationShell {
         
         private bool isHiddenToTray;
         
-        private bool isDialogOpen;
+        private bool isDisposed;
         
         private bool IsAutoRunDisabled;
         
