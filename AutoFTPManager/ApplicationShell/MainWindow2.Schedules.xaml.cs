@@ -126,16 +126,14 @@ namespace ApplicationShell
 
         private static void OnEnableDisableScheduleRequested(object sender, EventArgs e)
         {
-            var scheduleToRemove = ProfileManager.Instance.GetSelectedSchedule();
-
-            ToggleScheduleEnabled(scheduleToRemove);
+            ToggleScheduleEnabled(ProfileManager.Instance.GetSelectedSchedule());
         }
 
-        private static bool ToggleScheduleEnabled(ITransferSchedule scheduleToRemove)
+        private static bool ToggleScheduleEnabled(ITransferSchedule schedule)
         {
             // Only Windows Task Scheduler schedules need the tasks directory check, and only while
             // that scheduler is in use; on failure nothing is changed and false is returned.
-            if (scheduleToRemove is WindowsTaskSchedule && ProfileManager.Instance.IsWindowsTaskSchedulerDisabled() == false)
+            if (schedule is WindowsTaskSchedule && ProfileManager.Instance.IsWindowsTaskSchedulerDisabled() == false)
             {
                 var validationResult = ProfileManager.Instance.ValidateTasksDir();
                 if (validationResult.Result != Scheduler.ValidationResult.Success)
@@ -147,13 +145,13 @@ namespace ApplicationShell
 
             // The toggle works on a clone rather than the stored schedule, so the stored object is
             // changed only through the remove and add in ReplaceScheduleInProfile.
-            var editedSchedule = (ITransferSchedule)scheduleToRemove.Clone();
-            editedSchedule.IsToPerformAutomatedTransfer = !scheduleToRemove.IsToPerformAutomatedTransfer;
+            var editedSchedule = (ITransferSchedule)schedule.Clone();
+            editedSchedule.IsToPerformAutomatedTransfer = !schedule.IsToPerformAutomatedTransfer;
 
             // The clone must keep the old Guid and last-run data; otherwise the replaced schedule
             // would lose its identity and its report.
-            CopyScheduleState(scheduleToRemove, editedSchedule);
-            ReplaceScheduleInProfile(scheduleToRemove, editedSchedule);
+            CopyScheduleState(schedule, editedSchedule);
+            ReplaceScheduleInProfile(schedule, editedSchedule);
             return true;
         }
 
@@ -161,8 +159,7 @@ namespace ApplicationShell
         {
             var lineChar = Environment.NewLine;
             var message = String.Format(Strings.UnableToEditSchedule + lineChar + Strings.AccessDeniedOnFollowingPath + lineChar + validationResult.Path);
-            var fliName = Strings.ScheduleModificationFailed;
-            ShowErrorMessage(message, fliName);
+            ShowErrorMessage(message, Strings.ScheduleModificationFailed);
         }
 
         private static void ShowErrorMessage(string message, string title)
@@ -273,7 +270,7 @@ namespace ApplicationShell
 
         private static AutomatedTransferProfile LoadAutomatedProfile(string guid)
         {
-            return (AutomatedTransferProfile)(object)ProfileManager.Instance.GetProfile(guid);
+            return (AutomatedTransferProfile)ProfileManager.Instance.GetProfile(guid);
         }
 
         private static void OnViewScheduleReportRequested(object sender, EventArgs e)
@@ -290,9 +287,7 @@ namespace ApplicationShell
 
         private static void OnEnableDisableScheduleFromExplorer(object sender, EventArgs e)
         {
-            var scheduleToRemove = ProfileManager.Instance.GetSelectedSchedule();
-
-            ToggleScheduleEnabled(scheduleToRemove);
+            ToggleScheduleEnabled(ProfileManager.Instance.GetSelectedSchedule());
         }
 
         private void OnRunAutomatedTransferRequested(object sender, RunAutomatedTransferRequestedEventArgs e)
