@@ -785,7 +785,7 @@ namespace USECABLib
                                           38});
             //retrieve the slot
             this.m_ConnectionPointContainer.FindConnectionPoint(ref iidIMSCabEvents,out connectionPointLocal);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.UCOMIConnectionPoint)(connectionPointLocal));
+            this.m_ConnectionPoint = connectionPointLocal;
             //init sinkhelper list
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
