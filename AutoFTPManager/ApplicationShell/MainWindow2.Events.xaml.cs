@@ -387,12 +387,12 @@ namespace ApplicationShell
 				this.ShowSchedule(e.ProfileGuid);
 				return;
 			}
-			ITransferProfile itranferProfile = AfmDatabaseLayer.ProfileManager.Instance.GetProfile(e.ProfileGuid);
+			ITransferProfile selectedProfile = AfmDatabaseLayer.ProfileManager.Instance.GetProfile(e.ProfileGuid);
 			// A GUID that no longer resolves to a profile, for example one just deleted, leaves
 			// the menus as they were.
-			if (itranferProfile == null)
+			if (selectedProfile == null)
 				return;
-			this.SetMenuForProfile(itranferProfile);
+			this.SetMenuForProfile(selectedProfile);
 			// An existing tab is reused so the same profile is not opened twice.
 			if (this.transferTabControl.IsTabOpen(e.ProfileGuid))
 			{
