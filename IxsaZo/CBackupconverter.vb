@@ -83,17 +83,15 @@ Public Class CBackupconverter
 			End If
 			
 			previousstring = ""
-			Dim temp As String
-			temp = objreader.ReadLine
+			Dim nextLine As String
+			nextLine = objreader.ReadLine
 			'read the overwrite flag
 			Try
-				Dim overwrite As Boolean
-				overwrite = CBool(temp)
-				retbackup.overwriteflag = overwrite
+				retbackup.overwriteflag = CBool(nextLine)
 
 			Catch ex As Exception
 				retbackup.overwriteflag = False
-				previousstring = temp
+				previousstring = nextLine
 			End Try
 		Catch ex As Exception
 		

@@ -157,9 +157,8 @@ namespace ApplicationShell
 					// Set up a timer to handle Windows task schedule scheduled to stop within a set duration.
 					this.TimeLimitTimer = new Timer(GetTimeLimitMilliseconds(Trigger.ExecutionTimeLimit));
 					this.TimeLimitTimer.Elapsed += this.OnTimeLimitElapsed;
-					// The name says profile name, but the field holds the schedule's profile GUID.
 					// OnTimeLimitElapsed passes it on as the key of the transfer to stop.
-					this.selectedProfileName = WindowsTaskSchedule.ProfileGuid;
+					this.timeLimitedProfileGuid = WindowsTaskSchedule.ProfileGuid;
 					this.TimeLimitTimer.Start();
 				}
 			}
@@ -208,11 +207,11 @@ namespace ApplicationShell
 		private void OnTimeLimitElapsed(object sender, ElapsedEventArgs e)
 		{
 			this.TimeLimitTimer.Stop();
-			this.StopAutomatedTransfer(this.selectedProfileName, true);
-			// Clear the running flag before StartShutdownWatcher, which is given the same profile
+			this.StopAutomatedTransfer(this.timeLimitedProfileGuid, true);
+			// Clear the running flag before StartCloseApplicationWatcher, which is given the same profile
 			// key that was stopped.
 			this.IsTaskRunning = false;
-			this.StartShutdownWatcher(this.selectedProfileName);
+			this.StartCloseApplicationWatcher(this.timeLimitedProfileGuid);
 		}
 		/// <summary>
 		/// Retrieves last run time for scheduled transfer.
@@ -477,7 +476,7 @@ namespace ApplicationShell
 		{
 			// The flag is assigned only on the path that reaches the check after the using block.
 			// Every early return leaves before it is read.
-			bool flag;
+			bool languageChanged;
 			using (ApplicationSettingsForm ApplicationSettingsForm = new ApplicationSettingsForm(tab, true))
 			{
 				if (ApplicationSettingsForm.ShowDialog() != System.Windows.Forms.DialogResult.OK)
@@ -486,17 +485,16 @@ namespace ApplicationShell
 				}
 				IApplicationSettings UpdatedSettings = ApplicationSettingsForm.GetUpdatedSettings();
 				// Unchanged settings are not written back, and no restart message is shown.
-				bool flag2 = UpdatedSettings.Equals(ApplicationSettingsManager.Instance.ApplicationSettings);
-				if (flag2)
+				if (UpdatedSettings.Equals(ApplicationSettingsManager.Instance.ApplicationSettings))
 				{
 					return;
 				}
 				// The language change has to be detected before the update, because afterwards the
 				// stored settings already equal the new ones.
-				flag = IsLanguageChanged(UpdatedSettings);
+				languageChanged = IsLanguageChanged(UpdatedSettings);
 				ApplicationSettingsManager.Instance.UpdateApplicationSettings(UpdatedSettings);
 			}
-			if (flag)
+			if (languageChanged)
 			{
 				// The restart message is shown after the settings form is disposed.
 				ShowLanguageChangeRestartMessage();

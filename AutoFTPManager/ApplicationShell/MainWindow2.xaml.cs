@@ -34,9 +34,9 @@ namespace ApplicationShell {
         
         private System.Windows.WindowState previousWindowState;
         
-        private System.Threading.Thread automatedTransferThread;
+        private System.Threading.Thread turnOffComputerThread;
         
-        private System.Threading.Thread secondaryThread;
+        private System.Threading.Thread closeApplicationThread;
         
         private System.Windows.Forms.NotifyIcon trayIcon;
         
@@ -48,7 +48,7 @@ namespace ApplicationShell {
         
         private bool isHiddenToTray;
         
-        private bool isDialogOpen;
+        private bool isDisposed;
         
         private bool IsAutoRunDisabled;
         
@@ -84,7 +84,7 @@ namespace ApplicationShell {
         
         private System.Timers.Timer TimeLimitTimer;
         
-        private string selectedProfileName;
+        private string timeLimitedProfileGuid;
         
         internal MainWindow2 MainWindowCtrl;
         
@@ -175,7 +175,7 @@ namespace ApplicationShell {
             this.InitializeAppearanceMonitor();
             this.WireUpEvents();
             this.LoadProfileExplorerState();
-            this.RestoreWindowState2();
+            this.RestoreWindowPlacement();
             this.RestoreExplorerState();
             this.FinishInitialization();
             this.FinalizeStartup();

@@ -107,15 +107,14 @@ namespace ApplicationShell
             public ITransferSchedule schedule;
 
             [MethodImpl(MethodImplOptions.NoInlining)]
-            public void RemoveSchedule()
+            public void RegisterSchedule()
             {
                 Owner.RegisterAddedSchedule(this.schedule);
             }
         }
 
         /// <summary>
-        /// Holds a profile guid so the owner can start monitoring that profile's automated transfer
-        /// later.
+        /// Holds the profile guid for the owner's WaitForTransfersToTurnOffComputer call.
         /// </summary>
         private sealed class AutomatedTransferContext
         {
@@ -126,7 +125,7 @@ namespace ApplicationShell
             [MethodImpl(MethodImplOptions.NoInlining)]
             public void ApplyProfileGuidAction()
             {
-                Owner.MonitorAutomatedTransfer(this.profileGuid);
+                Owner.WaitForTransfersToTurnOffComputer(this.profileGuid);
             }
         }
 
@@ -147,7 +146,7 @@ namespace ApplicationShell
         }
 
         /// <summary>
-        /// Holds the profile guid for the owner's WaitForShutdown call.
+        /// Holds the profile guid for the owner's WaitForTransfersToCloseApplication call.
         /// </summary>
         private sealed class ProfileGuidOperationContext
         {
@@ -158,7 +157,7 @@ namespace ApplicationShell
             [MethodImpl(MethodImplOptions.NoInlining)]
             public void RunProfileGuidOperation()
             {
-                Owner.WaitForShutdown(this.profileGuid);
+                Owner.WaitForTransfersToCloseApplication(this.profileGuid);
             }
         }
 
@@ -292,8 +291,7 @@ namespace ApplicationShell
             // Each id matches one named element or event hookup in the window markup, in markup
             // order. Adding, removing or reordering elements there shifts these ids, so this
             // switch has to change with the markup.
-            int num = connectionId;
-            switch (num)
+            switch (connectionId)
             {
                 case 1:
                     // Id 1 is the window itself. Its lifecycle events are attached here, once,
