@@ -289,13 +289,11 @@ Namespace AutoFTPManager
                 Dim iPos As Integer
                 szLocPath = objProf.m_sLocalFolder
                 szRemPath = objProf.m_sRemoteFolder
-                'bug no : 960
                 iPos = InStrRev(szLocPath, "\")
                 szLastlevelLoc = Microsoft.VisualBasic.Left(szLocPath, iPos)
                 szLastlevelRem = szRemPath
                 initializeLocalCombo(szLocPath)
                 WriteToRemoteLVHide("Retrieving remote listing...")
-                'bug no 942
                 cmbRemote.Text = objProf.m_sRemoteFolder
                 fnRemoteFolder()
                 m_llblRemoteListHide.Hide()

@@ -307,7 +307,7 @@ Partial Public Class cFMControls
 
             Dim sFolderName As String
             If selitem Is Nothing Then Exit Sub
-            If lstFMRemote.Items.Count = 0 Or Me.Cursor Is m_BusyCursor Then Exit Sub  'start of fix for isuue 160
+            If lstFMRemote.Items.Count = 0 Or Me.Cursor Is m_BusyCursor Then Exit Sub
             If objFTP.IsConnected = False Then
                 Dim intcounter As Short
                 Dim error_login_retries As Boolean

@@ -570,7 +570,7 @@ Partial Public Class frmMain
                         End With
                     End If
                 ElseIf _filler.SelectedTab.Title.ToLower.IndexOf("file manager") <> -1 Then
-                    'Fix for bug 3076: Do nothing special for closin FM tab: fall through to default behaviour
+                    'Do nothing special for closin FM tab: fall through to default behaviour
                 End If
                 ' This test is case-sensitive, unlike the lower-case checks above.
                 If _filler.SelectedTab.Title.IndexOf("File Manager") > -1 Then
