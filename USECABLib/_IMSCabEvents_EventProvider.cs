@@ -63,7 +63,7 @@ namespace USECABLib
                 {
                     // Count is read once, before the list shrinks; every path that removes an item
                     // also leaves the loop at once.
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -142,7 +142,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -206,7 +206,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -270,7 +270,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -334,7 +334,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -398,7 +398,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -461,7 +461,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -525,7 +525,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -588,7 +588,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -651,7 +651,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
@@ -715,7 +715,7 @@ namespace USECABLib
                 System.Threading.Monitor.Enter(this);
                 try
                 {
-                    int eventSinkCount = this.m_aEventSinkHelpers.Count;
+                    int eventSinkCount = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                     //walk the existing sink helpers, looking for the requested delegate
                     for (int i=0; (i < eventSinkCount); i++)
                     {
