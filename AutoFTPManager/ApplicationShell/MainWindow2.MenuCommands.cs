@@ -653,7 +653,7 @@ namespace ApplicationShell
             {
                 foreach (var item in selectedItems)
                 {
-                    var itemDialogResult = ShowDeleteScheduleConfirmation(schedule);
+                    var itemDialogResult = ShowDeleteScheduleConfirmation(ProfileManager.Instance.GetSchedule(item.Guid));
                     if (itemDialogResult != CustomDialogResult.Yes)
                     {
                         return false;
