@@ -558,7 +558,7 @@ namespace ApplicationShell
             ShutdownApplication();
             // Environment.Exit(0) ends the process even if a foreground thread or a posted
             // shutdown step has not finished.
-            Application.Current.Shutdown();
+            Dispatcher.Invoke(DispatcherPriority.Normal, new Action(() => Application.Current.Shutdown()));
             Environment.Exit(0);
         }
 
