@@ -101,9 +101,9 @@ namespace ApplicationShell
 			// The result is stored in a field because CanRunScheduleCommand and RunScheduledTask
 			// read it from there and not from a parameter.
 			parserResult = result;
-			// Activate only brings the window forward when it is already active. In every other
-			// case, Activate included, the command falls through to the schedule check.
-			if (IsActivateCommand(result) && IsActive)
+			// Activate always brings the window forward. Every other command falls through to
+			// the schedule check.
+			if (IsActivateCommand(result))
 			{
 				BringWindowToFront();
 			}
@@ -155,6 +155,12 @@ namespace ApplicationShell
 				if (Trigger.EnableExecutionTimeLimit)
 				{
 					// Set up a timer to handle Windows task schedule scheduled to stop within a set duration.
+					if (this.TimeLimitTimer != null)
+					{
+						this.TimeLimitTimer.Stop();
+						this.TimeLimitTimer.Elapsed -= this.OnTimeLimitElapsed;
+						this.TimeLimitTimer.Dispose();
+					}
 					this.TimeLimitTimer = new Timer(GetTimeLimitMilliseconds(Trigger.ExecutionTimeLimit));
 					this.TimeLimitTimer.Elapsed += this.OnTimeLimitElapsed;
 					// OnTimeLimitElapsed passes it on as the key of the transfer to stop.
@@ -187,16 +193,11 @@ namespace ApplicationShell
 		[MethodImpl(MethodImplOptions.NoInlining)]
 		private double GetTimeLimitMilliseconds(TimeSpan timeLimit)
 		{
-			// Hours take precedence over minutes. A limit of 2 h 30 min gives 2 × 3,600,000 =
-			// 7,200,000 ms, and the minutes are not added. Minutes count only when the hours
-			// component is zero, so 45 min gives 45 × 60 × 1000 = 2,700,000 ms.
-			if (timeLimit.Hours != 0)
-			{
-				return timeLimit.Hours * 3600000;
-			}
-			// With zero hours and zero minutes this returns 0. System.Timers.Timer throws for an
+			// The whole duration counts, days, hours and minutes together. A limit of 2 h 30 min
+			// gives 9,000,000 ms, and 45 min gives 45 × 60 × 1000 = 2,700,000 ms.
+			// A zero duration returns 0. System.Timers.Timer throws for an
 			// interval that is not greater than zero.
-			return timeLimit.Minutes * 60 * 1000;
+			return timeLimit.TotalMilliseconds;
 		}
 		/// <summary>
 		/// Handle the elapsed event once the timer is up.
