@@ -53,7 +53,9 @@ Public Class CBackupconverter
 			If deletedBackups.Count > 0 Then
 				DeleteTasksForDeletedBackups(szTaskFileName, deletedBackups)
 			End If
+			convertbackupfile = True
 		Catch ex As Exception
+			convertbackupfile = False
 		
 		End Try
 	End Function
@@ -120,19 +122,19 @@ Public Class CBackupconverter
 			For i = 0 To structBackup.infoFiles.iNoOfFiles - 1
 				objwriter.WriteLine(structBackup.infoFiles.arLstFileNames.Item(i))
 			Next i
-			objwriter.WriteLine(structBackup.overwriteflag)
 		End If
+		objwriter.WriteLine(structBackup.overwriteflag)
 
 	End Function
 	
 	'appended function
 	Private Function DeleteTasksForDeletedBackups(ByVal szFileName As String, ByVal deletebackups As Hashtable)
+		Dim objtasksreader As System.IO.StreamReader
+		Dim objtasksWriter As System.IO.StreamWriter
 		Try
 			If System.IO.File.Exists(szFileName) = False Then
 				Exit Function
 			End If
-			Dim objtasksreader As System.IO.StreamReader
-			Dim objtasksWriter As System.IO.StreamWriter
 			Dim szRecords() As String
 			Dim szCurrent() As String
 
@@ -184,6 +186,9 @@ Public Class CBackupconverter
 				End If
 			Next i
 
+			If szUpdatedRecords Is Nothing Then
+				szUpdatedRecords = New String() {}
+			End If
 			objtasksWriter = New System.IO.StreamWriter(szFileName)
 			objtasksWriter.WriteLine(CryptString(Convert.ToInt16(szUpdatedRecords.Length), True))
 			For i = 0 To UBound(szUpdatedRecords)
@@ -192,7 +197,8 @@ Public Class CBackupconverter
 
 			objtasksWriter.Close()
 		Catch ex As Exception
-
+			If Not objtasksreader Is Nothing Then objtasksreader.Close()
+			If Not objtasksWriter Is Nothing Then objtasksWriter.Close()
 		End Try
 	End Function
 	
