@@ -199,7 +199,6 @@ Public Class CProfileUpdate
             'profiles(0) is the number of tasks scheduled.
             Index = 1
             profiles(0) = modEncryptDecrypt.CryptString(objFSORead.ReadLine, False)
-            MsgBox("reach")
             While objFSORead.Peek() <> -1
 
                 ReDim Preserve profiles(Index + 1)
