@@ -97,6 +97,9 @@ Public Class cScheduledTask
                 Next
                 ' Now write the new profiles to the task file.
 
+                If profiles Is Nothing Then
+                    profiles = New String() {}
+                End If
                 tfWrite = New StreamWriter(szfilename)
                 ' The count line is rewritten to match the kept records, so the next read sees the
                 ' same number of record lines.
@@ -113,6 +116,8 @@ Public Class cScheduledTask
 
 
         Catch ex As Exception
+            If Not rdbTaskFile Is Nothing Then rdbTaskFile.Close()
+            If Not tfWrite Is Nothing Then tfWrite.Close()
         End Try
 
     End Function
@@ -213,6 +218,8 @@ Public Class cScheduledTask
             tfWrite.Close()
 
         Catch ex As Exception
+            If Not rdbTaskFile Is Nothing Then rdbTaskFile.Close()
+            If Not tfWrite Is Nothing Then tfWrite.Close()
         End Try
 
     End Function
@@ -382,6 +389,9 @@ Public Class cScheduledTask
             Next
             ' Now write the new profiles to the task file.
 
+            If profiles Is Nothing Then
+                profiles = New String() {}
+            End If
             tfWrite = New StreamWriter(szFileName)
             tfWrite.WriteLine(modEncryptDecrypt.CryptString(Convert.ToInt16(profiles.Length), True))
             For X = 0 To UBound(profiles)
@@ -392,6 +402,8 @@ Public Class cScheduledTask
             tfWrite.Close()
 
         Catch ex As Exception
+            If Not rdbTaskFile Is Nothing Then rdbTaskFile.Close()
+            If Not tfWrite Is Nothing Then tfWrite.Close()
         End Try
 
     End Function
