@@ -276,7 +276,7 @@ Partial Public Class cFMControls
     Private Sub DirectDownLoad()
         Try
             ' The error log is emptied first, so it lists only failures from this run.
-            Me.m_oFrmErrorDirectLog.lvErrorLog.Items.Clear()
+            gfrm_main.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf ClearDirectErrorLog))
             bIsDataTransferUnderWay = True
             Dim sCurrentFolder As String
             sCurrentFolder = GetLastItemFromRemoteAddressbar()
@@ -293,12 +293,7 @@ Partial Public Class cFMControls
             oDirectDownloadList = Nothing
             bIsDataTransferUnderWay = False
 
-            m_oFrmProgress.m_bAbortThread = False
-            m_oFrmProgress.Close()
-            ' Raising the local combo's change handler reloads the local pane, so any partial
-            ' download is shown.
-            cmbLocal_SelectedIndexChanged(cmbLocal, New System.EventArgs)
-            ShowRemoteErrorLog(cFMControls.RemoteOperation.Download)
+            gfrm_main.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf CloseAbortedDirectDownLoad))
         Catch lExcp As System.Exception
             bIsDataTransferUnderWay = False
             ' General I/O failures end the transfer quietly, without the error-report dialog.
@@ -319,12 +314,29 @@ Partial Public Class cFMControls
             lSendError.ShowDialog()
         Finally
             oDirectRemoteDeleteList = Nothing
-            m_oFrmProgress.m_bAbortThread = False
-            If m_oFrmProgress.chkAutoClose.Checked = True Then
-                m_oFrmProgress.Close()
-            End If
+            gfrm_main.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf CloseDirectProgress))
 
         End Try
+    End Sub
+
+    Private Sub ClearDirectErrorLog()
+        Me.m_oFrmErrorDirectLog.lvErrorLog.Items.Clear()
+    End Sub
+
+    Private Sub CloseAbortedDirectDownLoad()
+        m_oFrmProgress.m_bAbortThread = False
+        m_oFrmProgress.Close()
+        ' Raising the local combo's change handler reloads the local pane, so any partial
+        ' download is shown.
+        cmbLocal_SelectedIndexChanged(cmbLocal, New System.EventArgs)
+        ShowRemoteErrorLog(cFMControls.RemoteOperation.Download)
+    End Sub
+
+    Private Sub CloseDirectProgress()
+        m_oFrmProgress.m_bAbortThread = False
+        If m_oFrmProgress.chkAutoClose.Checked = True Then
+            m_oFrmProgress.Close()
+        End If
     End Sub
 
 
