@@ -35,6 +35,7 @@ Structure BrowseInfo
 	Dim flags As Integer
 	<MarshalAs(UnmanagedType.FunctionPtr)> Dim callback As BrowseCallBackProc
 	Dim lparam As IntPtr
+	Dim image As Integer
 End Structure
 
 Public Delegate Sub FolderSelChangedEventHandler(ByVal sender As Object, ByVal e As FolderSelChangedEventArgs)
