@@ -49,7 +49,7 @@ Partial Public Class CSocksFTPEngine
 			sLastop = "Mode"
 			'set transfer mode
 			If iTransferMode = FTPTransferModes.FTP_TRANSFER_STREAM Then
-				sResultArr = SendCommand("MODE B", True)
+				sResultArr = SendCommand("MODE S", True)
 			End If
 			If iTransferMode = FTPTransferModes.FTP_TRANSFER_COMPRESSED Then
 				sResultArr = SendCommand("MODE C", True)
@@ -94,8 +94,8 @@ Partial Public Class CSocksFTPEngine
 	'*Date				- 8/9/2k5
 	'******************************************************************************/
 	Public Sub SetFTPTimeOut(ByVal iOperationSeconds As Short, ByVal iTransferSeconds As Short)
-		m_iOperatonTimeout = modFTPSetting.g_FTPSetting.iServerTimout
-		m_iTransferTimeout = modFTPSetting.g_FTPSetting.iDataTransferTimout
+		m_iOperatonTimeout = iOperationSeconds
+		m_iTransferTimeout = iTransferSeconds
 		
 	End Sub
 	'******************************************************************************/
@@ -218,7 +218,6 @@ Partial Public Class CSocksFTPEngine
 			InitializeBeforeStart()
             tmrKeepAlive.Stop()
 			iKeepAliveSecs = 0
-			bIsLastOpComplete = False
 			If Not bIsLastOpComplete Then
 				ResetVariables()
 				Throw New FtpException(FTPErrors.E_INVALID_COMMAND_DURING_TRANSFER, "Invalid command during transfer")
@@ -286,9 +285,10 @@ Partial Public Class CSocksFTPEngine
 					RecurseFolderDelete(objDirList.Item(iDirCount).m_sParentDir & "/" & objDirList.Item(iDirCount).m_sFileName)
 					
 				ElseIf objDirList.Item(iDirCount).m_bIsLink Then 
-					' A link is followed to its target path, so the target's contents are deleted
-					' as well.
-					RecurseFolderDelete(objDirList.Item(iDirCount).m_sLinkString)
+					' A link is removed itself, and its target path is left untouched.
+					bIsLastOpComplete = True
+					FileDelete(objDirList.Item(iDirCount).m_sParentDir & "/" & objDirList.Item(iDirCount).m_sFileName)
+					bIsLastOpComplete = False
 					'It is file , Delete the file.
 				ElseIf Not objDirList.Item(iDirCount).m_bDirectory Then 
 					
@@ -490,7 +490,7 @@ Partial Public Class CSocksFTPEngine
         Dim excExcep As New Exception
         bIsLastOpComplete = True
 			
-        If nErrno > 0 And nErrno < -2147220991 Then
+        If nErrno > 0 Then
 				
             Select Case i
                 Case 53
@@ -615,8 +615,8 @@ Partial Public Class CSocksFTPEngine
                 Dim sSaveIP1(2) As Byte
                 
                 Try
-                    ' The name is resolved locally, so only the IPv4 address form is sent, never a
-                    ' domain name.
+                    ' The name is resolved locally and the IPv4 address form is sent; a name that
+                    ' only the proxy can resolve is sent as a domain name below.
                     If Not IsIPAddress(sHostNm) Then sHostNm = System.Net.Dns.GetHostByName(sHostNm).AddressList(0).ToString
                     sSaveIP = BreakIPAddress(sHostNm)
                     bytSv5controls(0) = 5
@@ -637,7 +637,16 @@ Partial Public Class CSocksFTPEngine
 					
                 Catch excSocket As System.Net.Sockets.SocketException
 
-                    Throw excSocket
+                    ' Address type 3: the name's length, the name, then the two port bytes.
+                    bytSv5controls(0) = 5
+                    bytSv5controls(1) = 1
+                    bytSv5controls(2) = 0
+                    bytSv5controls(3) = 3
+                    bytSv5controls(4) = System.Text.Encoding.ASCII.GetBytes(sHostNm).Length
+                    Array.Copy(System.Text.Encoding.ASCII.GetBytes(sHostNm), 0, bytSv5controls, 5, System.Text.Encoding.ASCII.GetBytes(sHostNm).Length)
+                    bytSv5controls(5 + System.Text.Encoding.ASCII.GetBytes(sHostNm).Length) = iIntHigh
+                    bytSv5controls(6 + System.Text.Encoding.ASCII.GetBytes(sHostNm).Length) = iIntLow
+                    ReDim Preserve bytSv5controls(6 + System.Text.Encoding.ASCII.GetBytes(sHostNm).Length)
 
                 End Try
             End If
