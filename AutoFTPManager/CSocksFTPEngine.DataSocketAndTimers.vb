@@ -29,14 +29,14 @@ Partial Public Class CSocksFTPEngine
             'Create a dataSocket
             ReDim bytDataArrs(CONTROL_BYTE_ARRAY_SIZE - 1)    'Buffer Size
 
-            sckDataSock = Nothing
-
             If Not sckDataSock Is Nothing Then
-                If sckDataSock.Poll(1000, SelectMode.SelectRead) Then
+                If sckDataSock.Connected AndAlso sckDataSock.Poll(1000, SelectMode.SelectRead) Then
                     sckDataSock.Shutdown(SocketShutdown.Both)
                 End If
                 sckDataSock.Close()
             End If
+
+            sckDataSock = Nothing
 
             sckDataSock = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
             ' ReceiveTimeout is in milliseconds and m_iTransferTimeout in seconds, so 30 becomes
@@ -185,15 +185,16 @@ Partial Public Class CSocksFTPEngine
                         bytSock5Arr(1) = 1
                         bytSock5Arr(2) = 0
                         bytSock5Arr(3) = 3
+                        bytSock5Arr(4) = Text.Encoding.ASCII.GetBytes(Me.m_sHostName).Length
 
                         Array.Copy(Text.Encoding.ASCII.GetBytes(Me.m_sHostName), 0, _
-                                   bytSock5Arr, 4, Text.Encoding.ASCII.GetBytes(Me.m_sHostName).Length)
+                                   bytSock5Arr, 5, Text.Encoding.ASCII.GetBytes(Me.m_sHostName).Length)
 
-                        bytSock5Arr(0) = iPortUpper
-                        bytSock5Arr(1) = iPortLower
-                        bytSock5Arr(2) = 0
+                        bytTempArr(0) = iPortHigh
+                        bytTempArr(1) = iPortLow
+                        bytTempArr(2) = 0
 
-                        Array.Copy(bytTempArr, 0, bytSock5Arr, 4 + Text.Encoding.ASCII.GetBytes(Me.m_sHostName).Length, _
+                        Array.Copy(bytTempArr, 0, bytSock5Arr, 5 + Text.Encoding.ASCII.GetBytes(Me.m_sHostName).Length, _
                                    bytTempArr.Length)
 
                         ReDim Preserve bytSock5Arr(5 + m_sHostName.Length + 1)
@@ -703,12 +704,18 @@ Partial Public Class CSocksFTPEngine
         End Select
     End Function
     Private Sub AcceptDataConnection(ByVal ar As IAsyncResult)
+        Dim oListenSock As Socket = sckDataSock
         Try
-            ' This replaces the listening socket in sckDataSock with the accepted one. If
-            ' EndAccept fails, the listening socket is left in place.
-            sckDataSock = sckDataSock.EndAccept(ar)
+            ' This replaces the listening socket in sckDataSock with the accepted one and
+            ' closes the listening socket. If EndAccept fails, the listening socket is closed.
+            sckDataSock = oListenSock.EndAccept(ar)
+            oListenSock.Close()
             RaiseEvent StatusMessage("Connection accepted from FTP server for data transfer.")
         Catch ex As Exception
+            If sckDataSock Is oListenSock Then
+                oListenSock.Close()
+                RaiseEvent StatusMessage("Data connection from FTP server could not be accepted: " & ex.Message)
+            End If
         End Try
     End Sub
     Private Function RasDial(ByVal sDialUpConnString As String, ByVal bAutoDialUp As Boolean) As Boolean
