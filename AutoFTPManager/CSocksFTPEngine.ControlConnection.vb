@@ -942,9 +942,9 @@ Partial Public Class CSocksFTPEngine
             End If
         Next counter
 
-        ' A qualifying line at the last index is treated as not found, the same as reaching the
-        ' end. A listing ending in LF has an empty last element.
-        If counter >= UBound(lines) Then
+        ' Reaching the end without a qualifying line means none was found. A listing ending in
+        ' LF has an empty last element.
+        If counter > UBound(lines) Then
             Diagnostics.Debug.WriteLine("Finished searching data. But could not identify the listing type. Hence exiting from the idetify function.")
             Return FTPSystemType.Unknown
         End If
