@@ -124,7 +124,7 @@ Public Class cRemoteListing
                 End If
                 If objDir.Item(i).m_bDirectory Then
                     nodFTPSite.bDirectory = True
-                    Call objFTP.FTPChangeDirectory(objList.Item(i).m_sFileName)
+                    Call objFTP.FTPChangeDirectory(objDir.Item(i).m_sFileName)
                     objList = objFTP.GetDirectoryListing("")
                     ' LastNode is the node just added above, so the subfolder's entries nest under
                     ' it.
@@ -133,10 +133,12 @@ Public Class cRemoteListing
             End If
 
         Next i
-        ' Every call, the top-level one included, ends one level up and relists. This balances the
+        ' Every nested call ends one level up and relists; the top-level call stays put. This balances the
         ' change of directory made before the recursion.
-        Call objFTP.SetFTPParentDirectory()
-        objList = objFTP.GetDirectoryListing("")
+        If trParentnode IsNot trvRemote.Nodes(0) Then
+            Call objFTP.SetFTPParentDirectory()
+            objList = objFTP.GetDirectoryListing("")
+        End If
     End Function
     ''' <summary>
     ''' Adds one level only and sends no commands to the server.
@@ -240,6 +242,9 @@ Public Class cRemoteListing
         Dim szNode As String
         trvRemote.SelectedNode = trvRemote.Nodes(0)
         iLen = Len(Me.getRemoteDir) + 1
+        If Right(Me.getRemoteDir, 1) = "/" Then
+            iLen = Len(Me.getRemoteDir)
+        End If
 
         ' Paths no longer than the base plus separator keep the root selected.
         If Len(szPath) - iLen <= 0 Then
@@ -248,8 +253,8 @@ Public Class cRemoteListing
         szPath = Right(szPath, Len(szPath) - iLen)
         While InStr(szPath, "/") <> 0
             szNode = szPath.Substring(0, szPath.IndexOf("/"))
-            ' Requires the selected node to have children at this point.
-            For i = 0 To trvRemote.SelectedNode.LastNode.Index
+            ' A selected node without children matches nothing here.
+            For i = 0 To trvRemote.SelectedNode.Nodes.Count - 1
                 If CType(trvRemote.SelectedNode.Nodes(i), cRemoteTreeNode).szName = szNode Then
                     trvRemote.SelectedNode = trvRemote.SelectedNode.Nodes(i)
                     Exit For
@@ -257,7 +262,7 @@ Public Class cRemoteListing
             Next i
             szPath = szPath.Substring(szPath.IndexOf("/") + 1)
         End While
-        For i = 0 To trvRemote.SelectedNode.LastNode.Index
+        For i = 0 To trvRemote.SelectedNode.Nodes.Count - 1
             If CType(trvRemote.SelectedNode.Nodes(i), cRemoteTreeNode).szName = szPath Then
                 trvRemote.SelectedNode = trvRemote.SelectedNode.Nodes(i)
                 Exit For
