@@ -247,12 +247,11 @@ Partial Public Class CSocksFTPEngine
 
         ' The file manager gets a single attempt, and other callers get the configured number of
         ' login retries. Only an FtpException leads to another attempt; any other exception leaves
-        ' at once. With a retry count of zero or less the loop does not run and the function
-        ' returns False.
+        ' at once. A retry count of zero or less still gets one attempt.
         If bIsFileManager = True Then
             iMaxRetries = 1
         Else
-            iMaxRetries = g_FTPSetting.iLoginRetries
+            iMaxRetries = Math.Max(g_FTPSetting.iLoginRetries, 1)
         End If
 
         For iCount = 1 To iMaxRetries
@@ -288,12 +287,12 @@ Partial Public Class CSocksFTPEngine
     Public Function FTPConnect(ByVal sHostNm As String, ByVal sUserNm As String, ByVal sPassWd As String, ByVal sProxyName As String, ByVal ProxyType As FTPConnectionTypes, Optional ByVal iFTPPort As Int32 = 21, Optional ByVal iProxyPort As Int32 = 1080, Optional ByVal sProfileName As String = Nothing) As Boolean
         Dim iCount As Integer
         ' This overload always uses the configured retry count and never SOCKS5 authentication,
-        ' whatever the type. A count of zero or less returns False without connecting.
-        For iCount = 1 To g_FTPSetting.iLoginRetries
+        ' whatever the type. A count of zero or less still gets one attempt.
+        For iCount = 1 To Math.Max(g_FTPSetting.iLoginRetries, 1)
             Try
                 Return Me.FTPConnect(sHostNm, sUserNm, sPassWd, ProxyType, sProxyName, iFTPPort, sProfileName, iProxyPort, False, Nothing, Nothing, , , False)
             Catch oEx As FtpException
-                If iCount = g_FTPSetting.iLoginRetries Then
+                If iCount >= g_FTPSetting.iLoginRetries Then
                     Throw oEx
                 End If
             End Try
@@ -331,7 +330,7 @@ Partial Public Class CSocksFTPEngine
         If bIsFileManager = True Then
             iMaxRetries = 1
         Else
-            iMaxRetries = g_FTPSetting.iLoginRetries
+            iMaxRetries = Math.Max(g_FTPSetting.iLoginRetries, 1)
         End If
 
         For iCount = 1 To iMaxRetries
@@ -374,7 +373,7 @@ Partial Public Class CSocksFTPEngine
         If bIsFileManager = True Then
             iMaxRetries = 1
         Else
-            iMaxRetries = g_FTPSetting.iLoginRetries
+            iMaxRetries = Math.Max(g_FTPSetting.iLoginRetries, 1)
         End If
 
         For iCount = 1 To iMaxRetries
@@ -431,7 +430,7 @@ Partial Public Class CSocksFTPEngine
         If bIsFileManager = True Then
             iMaxRetries = 1
         Else
-            iMaxRetries = g_FTPSetting.iLoginRetries
+            iMaxRetries = Math.Max(g_FTPSetting.iLoginRetries, 1)
         End If
         For iCount = 1 To iMaxRetries
             Try
@@ -476,12 +475,12 @@ Partial Public Class CSocksFTPEngine
         If bIsFileManager = True Then
             iMaxRetries = 1
         Else
-            iMaxRetries = g_FTPSetting.iLoginRetries
+            iMaxRetries = Math.Max(g_FTPSetting.iLoginRetries, 1)
         End If
 
         For iCount = 1 To iMaxRetries
             Try
-                Return Me.FTPConnect(sHostNm, sUserNm, sPassWd, FTPConnectionTypes.SOCKTYPE_NOSOCK, "", iFTPPort, sProfileName, , False, Nothing, Nothing, , , bActive)
+                Return Me.FTPConnect(sHostNm, sUserNm, sPassWd, FTPConnectionTypes.SOCKTYPE_NOSOCK, "", iFTPPort, sProfileName, , False, Nothing, Nothing, bAutoDialUp, sDialUpConnectionName, bActive)
             Catch oEx As FtpException
                 If iCount = iMaxRetries Then
                     Throw oEx
@@ -567,7 +566,14 @@ Partial Public Class CSocksFTPEngine
             End If
             RaiseEvent StatusMessage("Resolving host name " & m_sHostName)
             'Set the DNS for the FTP server
-            m_oFTPIPAddr = Dns.Resolve(m_sHostName).AddressList(0)
+            Try
+                m_oFTPIPAddr = Dns.Resolve(m_sHostName).AddressList(0)
+            Catch exResolve As SocketException
+                If m_iSocksType <> FTPConnectionTypes.SOCKTYPE_SOCK4A And m_iSocksType <> FTPConnectionTypes.SOCKTYPE_SOCK5 Then
+                    Throw
+                End If
+                m_oFTPIPAddr = Nothing
+            End Try
 
             'Timeout time initialization
             tmrTimeout.Enabled = True
@@ -587,6 +593,8 @@ Partial Public Class CSocksFTPEngine
                         m_bUseSock5Auth = True
                         m_sSOCK5UserName = sSOCK5UserName
                         m_sSOCK5UserPassWord = sSOCK5UserPassWord
+                    Else
+                        m_bUseSock5Auth = False
                     End If
 
                     'First connection to the SOCK5 server
@@ -705,6 +713,7 @@ Partial Public Class CSocksFTPEngine
             ResetVariables()
             'Raise an error to user
             If ex.GetType.Equals(GetType(FtpException)) Then
+                If Not sckControlSock Is Nothing Then sckControlSock.Close()
                 'Also throw
                 Throw New FtpException(CType(Val(sReply) - 2147220992.0#, FTPErrors), ex.Message)
             ElseIf ex.GetType.Equals(GetType(SocketException)) Then
@@ -811,6 +820,7 @@ Partial Public Class CSocksFTPEngine
                 ' This uses an offset of 2147220991, so a "421" reply gives 421 - 2147220991 =
                 ' -2147220570. The exception is caught below and rebuilt with the 2147220992
                 ' offset, so the caller receives the code computed there.
+                sckControlSock.Close()
                 Throw New FtpException(CType(Val(sReply) - 2147220991.0#, FTPErrors), sGlobalControl)
             End If
 
