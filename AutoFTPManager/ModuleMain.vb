@@ -280,7 +280,6 @@ Namespace AutoFTPManager
                 ' loop has stopped, so nothing after a call to ExitApplication runs.
                 System.Environment.Exit(0)
             Catch ex As Exception
-                ExitApplication()
                 Dim frmbug As New frmSendError
                 With frmbug
                     .FormNameForBug = "ModuleMain"
@@ -291,6 +290,7 @@ Namespace AutoFTPManager
                     .Errp = ex.Source
                 End With
                 frmbug.ShowDialog()
+                System.Environment.Exit(0)
             End Try
 
         End Sub
