@@ -15,8 +15,8 @@ Public Class cAsyncFile
     Private m_sFileName As String
 
     ''' <summary>
-    ''' Only ThreadAbortException is caught; any other error from opening the file reaches the
-    ''' caller with the fields partly set.
+    ''' Any other error from opening the file closes the stream and reaches the caller with the
+    ''' other fields partly set.
     ''' </summary>
     Public Function Open(ByVal sFileName As String, ByVal OpenMode As System.IO.FileMode) As FileStream
         Try
@@ -35,6 +35,12 @@ Public Class cAsyncFile
             If m_oStreamWriter IsNot Nothing Then
                 m_oStreamWriter.Close()
             End If
+        Catch ex As Exception
+            If m_oFileStream IsNot Nothing Then
+                m_oFileStream.Close()
+                m_oFileStream = Nothing
+            End If
+            Throw
         End Try
     End Function
     Public Function Close()
@@ -78,8 +84,9 @@ Public Class cAsyncFile
             sReadLine = m_oStreamReader.ReadLine()
             If sReadLine IsNot Nothing Then
                 ' Adds 2 for the line break that ReadLine strips, so the count equals bytes only
-                ' for CR LF endings and one-byte characters. For example, "abc" adds 5.
-                m_nBytesRead = m_nBytesRead + sReadLine.Length + 2
+                ' for CR LF endings and one-byte characters. For example, "abc" adds 5. After the
+                ' last line the count is set to the file length, and before it stays below it.
+                m_nBytesRead = If(m_oStreamReader.Peek() = -1, FileLen(m_sFileName), Math.Min(m_nBytesRead + sReadLine.Length + 2, FileLen(m_sFileName) - 1))
             Else
                 ' At the end of the stream the count jumps to the file length, so EOF reports True
                 ' after the first Nothing.
