@@ -309,13 +309,13 @@ Public Class cCleanUpCache
     Private Sub InitializeSyncronizationFiles()
 
         Try
-            'delete the environment file if it exists to overwrite
-            If File.Exists(g_sCleanUpCaheDir & szProfile.Replace("\", "").Replace("/", "") & ".WCF") Then
-                File.Delete(g_sCleanUpCaheDir & szProfile.Replace("\", "").Replace("/", "") & ".WCF")
+            'empty the environment file if it exists, as the constructor does; the reader opens both
+            If File.Exists(g_sCleanUpCaheDir & "\" & szProfile.Replace("\", "").Replace("/", "") & ".WCF") Then
+                File.Create(g_sCleanUpCaheDir & "\" & szProfile.Replace("\", "").Replace("/", "") & ".WCF").Close()
             End If
-            'delete the environment file if it exists to overwrite
-            If File.Exists(g_sCleanUpCaheDir & szProfile.Replace("\", "").Replace("/", "") & ".WCD") Then
-                File.Delete(g_sCleanUpCaheDir & szProfile.Replace("\", "").Replace("/", "") & ".WCD")
+            'empty the environment file if it exists, as the constructor does; the reader opens both
+            If File.Exists(g_sCleanUpCaheDir & "\" & szProfile.Replace("\", "").Replace("/", "") & ".WCD") Then
+                File.Create(g_sCleanUpCaheDir & "\" & szProfile.Replace("\", "").Replace("/", "") & ".WCD").Close()
             End If
         Catch oEx As ThreadAbortException
         Catch oExp As Exception
@@ -752,7 +752,7 @@ Public Class cCleanUpCache
 
             Catch oEx As FtpException
                 ' After reconnecting on this error, the function goes back to the previous folder
-                ' and returns Nothing. Callers treat that as success with no entries recorded.
+                ' and returns the server's message, so callers see the build as failed.
                 If oEx.m_nNumber = -2147220367 Then
                     Dim szRet As String
                     szRet = Connect()
@@ -765,7 +765,7 @@ Public Class cCleanUpCache
                     objFTP.FTPChangeDirectory(szCurrentDir)
                     objDir = objFTP.GetDirectoryListing("")
                 End If
-                Exit Function
+                Return oEx.Message
             End Try
 
             szLocalFolderPath = szLocalRootDir
