@@ -136,9 +136,11 @@ Public Class cDownLoader
             m_bIsNagShown = False
             ' InitChangeOfLocalModTime does nothing unless this flag is set.
             Me.m_bChangeLocalLastModTime = m_objProfile.m_bChangeModificationTimeAfterUpload
-            ' The argument replaces the detector created by the field initializer. Passing Nothing
-            ' leaves the field Nothing until InitChangeOfLocalModTime creates one.
-            Me.m_oTimeBiasDetector = oTimeBiasDetector
+            ' An argument replaces the detector created by the field initializer. Passing Nothing
+            ' keeps that detector.
+            If oTimeBiasDetector IsNot Nothing Then
+                Me.m_oTimeBiasDetector = oTimeBiasDetector
+            End If
 
         Catch objThreadEx As ThreadAbortException
             'Just return from here
@@ -469,6 +471,7 @@ Public Class cDownLoader
 
                     If IO.File.Exists(sDestn) Then
                         oFileInfo = New IO.FileInfo(sDestn)
+                        m_bResume = False
                         ' The prompt appears unless a blanket answer (NoToAll, YesToAll or
                         ' AppendDatetimeAll) is in force. The resume buttons are enabled only when
                         ' the local copy is shorter than the remote size and resuming is on in the
@@ -663,6 +666,8 @@ Public Class cDownLoader
 
         Catch objThreadEx As ThreadAbortException
             Throw objThreadEx
+        Finally
+            frmOverWrite.Dispose()
         End Try
 
     End Sub
@@ -729,6 +734,7 @@ Public Class cDownLoader
         Dim frmOverWriteFolder As New frmOverWriteFolder
         Dim bDone As Boolean = False
         Dim iLoginCount As Integer = 0
+        Try
 
         If Not m_bContinueAfterError Then
             Exit Sub
@@ -824,6 +830,7 @@ Public Class cDownLoader
                             ' m_bappenddtall stays set until a folder prompt clears it, and while
                             ' set it suppresses the file prompt.
                             m_bappenddt = False
+                            m_bResume = False
                             If m_bappenddtall = False And m_iConfirm <> OverWriteConfirm.NoToAll And m_iConfirm <> OverWriteConfirm.YesToAll And _
                                Not (m_iConfirm = OverWriteConfirm.ResumeAll And oDirList.Item(iCount).m_lSize < oFileInfo.Length) Then
                                 frmOverWrite.setParameters(True, GetFileTitle(sLocalDestn, "\"), nSize, _
@@ -976,8 +983,8 @@ Public Class cDownLoader
                                     .m_bIsDirectory = False
                                     .m_nFileSize = oDirList.Item(iCount).m_lSize
                                     .m_sName = sRemoteFilePath
-                                    .m_sDate = oDirList.Item(iCount).m_sDate
-                                    .m_sDestDir = sLocalParentDir
+                                    .m_sDate = sDate
+                                    .m_sDestDir = GetParentFolder(GetDownLoadDestn(sRemoteFilePath), "\")
                                     .m_sParentDir = GetParentFolder(sRemoteFilePath, "/")
                                 End With
                                 AddToDownLoadRetryList(oDownLoadRec)
@@ -996,8 +1003,8 @@ Public Class cDownLoader
                                 .m_bIsDirectory = False
                                 .m_nFileSize = oDirList.Item(iCount).m_lSize
                                 .m_sName = sRemoteFilePath
-                                .m_sDate = oDirList.Item(iCount).m_sDate
-                                .m_sDestDir = sLocalParentDir
+                                .m_sDate = sDate
+                                .m_sDestDir = GetParentFolder(GetDownLoadDestn(sRemoteFilePath), "\")
                                 .m_sParentDir = GetParentFolder(sRemoteFilePath, "/")
                             End With
                             AddToDownLoadRetryList(oDownLoadRec)
@@ -1096,6 +1103,10 @@ Public Class cDownLoader
                 End If
             End If
         Next
+        Finally
+            frmOverWrite.Dispose()
+            frmOverWriteFolder.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
@@ -1344,7 +1355,7 @@ Public Class cDownLoader
                     Return True
                 End If
             Else
-                ' A detector is created here when none was passed in, and TimeBiasDetector then
+                ' A detector is created here when the field holds none, and TimeBiasDetector then
                 ' exposes it.
                 Me.m_oTimeBiasDetector = New clsTimeBiasDetector
                 If IsRemoteFolderForQuickConnect(Me.m_objProfile.m_sRemoteFolder) = False Then
@@ -1395,6 +1406,9 @@ Public Class cDownLoader
             bDone = False
             Dim iCount As Integer
             For iCount = LBound(m_oDeleteList) To UBound(m_oDeleteList)
+                If Not m_bContinueAfterError Then
+                    Exit For
+                End If
                 'raise event,'Deleting item with count iCount
                 RaiseEvent StartingDeleteOfItemNew(m_oDeleteList(iCount).m_sPath, iCount + 1, m_oDeleteList.Length)
                 Do While bDone = False
