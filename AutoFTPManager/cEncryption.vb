@@ -10,11 +10,11 @@ Public Class cEncryption
         Dim sTemp As String
         If myCryptoService.LegalKeySizes.Length > 0 Then
             Dim lessSize As Integer = 0, moreSize As Integer = myCryptoService.LegalKeySizes(0).MinSize
-            While (key.Length * 8) > moreSize
+            While (key.Length * 8) > moreSize AndAlso moreSize < myCryptoService.LegalKeySizes(0).MaxSize
                 lessSize = moreSize
                 moreSize += myCryptoService.LegalKeySizes(0).SkipSize
             End While
-            sTemp = key.PadRight(moreSize \ 8, " "c)
+            sTemp = key.PadRight(moreSize \ 8, " "c).Substring(0, moreSize \ 8)
         Else
             sTemp = key
         End If
@@ -41,7 +41,9 @@ Public Class cEncryption
 
             key = GetLegalKey(vKey)
             myCryptoService.Key = key
-            myCryptoService.IV = key
+            IV = New Byte(myCryptoService.BlockSize \ 8 - 1) {}
+            Array.Copy(key, IV, IV.Length)
+            myCryptoService.IV = IV
 
             Dim encryptor As ICryptoTransform = myCryptoService.CreateEncryptor()
             Dim csEncrypt As New CryptoStream(msOutputStream, encryptor, CryptoStreamMode.Write)
@@ -88,7 +90,9 @@ Public Class cEncryption
             key = GetLegalKey(vkey)
 
             myCryptoService.Key = key
-            myCryptoService.IV = key
+            IV = New Byte(myCryptoService.BlockSize \ 8 - 1) {}
+            Array.Copy(key, IV, IV.Length)
+            myCryptoService.IV = IV
 
             Dim decryptor As ICryptoTransform = myCryptoService.CreateDecryptor
             Dim csDecrypt As New CryptoStream(msDecrypt, decryptor, CryptoStreamMode.Read)
