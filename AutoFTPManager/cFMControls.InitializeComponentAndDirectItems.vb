@@ -236,7 +236,7 @@ Partial Public Class cFMControls
         '
         'cmnudelrem
         '
-        Me.cmnudelrem.Index = 5
+        Me.cmnudelrem.Index = 6
         Me.cmnudelrem.Text = "&Delete"
         '
         'MenuItem3
