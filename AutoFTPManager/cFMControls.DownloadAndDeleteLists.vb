@@ -148,10 +148,10 @@ Partial Public Class cFMControls
 				Exit Function
 			End If
             For iCount = LBound(oDownloadList) To UBound(oDownloadList)
-				' The left test is substring containment anywhere in the name, not a prefix test.
+				' The left test is a prefix test on the folder name followed by a separator.
 				' The right test reads as (name = folder) = False, so the folder's own entry is
 				' kept. Both sides are always evaluated because And does not short-circuit.
-				If oDownloadList(iCount).m_sName.IndexOf(sFolderName) > -1 And _
+				If oDownloadList(iCount).m_sName.StartsWith(sFolderName + "/") And _
 					oDownloadList(iCount).m_sName = sFolderName = False Then
                     'delete and add to new List
 
@@ -378,7 +378,7 @@ Partial Public Class cFMControls
 			End If
 			' Collapses the doubled separator produced when the local folder already ends with
 			' "\".
-			sTemp = sTemp.Replace("\\", "\")
+			sTemp = sTemp.Substring(0, 1) + sTemp.Substring(1).Replace("\\", "\")
 			GetDownLoadDestn = sTemp
 		Catch ex As Exception
 			Dim myError As New frmSendError
