@@ -67,8 +67,12 @@ Partial Public Class cFMControls
         Try
             Dim iSlashLoc As Integer
             ' An edit that is cancelled gives a Nothing label, which VB compares equal to "", so
-            ' it returns here before either flag is cleared.
-            If e.Label = "" Then Exit Sub
+            ' both flags are cleared and it returns here.
+            If e.Label = "" Then
+                iRenameFlag = 0
+                iNewFoldFlag = 0
+                Exit Sub
+            End If
             ' The flags say whether this edit finishes a rename or a new folder; each is reset
             ' once its FTP call returns.
             If iRenameFlag = 1 Then
@@ -179,7 +183,9 @@ Partial Public Class cFMControls
                     ' The array is blanked and then filled from index 0 without gaps, so the first
                     ' empty slot marks the end of the selection.
                     If szitem = "" Then Exit For
-                    If File.Exists(szCopytoPath & "\" & szitem) Then
+                    If Directory.Exists(szCopyfrmPath & "\" & szitem) Then
+                        Microsoft.VisualBasic.FileIO.FileSystem.CopyDirectory(szCopyfrmPath & "\" & szitem, szCopytoPath & "\" & szitem, True)
+                    ElseIf File.Exists(szCopytoPath & "\" & szitem) Then
                         If MsgBox("This folder aldready contains a file called " & szitem & " Would you like to replace the existing one?", _
                          MsgBoxStyle.YesNo, "Confirm File Replace") = MsgBoxResult.Yes Then
                             File.Copy(szCopyfrmPath & "\" & szitem, szCopytoPath & "\" & szitem, True)
@@ -295,8 +301,10 @@ Partial Public Class cFMControls
         For iCount = 0 To m_arLstDeleteLocalFiles.Count - 1
             szuploadfilesitem = szuploadfilesitem & m_arLstDeleteLocalFiles.Item(iCount) & vbCrLf
         Next
-        ' A new thread is started on each change, so the transfer runs off the UI thread and must
-        ' not touch controls directly.
+        If TypeOf sender Is CheckBox AndAlso Not DirectCast(sender, CheckBox).Checked Then Exit Sub
+        If m_threadDataTransfer IsNot Nothing AndAlso m_threadDataTransfer.IsAlive Then Exit Sub
+        ' A new thread is started when checked and no transfer is running, so the transfer runs
+        ' off the UI thread and must not touch controls directly.
         m_threadDataTransfer = New Thread(AddressOf Me.startDataTransfer)
         m_threadDataTransfer.Name = "Files Preview Data Transfer : " & m_sProfileName
         m_threadDataTransfer.Start()
@@ -459,11 +467,13 @@ Partial Public Class cFMControls
                     lvitem.SubItems.Add(" ")
                     lvitem.SubItems.Add(" ")
                     icon_1 = getIcon(szDrvPath)
+                    Dim bmpSmall As System.Drawing.Bitmap = icon_1.ToBitmap
+                    icon_1 = cIconExtractor.GetLargeIcon(di)
+                    Dim bmpLarge As System.Drawing.Bitmap = icon_1.ToBitmap
                     ' Small and large icons are added together so one image index is valid in both
                     ' lists.
-                    Me.imlFMLocalSmall.Images.Add(icon_1.ToBitmap)
-                    icon_1 = cIconExtractor.GetLargeIcon(di)
-                    Me.imlFMLocalLarge.Images.Add(icon_1.ToBitmap)
+                    Me.imlFMLocalSmall.Images.Add(bmpSmall)
+                    Me.imlFMLocalLarge.Images.Add(bmpLarge)
 
                     lvitem.ImageIndex = imlFMLocalSmall.Images.Count - 1
                 Catch ex As Exception
@@ -474,6 +484,7 @@ Partial Public Class cFMControls
             End If
         Next
     End Function
+    Private m_bDriveTypeRetrying As Boolean
     Public Function GetDriveType(ByVal drvpath) As String
         Dim szDrvPath As String = drvpath
         Try
@@ -498,10 +509,15 @@ Partial Public Class cFMControls
             obj = Nothing
             Return (szdrivetype)
         Catch ex As Exception
-            ' When the COM call fails, the lookup is tried again after registration; if
+            ' When the COM call fails, the lookup is tried once more after registration; if
             ' registration fails, Nothing is returned.
-            If RegisterDll() Then
-                Return GetDriveType(szDrvPath)
+            If Not m_bDriveTypeRetrying AndAlso RegisterDll() Then
+                m_bDriveTypeRetrying = True
+                Try
+                    Return GetDriveType(szDrvPath)
+                Finally
+                    m_bDriveTypeRetrying = False
+                End Try
             Else
                 Exit Function
             End If
