@@ -277,8 +277,8 @@ Partial Public Class cFMControls
 
 			' Only FtpException is retried; any other error leaves at once. With iLoginRetries = 3
 			' the status shows attempts 1 to 3, and the third failure is rethrown. With zero
-			' retries no login is attempted, and the status still reads Connected.
-			For iTry = 0 To g_FTPSetting.iLoginRetries - 1
+			' retries one login is still attempted, and its failure is rethrown.
+			For iTry = 0 To Math.Max(g_FTPSetting.iLoginRetries, 1) - 1
 				Try
 					Select Case objProfile.m_iProxyType
 
@@ -314,7 +314,7 @@ Partial Public Class cFMControls
 				Catch Ex As FtpException
 
 					oERRFtpException = Ex
-					If iTry = g_FTPSetting.iLoginRetries - 1 Then Throw oERRFtpException
+					If iTry >= g_FTPSetting.iLoginRetries - 1 Then Throw oERRFtpException
 
 					If IsactivedProfile() = True Then gfrm_main._statusBar.Panels(0).Text = "Trying to Connect. Attempt " & (iTry + 2).ToString
 
