@@ -52,6 +52,15 @@ Partial Public Class cFMControls
                     End If
                 End Try
             Next
+            If i > 0 AndAlso i = objProf.m_iLoginRetries Then
+                ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_N_CONNECTED_MSG, objProf.m_sHostName, gfrm_main)
+                m_bDragUpload = False
+                bIsDataTransferUnderWay = False
+                m_oFrmProgress.m_bAbortThread = False
+                m_oFrmProgress.Close()
+                Me.Cursor = m_NormalCursor
+                Exit Sub
+            End If
             m_bConnected = True
             If m_bDragUpload = False Then
                 performDirectUpload()
@@ -72,6 +81,9 @@ Partial Public Class cFMControls
             ' The runtime raises ThreadAbortException again at the end of this block, so the abort
             ' still propagates after the listing is refreshed.
             bIsDataTransferUnderWay = False
+            m_bDragUpload = False
+            m_oFrmProgress.m_bAbortThread = False
+            m_oFrmProgress.Close()
             bRefreshRemoteListing = True
             cmbRemote_SelectedIndexChanged(cmbRemote, New System.EventArgs)
             bRefreshRemoteListing = False
@@ -81,6 +93,7 @@ Partial Public Class cFMControls
             ' After a user abort, any exception just closes the progress form, with no message.
             If bIsFMAborted = True Then
                 m_bDragUpload = False
+                bIsDataTransferUnderWay = False
                 m_oFrmProgress.m_bAbortThread = False
                 m_oFrmProgress.Close()
                 Me.Cursor = m_NormalCursor
@@ -347,6 +360,7 @@ Next1:
                                 setUploadProgressTitle(szDisplayName, "Resuming Upload", getoverallProgress(), getFileProgress())
                                 szRemoteFileName = m_szRemoteCurDir & "/" & szDisplayName.Substring(Len(m_szLocalCurDir) + 1)
                                 szRemoteFileName = szRemoteFileName.Replace("\", "/")
+                                szRemoteFileName = szRemoteFileName.Replace("//", "/")
                                 Debug.WriteLine(New9m_iUploadLimit & " File- Resume Uploaded : " & szDisplayName)
                                 m_oDataFTP.FileResumeUpLoad(szDisplayName, szRemoteFileName)
                             End If
