@@ -104,10 +104,12 @@ Partial Public Class cFMControls
             If (szCurrent.ToLower() = szUploadFile.ToLower()) Then
 
                 m_arLstDeleteLocalFiles.Remove(szCurrent)
+                idx = idx - 1
 
             ElseIf (szCurrent.StartsWith(szUploadFile + "\")) Then
 
                 m_arLstDeleteLocalFiles.Remove(szCurrent)
+                idx = idx - 1
             End If
             idx = idx + 1
         End While
@@ -707,7 +709,7 @@ Partial Public Class cFMControls
 
     Private Sub CheckLocalMarkVisibility(ByVal szPath As String)
 
-        If (Len(m_szLocalRootFolder) <= Len(szPath)) And (szPath.ToLower().IndexOf(m_szLocalRootFolder.ToLower() & "\") <> -1 Or szPath.ToLower() = m_szLocalRootFolder.ToLower()) Then
+        If (Len(m_szLocalRootFolder) <= Len(szPath)) And (szPath.ToLower().IndexOf(m_szLocalRootFolder.TrimEnd("\"c).ToLower() & "\") <> -1 Or szPath.ToLower() = m_szLocalRootFolder.ToLower()) Then
             enableLocalMarkOptions()
         Else
             ' Outside the root, the mark commands stay on while the message is still to be shown,
