@@ -149,16 +149,15 @@ Partial Public Class cFMControls
                 Exit Sub
             End If
             If Not (m_oDirectTransferThread Is Nothing) Then
-                ' A paste is refused only while the other transfer thread is exactly Running or
-                ' Suspended.
-                If m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Running Or m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Suspended Then
+                ' A paste is refused while the other transfer thread is still alive.
+                If m_oDirectTransferThread.IsAlive Then
                     ShowMsgBox(AFM_Message.AFM_Messages.errCopyMoveUnderway, gfrm_main)
 
                     Exit Sub
                 End If
             End If
             If Not m_threadDataTransfer Is Nothing Then
-                If m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Running Or m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Suspended Then
+                If m_threadDataTransfer.IsAlive Then
                     ShowMsgBox(AFM_Message.AFM_Messages.errCopyMoveUnderway, gfrm_main)
                     Exit Sub
                 End If
@@ -177,6 +176,7 @@ Partial Public Class cFMControls
 
             m_oDirectTransferThread = New Thread(AddressOf directRemotePaste)
             m_oDirectTransferThread.Name = "Direct transfer for File Manager"
+            m_oDirectTransferThread.SetApartmentState(ApartmentState.STA)
 
 
             ' The window from an earlier paste is closed and disposed, because each one is built
@@ -239,6 +239,13 @@ Partial Public Class cFMControls
 
                 End Try
             Next
+            If iRetry > 0 AndAlso iRetry = objProf.m_iLoginRetries Then
+                ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_N_CONNECTED_MSG, objProf.m_sHostName, gfrm_main)
+                bIsDataTransferUnderWay = False
+                m_oFrmProgress.m_bAbortThread = False
+                m_oFrmProgress.Close()
+                Exit Sub
+            End If
 
             m_bConnected = True
             performDirectUpload(False)
@@ -423,13 +430,13 @@ Exit_Function:
                 Exit Sub
             End If
             If Not (m_oDirectTransferThread Is Nothing) Then
-                If m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Running Or m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Suspended Then
+                If m_oDirectTransferThread.IsAlive Then
                     ShowMsgBox(AFM_Message.AFM_Messages.errCopyMoveUnderway, gfrm_main)
                     Exit Sub
                 End If
             End If
             If Not m_threadDataTransfer Is Nothing Then
-                If m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Running Or m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Suspended Then
+                If m_threadDataTransfer.IsAlive Then
                     ShowMsgBox(AFM_Message.AFM_Messages.errCopyMoveUnderway, gfrm_main)
                     Exit Sub
                 End If
@@ -443,6 +450,7 @@ Exit_Function:
 
             m_oDirectTransferThread = New Thread(AddressOf directLocalPaste)
             m_oDirectTransferThread.Name = "Direct transfer for File Manager"
+            m_oDirectTransferThread.SetApartmentState(ApartmentState.STA)
             ' The progress window is created only when the clipboard holds remote items.
             ' Local-to-local pastes run without one.
             If areLocalFilesPresentInClipboard() = False Then
@@ -520,8 +528,10 @@ Exit_Function:
             bIsDataTransferUnderWay = False
             If ex.GetType.Equals(GetType(System.Threading.ThreadAbortException)) Then
                 m_bDragUpload = False
-                m_oFrmProgress.m_bAbortThread = False
-                m_oFrmProgress.Close()
+                If Not m_oFrmProgress Is Nothing Then
+                    m_oFrmProgress.m_bAbortThread = False
+                    m_oFrmProgress.Close()
+                End If
                 'It is being called only for the remote panel. We need to call from here for the remote cmbRemote_SelectedIndexChanged.
                 bRefreshRemoteListing = True
                 cmbRemote_SelectedIndexChanged(cmbRemote, New System.EventArgs)
@@ -541,8 +551,10 @@ Exit_Function:
             Else
                 bIsDataTransferUnderWay = False
                 m_bDragUpload = False
-                m_oFrmProgress.m_bAbortThread = False
-                m_oFrmProgress.Close()
+                If Not m_oFrmProgress Is Nothing Then
+                    m_oFrmProgress.m_bAbortThread = False
+                    m_oFrmProgress.Close()
+                End If
                 Dim frmErr As New frmSendError
                 With frmErr
                     .FormNameForBug = "cFMControls"
@@ -701,10 +713,9 @@ Exit_Function:
         If Not (m_oDirectTransferThread Is Nothing) Then
             If m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Suspended Or m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Running Then
                 Return True
-            Else
-                Return False
             End If
-        ElseIf Not (m_threadDataTransfer Is Nothing) Then
+        End If
+        If Not (m_threadDataTransfer Is Nothing) Then
             If m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Suspended Or m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Running Then
                 Return True
             Else
@@ -733,11 +744,7 @@ Exit_Function:
                 Return GetLastItemFromRemoteAddressbar.Trim & "/" & lstFMRemote.Items(iSelectedItemIndex).Text
             End If
         Else
-            If GetLastItemFromRemoteAddressbar.Trim = "/" Then
-                Return GetLastItemFromRemoteAddressbar.Trim & ResolveLink(lstFMRemote.Items(iSelectedItemIndex).Text)
-            Else
-                Return GetLastItemFromRemoteAddressbar.Trim & "/" & ResolveLink(lstFMRemote.Items(iSelectedItemIndex).Text)
-            End If
+            Return ResolveLink(lstFMRemote.Items(iSelectedItemIndex).Text)
 
 
         End If
