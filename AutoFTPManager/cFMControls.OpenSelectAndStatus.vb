@@ -176,6 +176,7 @@ Partial Public Class cFMControls
             ShowMsgBoxWithOneString(102, exFtp.Message, gfrm_main)
         Catch ex As Exception
             Me.oFrmFileOpenProgress.Close()
+            ShowMsgBoxWithOneString(102, ex.Message, gfrm_main)
         End Try
 
     End Sub
