@@ -194,8 +194,9 @@ Partial Public Class cFMControls
                         szLocalFileName = objProf.m_sLocalFolder & "\" & szFileName.Substring(Len(objProf.m_sRemoteFolder) + 1)
                         szLocalFileName = szLocalFileName.Replace("/", "\")
                         ' With a local folder ending in "\", the line above gives "C:\data\" & "\"
-                        ' & "sub\a.txt"; collapsing "\\" turns that into "C:\data\sub\a.txt".
-                        szLocalFileName = szLocalFileName.Replace("\\", "\")
+                        ' & "sub\a.txt"; collapsing "\\" turns that into "C:\data\sub\a.txt". The first
+                        ' character is left out, so the leading "\\" of a network path stays.
+                        szLocalFileName = szLocalFileName.Substring(0, 1) & szLocalFileName.Substring(1).Replace("\\", "\")
 
                         ' Counts every file handed to the FTP engine, including resumes. It is
                         ' never reset in this method, so it accumulates across calls.
@@ -231,8 +232,8 @@ Partial Public Class cFMControls
                     ' re-raises ThreadAbortException at the end of any catch anyway.
                     Throw exTA
                 Catch ex As FtpException
-                    ' This one error code is rethrown. It reaches the outer empty catch, which
-                    ' ends the remaining uploads without logging. Every other FtpException is
+                    ' This one error code is rethrown. It reaches the outer catch, which
+                    ' logs it and ends the remaining uploads. Every other FtpException is
                     ' logged and the loop goes on.
                     If ex.m_nNumber = -2147220367 Then
                         Debug.WriteLine(vbCrLf & ex.Message)
@@ -257,7 +258,7 @@ Partial Public Class cFMControls
                     Else
                         Debug.WriteLine(vbCrLf & ex.Message)
                         ' A rethrow here stops all remaining items, because the outer catch
-                        ' swallows it. In that case the bar is not set to 100 and
+                        ' logs it and does not resume the loop. In that case the bar is not set to 100 and
                         ' m_szUploadFileAborted keeps the failing file's name.
                         Throw ex
                     End If
@@ -272,7 +273,12 @@ Partial Public Class cFMControls
             Next
             m_szUploadFileAborted = ""
             m_oFrmTransferProgress.ProgressBar1.Value = 100
+        Catch exTA As Threading.ThreadAbortException
         Catch ex As Exception
+            ModFnWriteErrorStatmtToErrorLog(m_sProfileName, "Server returned error in uploading file : " & m_szUploadFileAborted & ". Reason : " & ex.Message)
+            m_oFrmErrorLog.lvErrorLog.Items.Add(m_szUploadFileAborted)
+            m_oFrmErrorLog.lvErrorLog.Items(m_oFrmErrorLog.lvErrorLog.Items.Count - 1).SubItems.Add("Error in uploading file")
+            m_oFrmErrorLog.lvErrorLog.Items(m_oFrmErrorLog.lvErrorLog.Items.Count - 1).SubItems.Add(ex.Message)
         End Try
 
     End Sub
