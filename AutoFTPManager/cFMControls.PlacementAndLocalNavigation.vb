@@ -105,7 +105,7 @@ Partial Public Class cFMControls
 
         lstFMLocal.Columns.Add("Name", CInt(lstFMLocal.Width / 5 - 10), HorizontalAlignment.Left)
         lstFMLocal.Columns.Add("Size(byte)", CInt(lstFMLocal.Width / 5 - 10), HorizontalAlignment.Right)
-        lstFMLocal.Columns.Add("Type", CInt(lstFMRemote.Width / 5 - 10), HorizontalAlignment.Left)
+        lstFMLocal.Columns.Add("Type", CInt(lstFMLocal.Width / 5 - 10), HorizontalAlignment.Left)
         lstFMLocal.Columns.Add("Date/Time", CInt(lstFMLocal.Width / 5 - 10), HorizontalAlignment.Left)
         lstFMLocal.Columns.Add("Attributes", CInt(lstFMLocal.Width / 5 - 10), HorizontalAlignment.Left)
 
@@ -139,8 +139,8 @@ Partial Public Class cFMControls
     Private Sub DisposeObjects()
 
         If (Not m_oListingThread Is Nothing) Then
-            If m_oListingThread.ThreadState = System.Threading.ThreadState.Unstarted Or _
-           m_oListingThread.ThreadState = System.Threading.ThreadState.Stopped Then
+            If Not (m_oListingThread.ThreadState = System.Threading.ThreadState.Unstarted Or _
+           m_oListingThread.ThreadState = System.Threading.ThreadState.Stopped) Then
                 m_oListingThread.Abort()
                 m_oListingThread = Nothing
             End If
@@ -148,16 +148,16 @@ Partial Public Class cFMControls
         End If
 
         If (Not m_threadDataTransfer Is Nothing) Then
-            If m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Unstarted Or _
-           m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Stopped Then
+            If Not (m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Unstarted Or _
+           m_threadDataTransfer.ThreadState = System.Threading.ThreadState.Stopped) Then
                 m_threadDataTransfer.Abort()
                 m_threadDataTransfer = Nothing
             End If
         End If
 
         If (Not m_oDirectTransferThread Is Nothing) Then
-            If m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Unstarted Or _
-           m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Stopped Then
+            If Not (m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Unstarted Or _
+           m_oDirectTransferThread.ThreadState = System.Threading.ThreadState.Stopped) Then
                 m_oDirectTransferThread.Abort()
                 m_oDirectTransferThread = Nothing
             End If
@@ -267,24 +267,32 @@ Partial Public Class cFMControls
     End Sub
     Private Function GetLocalListView(ByRef oTabPage As Crownwood.Magic.Controls.TabPage) As ListView
         Dim pnl As Panel = CType(oTabPage.Controls(0), Panel)
-        pnl = CType(pnl.Controls(1), Panel)
+        pnl = GetFMSidePanel(pnl, True)
         Return CType(pnl.Controls(0), ListView)
     End Function
     Private Function GetRemoteListView(ByRef oTabPage As Crownwood.Magic.Controls.TabPage) As ListView
         Dim pnl As Panel = CType(oTabPage.Controls(0), Panel)
-        pnl = CType(pnl.Controls(2), Panel)
+        pnl = GetFMSidePanel(pnl, False)
         Return CType(pnl.Controls(0), ListView)
     End Function
     Private Function GetRemoteCombo(ByRef oTabPage As Crownwood.Magic.Controls.TabPage) As ComboBox
         Dim pnl As Panel = CType(oTabPage.Controls(0), Panel)
-        pnl = CType(pnl.Controls(1), Panel)
+        pnl = GetFMSidePanel(pnl, False)
         Return CType(pnl.Controls(1), ComboBox)
     End Function
 
     Private Function GetLocalCombo(ByRef oTabPage As Crownwood.Magic.Controls.TabPage) As ComboBox
         Dim pnl As Panel = CType(oTabPage.Controls(0), Panel)
-        pnl = CType(pnl.Controls(2), Panel)
+        pnl = GetFMSidePanel(pnl, True)
         Return CType(pnl.Controls(1), ComboBox)
+    End Function
+
+    Private Function GetFMSidePanel(ByVal pnlMain As Panel, ByVal bLocal As Boolean) As Panel
+        ' The side panels are children 0 and 2 of the main panel, in an order that depends on the
+        ' layout the tab was built with. The local side is the one whose combo is a drop-down list.
+        Dim pnl As Panel = CType(pnlMain.Controls(0), Panel)
+        If (CType(pnl.Controls(1), ComboBox).DropDownStyle = ComboBoxStyle.DropDownList) = bLocal Then Return pnl
+        Return CType(pnlMain.Controls(2), Panel)
     End Function
 
 #End Region
