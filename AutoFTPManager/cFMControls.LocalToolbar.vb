@@ -210,7 +210,7 @@ Partial Public Class cFMControls
                         'download filelist should not contain the selected file
                         'first check if the required file is in the list,
                         'if yes do not add it to the list
-                        If arLstUploadFiles.IndexOf(spath & "\" & Trim(oLv.Text)) = -1 Then
+                        If arLstUploadFiles.IndexOf("*" & spath & "\" & Trim(oLv.Text)) = -1 Then
                             arLstUploadFiles.Add("*" & spath & "\" & Trim(oLv.Text))
                         End If
                         removeDeleteEntries(spath & "\" & Trim(oLv.Text))
@@ -536,7 +536,7 @@ Partial Public Class cFMControls
 
             'If cursor is already busy then some processing is already active
             'Exit
-            If Cursor Is m_BusyCursor Then Exit Sub
+            If Cursor Is m_BusyCursor Then fmask.Dispose() : Exit Sub
 
             ' The dialog is shown again until the text contains a dot, so an empty or dotless
             ' entry keeps prompting, whatever button closed the dialog.
@@ -561,6 +561,7 @@ Partial Public Class cFMControls
                 End If
 
             End While
+            fmask.Dispose()
             ' Calling the combo box handler relists the current folder, now using sFilterText.
             cmbLocal_SelectedIndexChanged(Me.cmbLocal, New System.EventArgs)
         Catch ex As Threading.ThreadAbortException
