@@ -28,7 +28,7 @@ Partial Public Class cFMControls
             If bIsRemoteFocused Then
                 HighLightLocal()
             End If
-            If areFilesPresentInClipboard() = True Then
+            If areFilesPresentInClipboard() = True And Not IsAnyDataTransferOn() Then
                 CMnuRtClicklvItemLocPaste.Enabled = True
             Else
                 CMnuRtClicklvItemLocPaste.Enabled = False
