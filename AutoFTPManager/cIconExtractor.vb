@@ -13,12 +13,13 @@ Public Class cIconExtractor
     ''' Passed by reference to SHGetFileInfo, whose size argument is taken from Marshal.SizeOf of
     ''' this layout.
     ''' </summary>
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)>
     Private Structure SHFILEINFO
         Public hIcon As IntPtr ' : the handle to the icon that represents the file
         Public iIcon As Integer ' : the index of the icon image within the system image list
         Public dwAttributes As Integer
-        <MarshalAs(UnmanagedType.LPStr)> Public szDisplayName As String
-        <MarshalAs(UnmanagedType.LPStr)> Public szTypeName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> Public szDisplayName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> Public szTypeName As String
     End Structure
 
     Private Const SHGFI_SMALLICON As Integer = &H1
@@ -36,6 +37,8 @@ Public Class cIconExtractor
     End Enum
 
     Private Declare Auto Function SHGetFileInfo Lib "shell32" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As Integer, ByVal uFlags As Integer) As Integer
+
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
 
     ''' <summary>
     ''' Returns Nothing instead of raising on any failure.
@@ -64,7 +67,11 @@ Public Class cIconExtractor
         Dim Flags As Integer = (SHGFI_ICON Or SHGFI_USEFILEATTRIBUTES) Or anIconSize
         Try
             SHGetFileInfo(fsi.FullName, fsi.Attributes, FI, Size, Flags)
-            Return Drawing.Icon.FromHandle(FI.hIcon)
+            Try
+                Return CType(Drawing.Icon.FromHandle(FI.hIcon).Clone(), Drawing.Icon)
+            Finally
+                If FI.hIcon <> IntPtr.Zero Then DestroyIcon(FI.hIcon)
+            End Try
         Catch ex As Exception
             Return Nothing
         End Try
