@@ -293,9 +293,9 @@ Public Class cSynchControls
             ' Continue is enabled and focused only when the queue holds files. Stop stays disabled
             ' until the transfer is started.
             If lstSynchQueue.Items.Count > 0 Then
+                btnsynch.Enabled = True
                 btnsynch.Select()
                 btnsynch.Focus()
-                btnsynch.Enabled = True
             Else
                 btnsynch.Enabled = False
                 lblsynchhelp.Text = "No file found for " & "Automated Transfer".ToLower() & "."
