@@ -35,9 +35,10 @@ Public Class clsLstProfile
                 If m_Subclassed Then
                     RaiseEvent CallBackProc(m)
                 End If
-                MyBase.WndProc(m)
             Catch ex As Exception
+                Application.OnThreadException(ex)
             End Try
+            MyBase.WndProc(m)
         End Sub
     End Class
 End Class
