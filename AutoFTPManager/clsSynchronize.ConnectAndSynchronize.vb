@@ -19,6 +19,8 @@ Partial Public Class clsSynchronize
             ' Only a missing list file becomes an FtpException with E_FILE_NOT_FOUND.
             If e.GetType.Equals(GetType(System.IO.FileNotFoundException)) Then
                 Throw New FtpException(modFTPDecl.FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
+            Else
+                Throw
             End If
         End Try
 
@@ -71,8 +73,8 @@ Partial Public Class clsSynchronize
                     .Errp = e.Source
                 End With
                 frmSendExcepToServer.ShowDialog()
-                oSR.Close()
             End If
+            oSR.Close()
         End Try
     End Function
 
@@ -119,7 +121,8 @@ Partial Public Class clsSynchronize
     ''' <summary>
     ''' Runs a whole synchronization for szProfile. It connects, sets the time bias, builds the
     ''' transfer lists, then uploads, downloads, deletes and replaces by the profile's actions.
-    ''' Every exit path resets the profile icon and reports the outcome to objMainThread.
+    ''' Every exit path resets the profile icon and reports the outcome to objMainThread, but for a
+    ''' stop during the transfer, which clsSynchThreading.stopSynchronization reports.
     ''' </summary>
     Public Function SynchronizationWrapper(ByRef objMainThread As clsSynchThreading)
         Dim objProf As udtProfileRec
@@ -191,10 +194,10 @@ Partial Public Class clsSynchronize
             ' resumed.
             modFngetPreviouslyAbortedFiles(szProfile, m_szPreviouslyUploadFileAborted, m_szPreviouslyDownloadFileAborted)
             If g_FTPSetting.bResumeUpload = False Then
-                m_szUploadFileAborted = ""
+                m_szPreviouslyUploadFileAborted = ""
             End If
             If g_FTPSetting.bResumeDownload = False Then
-                m_szDownloadFileAborted = ""
+                m_szPreviouslyDownloadFileAborted = ""
             End If
         Else
             ' With both resume settings off, nothing from an earlier run is resumed.
@@ -260,6 +263,7 @@ Partial Public Class clsSynchronize
         Catch tae As System.Threading.ThreadAbortException
             System.Diagnostics.Debug.WriteLine("Threading Exception caught at Connection Establishment in Synchronization")
             'In case of threading exception show transfer stopped message
+            If objFTP.IsConnected Then DisconnectFTP(False)
 
             objMainThread.DataTransferError(szProfile, m_bFromScheduler, "")
             If m_bIsPreview = True Then
@@ -271,6 +275,7 @@ Partial Public Class clsSynchronize
             Exit Function
         Catch e As FtpException
             System.Diagnostics.Debug.WriteLine("Connection Exception caught at Connection Establishment in Synchronization")
+            If objFTP.IsConnected Then DisconnectFTP(False)
 
             objMainThread.DataTransferError(szProfile, m_bFromScheduler, e.Message)
             ModFnWriteErrorStatmtToErrorLog(szProfile, e.Message)
@@ -280,7 +285,8 @@ Partial Public Class clsSynchronize
         End Try
 
         'Code for changing threading related changes at the end of Download
-        lTotalUpload = lTotalDownLoad = 0
+        lTotalUpload = 0
+        lTotalDownLoad = 0
 
         Try
             'lets form the list of files and folders which need to be transfer
