@@ -340,6 +340,7 @@ ExitPoint:
                 Else
                     Exit Function
                 End If
+                If parentNode Is trvRemote.Nodes(0) Then Exit Function
                 Dim sFullPath As String
                 sFullPath = parentNode.FullPath
                 ' Maps the tree path to a local folder, e.g. FullPath "/www/img", remote root
