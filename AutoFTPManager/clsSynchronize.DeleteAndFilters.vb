@@ -25,6 +25,7 @@ Partial Public Class clsSynchronize
             If exp.GetType.Equals(GetType(System.IO.FileNotFoundException)) Then
                 Throw New FTPException(modFTPDecl.FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
             End If
+            Throw
         End Try
 
 
@@ -98,6 +99,7 @@ Partial Public Class clsSynchronize
             If exp.GetType.Equals(GetType(System.IO.FileNotFoundException)) Then
                 Throw New FTPException(modFTPDecl.FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
             End If
+            Throw
         End Try
 
         Try
@@ -198,6 +200,7 @@ Partial Public Class clsSynchronize
             If exp.GetType.Equals(GetType(System.IO.FileNotFoundException)) Then
                 Throw New FTPException(modFTPDecl.FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
             End If
+            Throw
         End Try
 
         Debug.Write(Thread.CurrentThread.Name & "au1")
@@ -279,6 +282,7 @@ Partial Public Class clsSynchronize
             If exp.GetType.Equals(GetType(System.IO.FileNotFoundException)) Then
                 Throw New FTPException(modFTPDecl.FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
             End If
+            Throw
         End Try
 
         szDirsToBeDeleted = objDirDeleteReader.ReadLine()
@@ -378,6 +382,7 @@ Partial Public Class clsSynchronize
             If exp.GetType.Equals(GetType(System.IO.FileNotFoundException)) Then
                 Throw New FTPException(modFTPDecl.FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
             End If
+            Throw
         End Try
 
         szDownloadFile = objFileInfoReader.ReadLine()
@@ -455,6 +460,10 @@ Partial Public Class clsSynchronize
         i = 0
         Do While i <= arLstUploadFiles.Count - 1
             szLocalFileName = CStr(arLstUploadFiles(i))
+            If szLocalFileName = "-1" Then
+                i = i + 1
+                Continue Do
+            End If
             If szLocalFileName.StartsWith("*") Then
                 szLocalFileName = szLocalFileName.Substring(1)
             End If
