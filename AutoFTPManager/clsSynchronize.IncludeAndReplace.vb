@@ -34,8 +34,9 @@ Partial Public Class clsSynchronize
         End If
         If iPercentage <> -1 Then
             ' The mutex serialises progress writes to the shared per-profile arrays; it is
-            ' released on the normal path only.
+            ' released in the Finally block.
             oThreadMutex.WaitOne()
+            Try
             If m_bFromScheduler = False Then
                 If m_iProfileThreadIndex <> -1 Then
                     frmMain.arUdtSynch(m_iProfileThreadIndex).lTotalDone = iPercentage
@@ -43,7 +44,7 @@ Partial Public Class clsSynchronize
                     ' lTotalDone keeps the raw value while the bar is clamped to 100. Example: 50%
                     ' of a 200-pixel lblProgress gives picProgress a width of 100.
                     If iProgress > 100 Then iProgress = 100
-                    If Not frmMain.arUdtSynch(iIndex).lblTextProgress Is Nothing Then
+                    If Not frmMain.arUdtSynch(m_iProfileThreadIndex).lblTextProgress Is Nothing Then
                         frmMain.arUdtSynch(m_iProfileThreadIndex).picProgress.Width = CInt(iProgress * frmMain.arUdtSynch(m_iProfileThreadIndex).lblProgress.Width / 100)
                         frmMain.arUdtSynch(m_iProfileThreadIndex).lblTextProgress.Text = CStr(iProgress) & "%"
                     End If
@@ -51,7 +52,9 @@ Partial Public Class clsSynchronize
             Else
                 If m_iProfileThreadIndex <> -1 Then modThreading.oThreading.oThreadInfos(m_iProfileThreadIndex).m_lTotDone = iPercentage
             End If
-            oThreadMutex.ReleaseMutex()
+            Finally
+                oThreadMutex.ReleaseMutex()
+            End Try
         End If
         m_oMainSynchThread.scanningDirectory(szProfile, szRemoteDir, m_bFromScheduler, iPercentage)
     End Sub
@@ -356,7 +359,7 @@ Partial Public Class clsSynchronize
                         End If
                     Next
                     If bIncludeExt = False Then
-                        If isAnIncludeFile(arSzDefinedRemoteFILES, szTempFile, True) = False Then
+                        If isAnIncludeFile(arSzDefinedLocalFILES, szTempFile, True) = False Then
                             ''remove the file from the list
                             arLstReplaceUpload.RemoveAt(i)
                             i -= 1
@@ -586,7 +589,7 @@ Partial Public Class clsSynchronize
                                     'if file was not deleted
                                     If File.Exists(szLocalFileName) Then
                                         ' writing the delete local file into log file if it is unable to do so
-                                        m_oMainSynchThread.errorInRemoteDeletion(szProfile, szLocalFileName, GetSTString(AFM_Message.AFM_Messages.perm))
+                                        m_oMainSynchThread.errorInLocalDeletion(szProfile, szLocalFileName, GetSTString(AFM_Message.AFM_Messages.perm))
                                     Else
 
                                         m_oMainSynchThread.deletedLocalFile(szProfile, szLocalFileName)
@@ -600,7 +603,7 @@ Partial Public Class clsSynchronize
                                     'if file was not deleted
                                     If File.Exists(szLocalFileName) Then
                                         ' writing the delete local file into log file if it is unable to do so
-                                        m_oMainSynchThread.errorInRemoteDeletion(szProfile, szLocalFileName, GetSTString(AFM_Message.AFM_Messages.perm))
+                                        m_oMainSynchThread.errorInLocalDeletion(szProfile, szLocalFileName, GetSTString(AFM_Message.AFM_Messages.perm))
                                     Else
 
                                         m_oMainSynchThread.deletedLocalFile(szProfile, szLocalFileName)
@@ -910,6 +913,8 @@ Partial Public Class clsSynchronize
                 If ftpEx.m_nNumber <> FTPErrors.E_CONTROL_CONNECTION_CLOSED Then
                     'writing the delete remote file into log file
                     m_oMainSynchThread.errorInRemoteDeletion(szProfile, szTempRemoteAborted, ftpEx.Message)
+                Else
+                    Throw ftpEx
                 End If
             Catch ex As Exception
                 Throw ex
