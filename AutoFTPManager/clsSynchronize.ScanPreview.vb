@@ -143,6 +143,7 @@ Partial Public Class clsSynchronize
 			
 		Catch threadabort As System.Threading.ThreadAbortException
 			System.Diagnostics.Debug.WriteLine("Threading Exception caught at Connection Establishment in Synchronization")
+			If objFTP.IsConnected Then DisconnectFTP(False)
 			objMainThread.DataTransferError(szProfile, m_bFromScheduler, "")
 			If m_bIsPreview Then
 				ModFnWriteErrorStatmtToErrorLog(szProfile, "Preview of " & "Automated Transfer".ToLower() & " aborted by User at " & Now.ToString)
@@ -153,6 +154,7 @@ Partial Public Class clsSynchronize
 			Exit Function
 		Catch ex As FtpException
 			System.Diagnostics.Debug.WriteLine("Connection Exception caught at Connection Establishment in Synchronization")
+			If objFTP.IsConnected Then DisconnectFTP(False)
 			objMainThread.DataTransferError(szProfile, m_bFromScheduler, ex.Message)
 			ModFnWriteErrorStatmtToErrorLog(szProfile, ex.Message)
 			ModFnWriteEndStatmtToErrorLog(szProfile, Operations.OPER_SYN)
