@@ -108,10 +108,10 @@ Partial Public Class clsSynchronize
             ' is on.
             modSynchAborted.modFngetPreviouslyAbortedFiles(szProfile, m_szPreviouslyUploadFileAborted, m_szPreviouslyDownloadFileAborted)
             If g_FTPSetting.bResumeUpload = False Then
-                m_szUploadFileAborted = ""
+                m_szPreviouslyUploadFileAborted = ""
             End If
             If g_FTPSetting.bResumeDownload = False Then
-                m_szDownloadFileAborted = ""
+                m_szPreviouslyDownloadFileAborted = ""
             End If
         Else
             m_szPreviouslyUploadFileAborted = ""
@@ -167,6 +167,7 @@ Partial Public Class clsSynchronize
         Catch ThreadExp As System.Threading.ThreadAbortException 'thread gets killed when stop button is pressed
 
             System.Diagnostics.Debug.WriteLine("Threading Exception caught at Connection Establishment in Synchronization")
+            If objFTP.IsConnected Then DisconnectFTP(False)
             objMainThread.DataTransferError(szProfile, m_bFromScheduler, "")
 
             If m_bIsPreview Then
@@ -182,6 +183,7 @@ Partial Public Class clsSynchronize
         Catch FtpExp As FtpException
 
             System.Diagnostics.Debug.WriteLine("Connection Exception caught at Connection Establishment in Synchronization")
+            DisconnectFTP(True)
             objMainThread.DataTransferError(szProfile, m_bFromScheduler, FtpExp.Message)
             modUtilFuns.ModFnWriteErrorStatmtToErrorLog(szProfile, FtpExp.Message)
             modUtilFuns.ModFnWriteEndStatmtToErrorLog(szProfile, modFTPDecl.Operations.OPER_SYN)
@@ -480,6 +482,7 @@ Partial Public Class clsSynchronize
                 .ErrStacktrace = execp.StackTrace
                 .Errp = execp.Source
             End With
+            frmError.ShowDialog()
             frmError = Nothing
         End Try
 
@@ -529,6 +532,7 @@ Partial Public Class clsSynchronize
                 .ErrStacktrace = execp.StackTrace
                 .Errp = execp.Source
             End With
+            frmError.ShowDialog()
             frmError = Nothing
         End Try
 
@@ -557,12 +561,12 @@ Partial Public Class clsSynchronize
                         Continue For
                     End If
 
-                    If szLocalProcessedFolder.Contains(szFolder) = False Then
+                    szFolder = m_szLocalRootFolder & "\" & szFolder
+                    ' Collapses a doubled separator, for example when the root already ends
+                    ' with "\".
+                    szFolder = szFolder.Replace("\\", "\")
 
-                        szFolder = m_szLocalRootFolder & "\" & szFolder
-                        ' Collapses a doubled separator, for example when the root already ends
-                        ' with "\".
-                        szFolder = szFolder.Replace("\\", "\")
+                    If szLocalProcessedFolder.Contains(szFolder) = False Then
 
                         Dim objFolder As New System.IO.DirectoryInfo(szFolder)
                         ' A folder is deleted only when it has no subfolders and no files, and
@@ -632,7 +636,7 @@ Partial Public Class clsSynchronize
                 If objDir.Count() = 0 Or objDir.Count() = 2 Then
                     If objDir.Count() = 2 Then
                         If objDir.Item(0) Is Nothing Then
-                            If ((objDir.Item(1).m_bDirectory And (objDir.Item(1).m_sFileName = "." Or objDir.Item(1).m_sFileName = ".."))) Or (objDir.Item(2).m_bDirectory And (objDir.Item(2).m_sFileName = "." Or objDir.Item(2).m_sFileName = "..")) Then
+                            If ((objDir.Item(1).m_bDirectory And (objDir.Item(1).m_sFileName = "." Or objDir.Item(1).m_sFileName = ".."))) And (objDir.Item(2).m_bDirectory And (objDir.Item(2).m_sFileName = "." Or objDir.Item(2).m_sFileName = "..")) Then
                                 Try
                                     ' The folder is marked processed before removal and again on
                                     ' failure, so a failed removal is never retried in this pass.
