@@ -121,6 +121,7 @@ Partial Public Class clsSynchronize
             If ex.GetType.Equals(GetType(FileNotFoundException)) Then
                 Throw New FtpException(FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
             End If
+            Throw
         End Try
         Debug.Write(Thread.CurrentThread.Name + "au1")
         ' The first two lines of the queue file are headers, not file entries, so they are read
@@ -263,6 +264,8 @@ Partial Public Class clsSynchronize
                             End If
                             szFTPFile = szFTPFile.Replace("\", "/")
                             m_oMainSynchThread.errorInRemoteDeletion(szProfile, szLocalFile, ex.Message)
+                        Catch ex As Exception
+                            m_oMainSynchThread.errorInLocalDeletion(szProfile, szLocalFile, ex.Message)
                         End Try
                     ElseIf bTransfer = False Then
                         If m_szRemoteRootFolder <> "/" Then
@@ -327,6 +330,7 @@ Partial Public Class clsSynchronize
             If ex.GetType.Equals(GetType(FileNotFoundException)) Then
                 Throw New FtpException(FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
             End If
+            Throw
         End Try
         ' The first two lines are headers and are skipped, the same as in the upload queue.
         szUpDwn = objDownloadFileReader.ReadLine
@@ -528,6 +532,7 @@ Partial Public Class clsSynchronize
             If ex.GetType.Equals(GetType(FileNotFoundException)) Then
                 Throw New FtpException(FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
             End If
+            Throw
         End Try
         Try
             szRemoteDirectory = dirReader.ReadLine
@@ -544,16 +549,17 @@ Partial Public Class clsSynchronize
                         If createRemoteDir(szRemoteDirectory) = False Then
                             ' CREATION FAILS :ERROR HANDLING
                             m_oMainSynchThread.errorInFileUpload(szProfile, szRemoteDirectory, "Unable to create one of sub folders")
+                            dirReader.Close()
                             Exit While
                         End If
                         'creation succeded update list
+                        m_arLstDirsUploaded.Add(szRemoteDirectory)
                         If m_szRemoteRootFolder <> "/" Then
                             szRemoteDirectory = m_szLocalRootFolder + "\" + szRemoteDirectory.Substring(Len(m_szRemoteRootFolder) + 1)
                         Else
                             szRemoteDirectory = m_szLocalRootFolder + "\" + szRemoteDirectory.Substring(Len(m_szRemoteRootFolder))
                         End If
                         szRemoteDirectory = szRemoteDirectory.Replace("/", "\")
-                        m_arLstDirsUploaded.Add(szRemoteDirectory)
                     End If
                 End If
             End While
@@ -572,8 +578,8 @@ Partial Public Class clsSynchronize
                     .Errp = ex.Source
                 End With
                 objErr.ShowDialog()
-                dirReader.Close()
             End If
+            dirReader.Close()
         End Try
     End Function
 End Class
