@@ -416,9 +416,12 @@ Partial Public Class clsSynchronize
             i = i + 1
         Loop
 
-        ' Answers from the upload pass do not carry over. The scheduler preset of 3 is applied
-        ' only to the upload pass.
+        ' Answers from the upload pass do not carry over. A scheduled run presets 3 again for
+        ' the download pass.
         ChoiceUpload = -1
+        If m_bFromScheduler = True Then
+            ChoiceUpload = 3
+        End If
         'Replacing
         If m_iReplaceDownloadAction = 0 And m_irsize = 0 Then
             ' With no global action and no size action, no replacement downloads happen at all.
@@ -610,8 +613,8 @@ Partial Public Class clsSynchronize
         ' not written to them. FileLen reads each local file now.
         For i = 0 To arLstReplaceUpload.Count - 1
             lTotalUpload = lTotalUpload + FileLen(arLstReplaceUpload(i))
-            ' Under either rule, a value of 18 puts "*" on every replacement upload.
-            If m_iReplaceUploadAction = 18 Or m_ilsize = 18 Then
+            ' A value of 18 in the action that matches the current rule puts "*" on every replacement upload.
+            If (m_iReplaceUploadAction = 18 And m_actionrule = 0) Or (m_ilsize = 18 And m_actionrule = 1) Then
                 'This is for "Synchronize with local delete option"
                 arrRepUploadFile.Add("*" & arLstReplaceUpload(i))
             Else
