@@ -201,8 +201,8 @@ Public Class frmAssociationManager
                 ShowMsgBox(AFM_Message.AFM_Messages.MSG_CHOOSE_FILEASSOC, Me)
                 lstAssociation.Focus()
                 ' With nothing selected, the first row is selected as a hint. On an empty list,
-                ' Items(0) raises and lands in the error dialog.
-                lstAssociation.Items(0).Selected = True
+                ' no row is selected.
+                If lstAssociation.Items.Count > 0 Then lstAssociation.Items(0).Selected = True
                 Exit Sub
             End If
 
@@ -244,8 +244,8 @@ Public Class frmAssociationManager
             Else
                 ShowMsgBox(AFM_Message.AFM_Messages.MSG_CHOOSE_FILEASSOC_DEL, Me)
                 lstAssociation.Focus()
-                ' The same hint applies here, with the same empty-list outcome.
-                lstAssociation.Items(0).Selected = True
+                ' The same hint applies here.
+                If lstAssociation.Items.Count > 0 Then lstAssociation.Items(0).Selected = True
             End If
         Catch exAssoc As System.Exception
             Dim bug As New frmSendError
