@@ -100,6 +100,7 @@ Public Class frmAutoSizeMessage
         ' keep an image.
         l_graphic = Graphics.FromImage(l_image)
         l_SizeF = l_graphic.MeasureString(m_sCaption, lblResizeTest.Font)
+        l_graphic.Dispose()
         ' The measured width is that of the widest row, so the average width of one character is
         ' taken over the longest row. The caption must not be empty.
         l_CharSizeF.Width = l_SizeF.Width / l_int_Max_Char_length_per_Line
