@@ -93,7 +93,9 @@ Public Class frmBackupProgress
                 If l_userResponce = MsgBoxResult.Yes Then
                     bCancel = True
                     Me.Dispose()
-                    m_oFrmParentRestoration.finishedRestoration(Nothing)
+                    If Not m_oFrmParentRestoration Is Nothing Then
+                        m_oFrmParentRestoration.finishedRestoration(Nothing)
+                    End If
                 Else
                     bCancel = False
 
