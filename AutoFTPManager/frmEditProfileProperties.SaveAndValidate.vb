@@ -48,10 +48,9 @@ Partial Friend Class frmEditProfileProperties
 
             'getting the profile record number of the profile'
             Dim strProfileArray() As String
-            ' Read the old record name before anything is deleted. The cache and backup entries
-            ' below are removed by this name, and an index out of range throws into the handler
-            ' below.
-            Dim sProfRecordName As String = GetProfileList()(g_iProfileRecordNumber)
+            ' The old record name is read in the edit branch below, before anything is deleted.
+            ' The cache and backup entries are removed by this name.
+            Dim sProfRecordName As String = ""
             Dim udtTemp As udtProfileRec
 
             If ValidateInputs() = ValidateInputEnum.NoError Then
@@ -83,6 +82,7 @@ Partial Friend Class frmEditProfileProperties
                             End If
 
                             strProfileArray = GetProfileList()
+                            sProfRecordName = strProfileArray(g_iProfileRecordNumber)
 
                             ' Tasks go by the old description and cache and backup by the old
                             ' record name. The schedule stack is rebuilt afterwards so the deleted
@@ -170,6 +170,7 @@ Partial Friend Class frmEditProfileProperties
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
+            frmTemp.ShowDialog()
         End Try
     End Sub
 
@@ -360,6 +361,7 @@ Partial Friend Class frmEditProfileProperties
                 .Errp = ex.Source
             End With
             frmTemp.ShowDialog()
+            Throw
         End Try
     End Function
 
@@ -599,10 +601,11 @@ Partial Friend Class frmEditProfileProperties
     Private Sub txtServerPort_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtServerPort.KeyPress
         Try
             Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
-            ' The typed key is treated as appended at the end of the text. "6553" followed by "6"
+            ' The typed key replaces the selection at the caret. "6553" followed by "6" at the end
             ' gives 65536, so the key is swallowed. Backspace never raises the value, because Val
             ' stops at the non-digit.
-            If Val(txtServerPort.Text & eventArgs.KeyChar) > 65535 Then
+            Dim sNewPort As String = txtServerPort.Text.Remove(txtServerPort.SelectionStart, txtServerPort.SelectionLength).Insert(txtServerPort.SelectionStart, eventArgs.KeyChar)
+            If Val(sNewPort) > 65535 Then
                 eventArgs.Handled = True
                 Exit Sub
             End If
