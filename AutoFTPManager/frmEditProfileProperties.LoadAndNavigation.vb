@@ -92,6 +92,16 @@ Partial Friend Class frmEditProfileProperties
 
                     End If
 
+                Catch OtherExc As Exception
+
+                    If Not objFTP Is Nothing Then
+
+                        objFTP.FTPDisconnect()
+
+                    End If
+
+                    Throw
+
                 End Try
 
             Else
@@ -503,9 +513,11 @@ Partial Friend Class frmEditProfileProperties
 
             End If
 
-            ' This runs after FillControls, so sub-folders always start checked, even when the
-            ' stored profile had them off.
-            chkSubFolder.Checked = True
+            ' A new profile starts with sub-folders checked; an edited profile keeps the
+            ' setting FillControls loaded.
+            If Not g_bModifyProfile Then
+                chkSubFolder.Checked = True
+            End If
 
         Catch ex As Exception
             Dim objsenderror As New frmSendError
