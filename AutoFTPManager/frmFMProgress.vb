@@ -15,7 +15,7 @@ Public Class frmFMProgress
         m_ThreadData = threadDataTransfer
         ' True lets closing the dialog abort the transfer thread.
         m_bAbortThread = True
-        Me.Text = szProfileName & ": " & szProfileName
+        Me.Text = "Data Transfer: " & szProfileName
         'Add any initialization after the InitializeComponent() call
     End Sub
 
