@@ -29,6 +29,7 @@ Partial Public Class frmFileProps
 
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        MyBase.OnLoad(e)
         Try
             FillRemoteAttribs()
         Catch ex As Exception
