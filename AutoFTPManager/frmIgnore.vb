@@ -191,6 +191,11 @@ Public Class frmIgnore
             If bIsRemoteList Then
                 'Remove dummy node if present
                 If e.Node.FirstNode.Text = m_sDummyString Then
+                    ' One listing runs at a time, because it shares oAddToTreeNode and oFTPListing.
+                    If Not thdListing Is Nothing AndAlso thdListing.IsAlive Then
+                        e.Cancel = True
+                        Exit Sub
+                    End If
                     oCustProgBar.AutoProgress = True
                     oCustProgBar.AutoStart()
                     Me.llblWait.Show()
@@ -1129,6 +1134,13 @@ Public Class frmIgnore
                     Me.trvLocalList.Hide()
                     Exit Sub
                 End If
+                If Not thdListing Is Nothing AndAlso thdListing.IsAlive Then
+                    thdListing.Abort()
+                    While thdListing.IsAlive
+                        Application.DoEvents()
+                        Thread.Sleep(50)
+                    End While
+                End If
                 oSelTreeNode = Nothing
                 Me.trvLocalList.Hide()
                 oCustProgBar.AutoStart()
@@ -1188,7 +1200,7 @@ Public Class frmIgnore
                 Me.trvLocalList.Cursor = Cursors.Arrow
                 Exit Function
             End If
-            oSelTreeNode = Nothing
+            oSelLocalTreeNode = Nothing
             Me.llblWait.Hide()
             Me.lstExtension.Hide()
             ' With "\" as the separator, FullPath yields Windows paths. Local ignore entries are
@@ -1379,12 +1391,15 @@ Public Class frmIgnore
             oFTP.SetFTPTimeOut(50, 50)
             If oFTP.IsConnected = False Then
                 Me.llblWait.Invoke(New llblSetTextDelegate(AddressOf llblSetText), New Object() {"Connecting to FTP server..... Please wait or click here to cancel "})
-                ConnectToServer(oIConnectionParams)
+                If Not ConnectToServer(oIConnectionParams) Then
+                    Me.trvList.Invoke(New MethodInvoker(AddressOf SetListCursorArrow))
+                    Me.llblWait.Invoke(New llblHidedelegate(AddressOf llblHide))
+                    Exit Function
+                End If
             End If
             Me.llblWait.Invoke(New llblSetTextDelegate(AddressOf llblSetText), New Object() {"Retreiving remote listing..... Please wait or click here to cancel "})
             oFTPListing = oFTP.GetDirectoryListing(sFolderName)
-            oCustProgBar.AutoStop()
-            Me.llblWait.Hide()
+            Me.llblWait.Invoke(New llblHidedelegate(AddressOf llblHide))
             ' Two passes put folders before files under the node. The "." and ".." entries are
             ' skipped so they never appear as folders.
             For intCount = 1 To oFTPListing.Count
@@ -1406,13 +1421,13 @@ Public Class frmIgnore
                 End If
             Next
             Me.llblWait.Invoke(New llblHidedelegate(AddressOf llblHide))
-            Me.trvList.Cursor = Cursors.Arrow
+            Me.trvList.Invoke(New MethodInvoker(AddressOf SetListCursorArrow))
         Catch exThreadException As Threading.ThreadAbortException
-            Me.trvList.Cursor = Cursors.Arrow
+            Me.trvList.Invoke(New MethodInvoker(AddressOf SetListCursorArrow))
             Me.llblWait.Invoke(New llblHidedelegate(AddressOf llblHide))
         Catch objException As Exception
-            Me.trvList.Cursor = Cursors.Arrow
-            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IDS_CANNOT_RETRIEVE_LIST_FROM_FTP_SERVER, objException.Message, Me)
+            Me.trvList.Invoke(New MethodInvoker(AddressOf SetListCursorArrow))
+            Me.Invoke(New llblSetTextDelegate(AddressOf ShowListingError), New Object() {objException.Message})
             Me.llblWait.Invoke(New llblHidedelegate(AddressOf llblHide))
             ' Any other failure is reported and the thread then ends itself through an abort.
             Threading.Thread.CurrentThread.Abort()
@@ -1519,7 +1534,7 @@ Public Class frmIgnore
         Catch objException As Threading.ThreadAbortException
             Return False
         Catch objException As FtpException
-            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IDS_CANNOT_CONNECT_TO_FTP_SERVER, objException.Message, Me)
+            Me.Invoke(New llblSetTextDelegate(AddressOf ShowConnectError), New Object() {objException.Message})
             Exit Function
         Catch objException As Exception
             Dim objfrmBug As New frmSendError
@@ -1703,6 +1718,18 @@ Public Class frmIgnore
         End Try
     End Function
 
+    Private Sub SetListCursorArrow()
+        Me.trvList.Cursor = Cursors.Arrow
+    End Sub
+
+    Private Function ShowListingError(ByVal sText As String)
+        ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IDS_CANNOT_RETRIEVE_LIST_FROM_FTP_SERVER, sText, Me)
+    End Function
+
+    Private Function ShowConnectError(ByVal sText As String)
+        ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.IDS_CANNOT_CONNECT_TO_FTP_SERVER, sText, Me)
+    End Function
+
     Private Structure udtParams
         Dim m_bConnect As Boolean
         Dim m_sFolderName As String
@@ -1773,7 +1800,7 @@ Public Class frmIgnore
         oCustProgBar.Left = 10
         oCustProgBar.Width = Me.llblWait.Width - 20
         Me.btnWaitCancel.Top = oCustProgBar.Top + oCustProgBar.Height + 10
-        Me.btnWaitCancel.Left = Me.llblWait.Left + Me.llblWait.Width - (Me.btnWaitCancel.Width + 10)
+        Me.btnWaitCancel.Left = Me.llblWait.Width - (Me.btnWaitCancel.Width + 10)
     End Sub
     ''' <summary>
     ''' This flag tracks which ignore list Select All targets.
