@@ -15,7 +15,7 @@ Public Class frmInclude
     Private oIConnectionParams As modIgnoreConnection.udtIgnoreConnectionParams
     Private oFTPListing As New cFTPDirList()
     ''' <summary>
-    ''' Only one listing thread is tracked; starting another replaces the reference.
+    ''' Only one listing thread runs at a time; a refresh aborts it before starting another.
     ''' </summary>
     Private thdListing As Thread
     ''' <summary>
@@ -224,6 +224,12 @@ Public Class frmInclude
                 ' dummy, removes it and lists the folder on a worker thread. Any other first child
                 ' means the folder was already listed.
                 If e.Node.FirstNode.Text = m_sDummyString Then
+                    ' Only one listing runs at a time; the folder stays unexpanded and can be
+                    ' expanded again once the current listing has finished.
+                    If Not thdListing Is Nothing AndAlso thdListing.IsAlive Then
+                        e.Cancel = True
+                        Exit Sub
+                    End If
                     'The dummy node is removed from the node that is being expanded...
                     oCustProgBar.AutoProgress = True
                     oCustProgBar.AutoStart()
@@ -1164,6 +1170,13 @@ Public Class frmInclude
                         trvList.Show()
                         trvLocalList.Hide()
                     Else
+                        If Not thdListing Is Nothing AndAlso thdListing.IsAlive Then
+                            thdListing.Abort()
+                            While thdListing.IsAlive
+                                System.Windows.Forms.Application.DoEvents()
+                                System.Threading.Thread.Sleep(50)
+                            End While
+                        End If
                         Me.oSelTreeNode = Nothing
                         Me.trvLocalList.Hide()
                         oCustProgBar.AutoStart()
@@ -1229,7 +1242,7 @@ Public Class frmInclude
                 Me.trvLocalList.Show()
                 Me.trvLocalList.Cursor = Cursors.Arrow
             Else
-                Me.oSelTreeNode = Nothing
+                Me.oSelLocalTreeNode = Nothing
                 llblWait.Hide()
                 Me.lstExtension.Hide()
                 ' "\" makes FullPath produce local paths.
@@ -1440,13 +1453,16 @@ Public Class frmInclude
             ' expansions reuse it.
             If Not oFTP.IsConnected() Then
                 Me.llblWait.Invoke(New frmInclude.llblSetTextDelegate(AddressOf llblSetText), "Connecting to FTP server..... Please wait or click here to cancel ")
-                ConnectToServer(oIConnectionParams)
+                If Not ConnectToServer(oIConnectionParams) Then
+                    Me.trvList.Invoke(New MethodInvoker(AddressOf Me.SetListCursorArrow))
+                    Me.llblWait.Invoke(New frmInclude.llblHidedelegate(AddressOf Me.llblHide))
+                    Exit Function
+                End If
             End If
 
             Me.llblWait.Invoke(New frmInclude.llblSetTextDelegate(AddressOf llblSetText), New Object() {"Retreiving remote listing..... Please wait or click here to cancel "})
             oFTPListing = oFTP.GetDirectoryListing(sFolderName)
-            oCustProgBar.AutoStop()
-            llblWait.Hide()
+            Me.llblWait.Invoke(New frmInclude.llblHidedelegate(AddressOf Me.llblHide))
 
             'First add the directories.
             For i = 1 To oFTPListing.Count()
@@ -1467,13 +1483,13 @@ Public Class frmInclude
             Next
 
             Me.llblWait.Invoke(New frmInclude.llblHidedelegate(AddressOf Me.llblHide))
-            Me.trvList.Cursor = Cursors.Arrow
+            Me.trvList.Invoke(New MethodInvoker(AddressOf Me.SetListCursorArrow))
         Catch thrInter As Threading.ThreadAbortException
-            Me.trvList.Cursor = Cursors.Arrow 'Default
+            Me.trvList.Invoke(New MethodInvoker(AddressOf Me.SetListCursorArrow))
             llblWait.Invoke(New frmInclude.llblHidedelegate(AddressOf Me.llblHide))
         Catch eEx As Exception
-            Me.trvList.Cursor = Cursors.Arrow 'Default
-            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_CANT_GET_LIST, eEx.Message, Me)
+            Me.trvList.Invoke(New MethodInvoker(AddressOf Me.SetListCursorArrow))
+            Me.Invoke(New frmInclude.llblSetTextDelegate(AddressOf Me.ShowListingError), New Object() {eEx.Message})
             Me.llblWait.Invoke(New frmInclude.llblHidedelegate(AddressOf Me.llblHide))
             System.Threading.Thread.CurrentThread.Abort()
         End Try
@@ -1592,7 +1608,7 @@ Public Class frmInclude
             ' An aborted connect returns False without any message.
             Return False
         Catch FTPEx As FtpException
-            ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_CANT_CONNECT, FTPEx.Message, Me)
+            Me.Invoke(New frmInclude.llblSetTextDelegate(AddressOf Me.ShowConnectError), New Object() {FTPEx.Message})
         Catch eEx As Exception
             Dim oFrmBug As New frmSendError
             With oFrmBug
@@ -1778,6 +1794,18 @@ Public Class frmInclude
         End Try
     End Function
 
+    Private Sub SetListCursorArrow()
+        Me.trvList.Cursor = Cursors.Arrow
+    End Sub
+
+    Private Function ShowListingError(ByVal sText As String)
+        ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_CANT_GET_LIST, sText, Me)
+    End Function
+
+    Private Function ShowConnectError(ByVal sText As String)
+        ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.FTP_CANT_CONNECT, sText, Me)
+    End Function
+
     Private Function GetFileName(ByVal sFullPath As String, Optional ByVal sSeparator As String = "\") As String
 
         Try
@@ -1832,7 +1860,7 @@ Public Class frmInclude
         oCustProgBar.Left = 10
         oCustProgBar.Width = llblWait.Width - 20
         btnWaitCancel.Top = oCustProgBar.Top + oCustProgBar.Height + 10
-        btnWaitCancel.Left = llblWait.Left + llblWait.Width - (btnWaitCancel.Width + 10)
+        btnWaitCancel.Left = llblWait.Width - (btnWaitCancel.Width + 10)
     End Sub
 
     Private Sub lstFileIgnore_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFileIgnore.Enter
