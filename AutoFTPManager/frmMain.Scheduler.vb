@@ -36,7 +36,7 @@ Partial Public Class frmMain
             iFTSDay = Val(Mid(sFirstTask(2), 4, 2))
 
             If Mid(sFirstTask(2), 21, 2) = "AM" Then
-                iFTSHour = Val(Mid(sFirstTask(2), 12, 2))
+                iFTSHour = Val(Mid(sFirstTask(2), 12, 2)) Mod 12
                 iFTSMinute = Val(Mid(sFirstTask(2), 15, 2))
                 iFTSSecond = Val(Mid(sFirstTask(2), 18, 2))
             Else
@@ -118,6 +118,12 @@ Partial Public Class frmMain
                         If GetActiveCount() > 0 Then
                             UpdateTaskAfterInvoke(True, Val(sFirstTask(3)), Trim(Str(SchedulerStates.CONFLICTED)), False)
                             frmScheduleManager.SharedFillTaskList()
+                            BuildScheduleStack(oTimer)
+                            oTimer.Interval = SetTimerInterval()
+                            If ShouldStartScheduler() = True Then
+                                oTimer.AutoReset = True
+                                oTimer.Start()
+                            End If
                             Exit Sub
                         End If
                     End If
@@ -368,6 +374,7 @@ Partial Public Class frmMain
                     Exit For
                 End If
             Next
+            If l_intIndex >= lstProfile.Items.Count Then Exit Function
 
             If lstProfile.Items(l_intcount).SubItems.Count = 7 Then
                 Select Case oOperation
