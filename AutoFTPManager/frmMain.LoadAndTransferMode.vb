@@ -477,7 +477,7 @@ Partial Public Class frmMain
         End If
         If Not trvProfiles.SelectedNode Is Nothing Then
             If trvProfiles.SelectedNode.Parent Is trvProfiles.Nodes(0) Then
-                mnuToolsConvert.Visible = False
+                mnuToolsConvert.Visible = True
             Else
                 mnuToolsConvert.Visible = False
             End If
