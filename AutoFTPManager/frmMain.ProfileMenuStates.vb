@@ -689,6 +689,7 @@ Partial Public Class frmMain
         ' release it first, as at 621, 631 and 687. A Mutex can only be released by the thread
         ' that waited on it, so the whole sequence has to stay on this UI thread.
         oSynchMutex.WaitOne()
+        Try
         Me.Cursor = Cursors.WaitCursor
         If objMainSynchThread.checkConflictingProfile(sProfile) = True Then
             Me.Cursor = Cursors.Arrow
@@ -768,6 +769,11 @@ Partial Public Class frmMain
         ' The preview flag is set on the shared thread object before Main runs.
         objMainSynchThread.m_bIsPreview = True
         objMainSynchThread.Main(sProfile, -1)
+        Catch
+            Me.Cursor = Cursors.Arrow
+            oSynchMutex.ReleaseMutex()
+            Throw
+        End Try
         Me.Cursor = Cursors.Arrow
         oSynchMutex.ReleaseMutex()
     End Sub
