@@ -146,7 +146,7 @@ Partial Public Class frmMain
                 DisableScheduleMenuForParent()
             End If
         Catch excp As Exception
-            Dim frmObjSendError As frmSendError
+            Dim frmObjSendError As New frmSendError
             frmObjSendError.FormNameForBug = "frmMain"
             frmObjSendError.SubroutineNameForBug = "MnuSchedule_Popup"
             frmObjSendError.ErrDescriptionForBug = excp.Message
@@ -242,13 +242,16 @@ Partial Public Class frmMain
             Dim l_sTask(11) As String
             iFileNo = FreeFile()
             l_iFileFound = False
-            ' Retries as long as Open throws IOException, for example while another process holds
-            ' the task file. Any other exception leaves the loop and goes to the error dialog.
+            ' Retries as long as Open throws an IOException other than FileNotFoundException, for
+            ' example while another process holds the task file. Any other exception leaves the
+            ' loop and goes to the error dialog.
             While Not l_iFileFound
                 Try
                     iFileNo = FreeFile()
                     l_inputFile.Open(g_sTaskFileName, FileMode.Open)
                     l_iFileFound = True
+                Catch fnfExcp As System.IO.FileNotFoundException
+                    Throw
                 Catch ioExcp As System.IO.IOException
                     l_iFileFound = False
                     l_inputFile.Close()
@@ -269,6 +272,7 @@ Partial Public Class frmMain
             Next
             Return Val(l_sTask(3))
         Catch excp As Exception
+            If l_inputFile IsNot Nothing Then l_inputFile.Close()
             Dim frmObjSendError As New frmSendError
             frmObjSendError.FormNameForBug = "frmMain"
             frmObjSendError.SubroutineNameForBug = "GetScheduleEnableState"
