@@ -172,6 +172,9 @@ Partial Public Class frmMain
             ' argument.
             ofrmNewProfileDialogBox = New frmNewProfileWizard(3, 0)
 
+            ' The current selection is kept so it can be restored if the wizard is cancelled.
+            If Not trvProfiles.SelectedNode Is Nothing Then nodNewNode = trvProfiles.SelectedNode
+
             g_bModifyProfile = False
 
             If ofrmNewProfileDialogBox.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
@@ -606,23 +609,21 @@ Partial Public Class frmMain
     ''' </summary>
     Public Function setDisplayMessageAtStartup(ByVal bFlag As Boolean)
 
+        Dim oRegKey As Microsoft.Win32.RegistryKey = Nothing
+
         Try
 
-            Dim oRegKey As Microsoft.Win32.RegistryKey
-
             oRegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(m_sRegPath, True)
+            If Not oRegKey Is Nothing Then oRegKey.Close()
 
             oRegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(m_sRegPath & "\" & m_sShowAtStartup, True)
 
             If oRegKey Is Nothing Then
 
-                ' If m_sRegPath itself does not exist under HKEY_CURRENT_USER, this yields Nothing
-                ' and the next call throws. The catch then shows the message.
+                ' The value then goes under m_sRegPath itself, where getDisplayMessageAtStartup
+                ' reads it. If m_sRegPath does not exist under HKEY_CURRENT_USER, this yields
+                ' Nothing and the next call throws. The catch then shows the message.
                 oRegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(m_sRegPath, True)
-
-                oRegKey.CreateSubKey(m_sRegPath & "\" & m_sShowAtStartup)
-
-                oRegKey.OpenSubKey(m_sRegPath & "\" & m_sShowAtStartup, True)
 
             End If
 
@@ -635,6 +636,10 @@ Partial Public Class frmMain
         Catch ex As Exception
 
             MessageBox.Show(ex.Message, "Error")
+
+        Finally
+
+            If Not oRegKey Is Nothing Then oRegKey.Close()
 
         End Try
 
