@@ -233,6 +233,7 @@ Partial Public Class frmMain
                     ' Serialises the conflict check and the start of the synchronisation thread
                     ' against other starts for the shared mutex.
                     oSynchMutex.WaitOne()
+                    Try
                     Me.Cursor = Cursors.WaitCursor
                     If objMainSynchThread.checkConflictingProfile(strProfilename) Then
                         Me.Cursor = Cursors.Arrow
@@ -247,6 +248,7 @@ Partial Public Class frmMain
                             If ShowMsgBox(AFM_Messages.PROFILE_OPERATION_IN_PROGRESS_PREVIEW, Me) = MsgBoxResult.Yes Then
                                 _filler_ClosePressed(_filler, New System.EventArgs())
                             Else
+                                oSynchMutex.ReleaseMutex()
                                 bIsSynchComplete = False
                                 Exit Sub
                             End If
@@ -312,6 +314,11 @@ Partial Public Class frmMain
                         objMainSynchThread.Main(strProfilename, -1)
                         Me.Cursor = Cursors.Arrow
                     End If
+                    Catch
+                        Me.Cursor = Cursors.Arrow
+                        oSynchMutex.ReleaseMutex()
+                        Throw
+                    End Try
                     oSynchMutex.ReleaseMutex()
                     bIsSynchComplete = False
                     Case 3
@@ -390,8 +397,8 @@ Partial Public Class frmMain
                             strProfilename = GetProfileNameForDesc(strProfilename)
                             ' The newest slot of the File Manager list is the one just added.
                             m_iActiveFMIndex = GetFMsLengthAfterAdd() - 1
-                            oFMControls = m_oFMs(m_iActiveFMIndex)
                             m_oFMs(m_iActiveFMIndex) = New cFMControls(strProfilename, tpTabPage, False)
+                            oFMControls = m_oFMs(m_iActiveFMIndex)
                             tpTabPage = m_oFMs(m_iActiveFMIndex).AddFMTab(strProfilename)
                             _filler.SelectedTab = tpTabPage
                             'To set Active icon while preview is going on
