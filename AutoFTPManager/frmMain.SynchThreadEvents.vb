@@ -297,7 +297,7 @@ Partial Public Class frmMain
             oThreading.oThreadInfos(iindex).m_lTotDone = 0
 
             iindex = NewgetIndexOfProfileFromList(szProfile)
-            lstP.Items(iindex).SubItems(1).Text = "Invoked by scheduler :0%"
+            If iindex <> -1 Then lstP.Items(iindex).SubItems(1).Text = "Invoked by scheduler :0%"
             oSynchMutex.ReleaseMutex()
         End If
     End Sub
@@ -306,7 +306,9 @@ Partial Public Class frmMain
         Dim iProfileControlsIndex As Integer
         RemoveFromExplicitActivatedProfiles(szProfile)
         gfrm_main.setInActiveProfileIcon(GetProfileDescForName(szProfile))
+        oSynchMutex.WaitOne()
         iSynchProcess = iSynchProcess - 1
+        oSynchMutex.ReleaseMutex()
         ' Only manual runs own synch controls; Stop is disabled there and the help text is
         ' restored.
         If bFromScheduler = False Then
@@ -387,7 +389,7 @@ Partial Public Class frmMain
                 Me.DisableStopButton(szProfile)
 
                 iProfileControlsIndex = getProfileControlsIndex(szProfile)
-                arSynchControls(iProfileControlsIndex).HideHelpText(False)
+                If iProfileControlsIndex <> -1 Then arSynchControls(iProfileControlsIndex).HideHelpText(False)
 
             End If
         Else
