@@ -77,13 +77,21 @@ Partial Public Class frmMain
             Exit Function
          End If
          ' Percentage of bytes done. For example, 512 of 2048 bytes gives 25.
-         lLength = (100 * oThreading.oThreadInfos(iOperatingIndex).m_lTotDone) / oThreading.oThreadInfos(iOperatingIndex).m_lTotBytes
+         If oThreading.oThreadInfos(iOperatingIndex).m_lTotBytes = 0 Then
+            lLength = 0
+         Else
+            lLength = (100 * oThreading.oThreadInfos(iOperatingIndex).m_lTotDone) / oThreading.oThreadInfos(iOperatingIndex).m_lTotBytes
+         End If
          ' Scheduler-driven progress stops at 99, so the row never reads 100% while bytes are
          ' still arriving. For example, 2048 of 2048 bytes shows 99%.
          If lLength >= 100 Then lLength = 99
 
          ' From here on, iOperatingIndex is a row index in lstP, not an index into oThreadInfos.
          iOperatingIndex = NewgetIndexOfProfileFromList(szProfile)
+         If iOperatingIndex = -1 Then
+            oSynchMutex.ReleaseMutex()
+            Exit Function
+         End If
          ' The row and status bar are written only when the speed or comment text changed, so
          ' repeated identical reports cause no redraw. On this path the percentage in column 1 is
          ' refreshed only together with them.
@@ -117,7 +125,11 @@ Partial Public Class frmMain
                Exit Function
             End If
             ' For example, 300 of 1200 bytes gives 25, and a 200-pixel label gets a 50-pixel bar.
-            lLength = (100 * arUdtSynch(i).lTotalDone) / arUdtSynch(i).lTotalLength
+            If arUdtSynch(i).lTotalLength = 0 Then
+               lLength = 0
+            Else
+               lLength = (100 * arUdtSynch(i).lTotalDone) / arUdtSynch(i).lTotalLength
+            End If
             If lLength > 100 Then lLength = 100
             arUdtSynch(i).picProgress.Width = lLength * arUdtSynch(i).lblProgress.Width / 100
             arUdtSynch(i).lblTextProgress.Text = CStr(lLength) & "%"
@@ -674,8 +686,9 @@ Partial Public Class frmMain
       ' Check for the key's subkey name app_name.
       Try
 
-         my_key = Registry.CurrentUser.OpenSubKey(m_sRegPath, False)
-         my_key = my_key.OpenSubKey(app_name, False)
+         Dim parent_key As RegistryKey = Registry.CurrentUser.OpenSubKey(m_sRegPath, False)
+         my_key = parent_key.OpenSubKey(app_name, False)
+         parent_key.Close()
 
          If Not my_key Is Nothing Then
             my_key.Close()
@@ -718,6 +731,7 @@ Partial Public Class frmMain
          ' Both branches write app_path, so run_at_startup does not change the stored value.
          If run_at_startup Then
             my_key.SetValue(app_name, app_path)
+            my_key.Close()
          Else
             my_key.SetValue(app_name, app_path)
             my_key.Close()
@@ -747,9 +761,11 @@ Partial Public Class frmMain
          ' A missing value, the exact string "false", or a missing m_sRegPath key (which throws)
          ' all give False. Any other stored text gives True.
          If my_key.GetValue("Minimize To SysTray") Is Nothing Then
+            my_key.Close()
             Return False
          Else
             If my_key.GetValue("Minimize To SysTray") = "false" Then
+               my_key.Close()
                Return False
             Else
                my_key.Close()
@@ -839,7 +855,9 @@ Partial Public Class frmMain
             my_key = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", False)
          End If
 
-         my_key = my_key.OpenSubKey(app_name, False)
+         Dim run_key As RegistryKey = my_key
+         my_key = run_key.OpenSubKey(app_name, False)
+         run_key.Close()
 
          If Not my_key Is Nothing Then
             my_key.Close()
@@ -886,6 +904,7 @@ Partial Public Class frmMain
             If Not my_key Is Nothing Then
 
                my_key.SetValue(app_name, app_path)
+               my_key.Close()
 
 
             End If
@@ -1099,16 +1118,15 @@ Partial Public Class frmMain
                End If
             End If
          ElseIf trvProfiles.SelectedNode.Parent Is trvProfiles.Nodes(0) Then
-            AFMProfileFunctions.modProfile.BuildProfRedirectHash()
             trvProfiles.SelectedNode.Text = frmProp.m_sNewProfileName.Trim
-            'Load the file manager directly
-            ToolBar1_ButtonClick(tbFileManager, New System.Windows.Forms.ToolBarButtonClickEventArgs(tbFileManager))
             ' The trimmed names are compared case-sensitively, so editQuickConnect runs only on an
-            ' actual rename. By then the node already carries the new name and the file manager
-            ' has been opened for it.
+            ' actual rename. By then the node already carries the new name.
             If String.Compare(szProfileDesc.Trim, frmProp.m_sNewProfileName.Trim) <> 0 Then
                editQuickConnect(szProfileDesc.Trim(), frmProp.m_sNewProfileName.Trim())
             End If
+            AFMProfileFunctions.modProfile.BuildProfRedirectHash()
+            'Load the file manager directly
+            ToolBar1_ButtonClick(tbFileManager, New System.Windows.Forms.ToolBarButtonClickEventArgs(tbFileManager))
          End If
          frmProp.Dispose()
          GC.Collect()
