@@ -395,14 +395,16 @@ Partial Public Class frmMain
             If trvProfiles.SelectedNode Is Nothing Or (trvProfiles.SelectedNode Is trvProfiles.Nodes(1)) Or (trvProfiles.SelectedNode Is trvProfiles.Nodes(0)) Then
                 ShowMsgBox(AFM_Messages.CANT_SHOW_ERR_LOG_FOR_NULL_PROF, Me)
             ElseIf Me.lstProfile.SelectedItems.Count > 1 Then
-                If i_sProfileName Is Nothing Then
-                    ReDim i_sProfileName(0)
-                ElseIf i_sProfileName.Length = 1 Then
-                    ReDim Preserve i_sProfileName(1)
-                Else
-                    ReDim Preserve i_sProfileName(UBound(i_sProfileName) + 1)
-                End If
-                i_sProfileName(UBound(i_sProfileName)) = Me.trvProfiles.SelectedNode.Text
+                For Each oSelItem As ListViewItem In Me.lstProfile.SelectedItems
+                    If i_sProfileName Is Nothing Then
+                        ReDim i_sProfileName(0)
+                    ElseIf i_sProfileName.Length = 1 Then
+                        ReDim Preserve i_sProfileName(1)
+                    Else
+                        ReDim Preserve i_sProfileName(UBound(i_sProfileName) + 1)
+                    End If
+                    i_sProfileName(UBound(i_sProfileName)) = oSelItem.Text
+                Next
                 ModFnShowMultipleErrorLogs(i_sProfileName)
             Else : ModFnShowErrorLog(Me.trvProfiles.SelectedNode.Text)
             End If
@@ -622,7 +624,9 @@ Partial Public Class frmMain
             i_sProfName = _filler.SelectedTab.Title.Substring(0, _filler.SelectedTab.Title.IndexOf(" ["))
             i_sProfName = GetProfileNameForDesc(i_sProfName)
         Else
-            ' Any other tab falls back to the tree selection, so a node must be selected here.
+            ' Any other tab falls back to the tree selection. With no node selected there is no
+            ' log to save.
+            If trvProfiles.SelectedNode Is Nothing Then Exit Sub
             i_sProfName = trvProfiles.SelectedNode.Text
             i_sProfName = GetProfileNameForDesc(i_sProfName)
         End If
