@@ -204,7 +204,7 @@ Partial Public Class frmMain
     End Sub
 
     Protected Sub DefineControlColors(ByVal c As Crownwood.Magic.Docking.Content)
-        If TypeOf CObj(c) Is Form Or TypeOf CObj(c) Is Panel Then
+        If TypeOf c.Control Is Form Or TypeOf c.Control Is Panel Then
             Select Case _colorIndex
                 Case 0
                     c.Control.BackColor = SystemColors.Control
