@@ -20,6 +20,7 @@ Public Class frmMinimizedToTray
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
         ' Ok takes focus, so Enter or Space closes the notice.
         btnOk.Focus()
         btnOk.Select()
