@@ -194,7 +194,6 @@ Partial Public Class frmNewProfileWizard
                 txtHostName.Text = SetBackHostname(txtHostName.Text.Trim)
                 m_iActiveTab = SelectedPanelEnum.FTPServer
                 txtProfileDesc.Focus()
-                btnBack.Enabled = False
             Case SelectedPanelEnum.AdvOptions
                 pnlActionRules.Show()
                 m_iActiveTab = SelectedPanelEnum.ActionRules
@@ -612,6 +611,8 @@ Partial Public Class frmNewProfileWizard
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
+
+            newErr.ShowDialog()
         End Try
     End Sub
 End Class
