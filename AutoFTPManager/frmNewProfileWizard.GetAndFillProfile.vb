@@ -171,8 +171,8 @@ Partial Public Class frmNewProfileWizard
             ElseIf (iProfileType = 0) Then
 				Profile = AddQuickConnectToProfileList()
 			End If
-			' If an exception is caught, this assignment is skipped and the caller receives a
-			' default record after the error form closes.
+			' If an exception is caught, the error form is shown and the exception is rethrown, so
+			' the caller writes no record.
 			GetProfile = Profile
 		Catch excep As System.Exception
             Dim frm As New frmSendError()
@@ -185,6 +185,7 @@ Partial Public Class frmNewProfileWizard
                 .Errp = excep.Source
             End With
             frm.ShowDialog()
+            Throw
 		End Try
 		
 	End Function
@@ -251,10 +252,10 @@ Partial Public Class frmNewProfileWizard
 		Dim KeyAscii As Short
 		Try
 			KeyAscii = Asc(eventArgs.KeyChar)
-			' The check assumes the key is appended at the end of the text, whatever the caret
-			' position or selection. For example, with "6553" typed, "6" gives 65536 and is
-			' blocked. Val stops at the backspace character, so backspace never trips this check.
-			If Val(txtServerPort.Text & CStr(eventArgs.KeyChar)) > 65535 Then
+			' The key replaces the selection at the caret. For example, with "6553" typed, "6" at
+			' the end gives 65536 and is blocked. Val stops at the backspace character, so
+			' backspace never trips this check.
+			If Val(txtServerPort.Text.Remove(txtServerPort.SelectionStart, txtServerPort.SelectionLength).Insert(txtServerPort.SelectionStart, eventArgs.KeyChar)) > 65535 Then
 				eventArgs.Handled = True
 				Exit Sub
 			End If
@@ -361,7 +362,6 @@ Partial Public Class frmNewProfileWizard
 			ElseIf oProfile.m_iLfnp = 17 Then 
 				cmbLfnp.SelectedIndex = 3
 			End If
-			cmbRfnp.SelectedIndex = 0
 			cmbLfrnp.SelectedIndex = 0
 			If oProfile.m_bActive = True Then
 				cmbTransferMode.SelectedIndex = 1
@@ -435,6 +435,7 @@ Partial Public Class frmNewProfileWizard
 			If frmRemoteFolders.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
 				txtRemoteFolder.Text = frmRemoteFolders.m_sProfileRemoteFolder
 			End If
+			frmRemoteFolders.Dispose()
 			
 		Catch excep As System.Exception
             Dim frm As New frmSendError()
@@ -486,7 +487,7 @@ Partial Public Class frmNewProfileWizard
 			udtIgnoreConnParams.m_iServerPort = Val(txtServerPort.Text)
 			
 			' The copy is taken because the dialog is handed m_oIgnoreList itself, not the copy.
-			' On Cancel the copy is put back only when it holds at least one item. Items are read
+			' On Cancel the copy is put back whenever the form had a list. Items are read
 			' with 1-based indexes.
 			oIgnoreListCopy = New cIgnoreList
 			If Not m_oIgnoreList Is Nothing Then
@@ -510,7 +511,7 @@ Partial Public Class frmNewProfileWizard
 				End If
 			Else
 				If Not oIgnoreListCopy Is Nothing Then
-					If oIgnoreListCopy.Count > 0 Then
+					If Not m_oIgnoreList Is Nothing Then
 						m_oIgnoreList = oIgnoreListCopy
 					End If
 				End If
@@ -609,11 +610,10 @@ Partial Public Class frmNewProfileWizard
 					txtIncludeList.Text = Str(m_oIncludeList.Count) & " items"
 				End If
 			Else
-				' The saved copy is restored only when the list is not Nothing and the copy has
-				' items. An include list that was empty before the dialog keeps the dialog's
-				' object on Cancel.
+				' The saved copy is restored whenever the list is not Nothing, so an include list
+				' that was empty before the dialog is empty again on Cancel.
 				If Not m_oIncludeList Is Nothing Then
-					If oIncludeListCopy.Count > 0 Then m_oIncludeList = oIncludeListCopy
+					m_oIncludeList = oIncludeListCopy
 				End If
 			End If
 			frInclude.Dispose()
