@@ -148,6 +148,11 @@ Partial Public Class frmNewProfileWizard
 					If Not objFTP Is Nothing Then
 						objFTP.FTPDisconnect()
 					End If
+				Catch ex As Exception
+					If Not objFTP Is Nothing Then
+						objFTP.FTPDisconnect()
+					End If
+					Throw
 				End Try
 			Else
 				txtRemoteFolder.Text = oProfileRec.m_sRemoteFolder
@@ -472,6 +477,8 @@ Partial Public Class frmNewProfileWizard
 			End If
 
 		Catch ex As Exception
+			Me.Cursor = Cursors.Default
+			ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.AFM_Warning_Connectionerror, ex.Message, Me)
 		End Try
 	End Sub
 
