@@ -11,7 +11,7 @@ Partial Public Class frmProfileNewWizard
 
     ''' <summary>
     ''' Builds a profile record from the controls. Any exception is reported through frmSendError
-    ''' instead of being passed to the caller.
+    ''' and then passed to the caller.
     ''' </summary>
     Private Function GetProfile() As udtProfileRec
         Try
@@ -54,9 +54,9 @@ Partial Public Class frmProfileNewWizard
             'UPGRADE_WARNING: Change of Text has a new behavior.
             rec.m_iOperTimeout = ModFunction.GetSecondsFromTime(dtSerTimeout.Text)
             ' CShort accepts only -32768 to 32767. The key filter on this box has no upper bound,
-            ' so typing 40000 raises an OverflowException here. The Catch then reports the error,
-            ' and GetProfile is left unassigned, so the caller gets the type's default value. The
-            ' same applies to login retries on the next line.
+            ' so typing 40000 raises an OverflowException here. The Catch then reports the error
+            ' and rethrows it, so the caller writes no record. The same applies to login retries
+            ' on the next line.
             rec.m_iDataTimeout = CShort(Val(Trim(txtDataTimeout.Text)))
             rec.m_iLoginRetries = CShort(Val(Trim(txtLoginRetries.Text)))
 
@@ -258,6 +258,7 @@ Partial Public Class frmProfileNewWizard
                 .Errp = ex.Source
             End With
             frmError.ShowDialog()
+            Throw
         End Try
     End Function
 
@@ -265,10 +266,10 @@ Partial Public Class frmProfileNewWizard
         Try
             Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
 
-            ' The typed key is appended to the end of the current text before testing. For
-            ' example, "6553" plus "6" reads as 65536 and is dropped. This test runs before the
+            ' The typed key replaces the selection at the caret before testing. For example,
+            ' "6553" plus "6" at the end reads as 65536 and is dropped. This test runs before the
             ' digit filter, so a non-digit key is judged on the existing text alone.
-            If Val(txtServerPort.Text & eventArgs.KeyChar) > 65535 Then
+            If Val(txtServerPort.Text.Remove(txtServerPort.SelectionStart, txtServerPort.SelectionLength).Insert(txtServerPort.SelectionStart, eventArgs.KeyChar)) > 65535 Then
                 eventArgs.Handled = True
                 Exit Sub
             End If
@@ -580,6 +581,8 @@ Partial Public Class frmProfileNewWizard
                 ' removal happen later, in GetProfile.
                 txtRemoteFolder.Text = oRemoteFolder.m_sProfileRemoteFolder
             End If
+
+            oRemoteFolder.Dispose()
 
         Catch ex As Exception
             Dim frmError As New frmSendError
