@@ -130,13 +130,14 @@ Partial Friend Class frmProfileWizard
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
+            osenderror.ShowDialog()
         End Try
 
     End Sub
 	
 	''' <summary>
 	''' Builds the profile record from the controls. If an exception occurs, the error is reported
-	''' and the record's default value is returned.
+	''' and the exception is rethrown.
 	''' </summary>
 	Private Function GetProfile() As AFMProfileFunctions.modProfile.udtProfileRec 'Get the user content of the profile
 		
@@ -351,6 +352,7 @@ Partial Friend Class frmProfileWizard
             End With
 
             sendError.ShowDialog()
+            Throw
         End Try
 		
 	End Function
@@ -626,10 +628,10 @@ Partial Friend Class frmProfileWizard
         Dim serverPort As String
         Try
             KeyAscii = Asc(eventArgs.KeyChar)
-            ' The typed character is appended before checking, so "6553" followed by "6" gives
-            ' 65536 and the key is dropped. Backspace adds no digit to the Val result, so it
-            ' always passes this test.
-            If Val(txtServerPort.Text & eventArgs.KeyChar) > 65535 Then
+            ' The typed character replaces the selection at the caret before checking, so "6553"
+            ' followed by "6" at the end gives 65536 and the key is dropped. Backspace adds no
+            ' digit to the Val result, so it always passes this test.
+            If Val(txtServerPort.Text.Remove(txtServerPort.SelectionStart, txtServerPort.SelectionLength).Insert(txtServerPort.SelectionStart, eventArgs.KeyChar)) > 65535 Then
                 eventArgs.Handled = True
                 Exit Sub
             End If
