@@ -545,6 +545,7 @@ Partial Friend Class frmProfileWizard
                 ' The folder field changes only when the browse dialog closes with OK.
                 txtRemoteFolder.Text = frmRemote.m_sProfileRemoteFolder
             End If
+            frmRemote.Dispose()
         Catch ex As Exception
             Dim frmBug As New frmSendError
             With frmBug
