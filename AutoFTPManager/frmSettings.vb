@@ -55,6 +55,7 @@ Public Class frmSettings
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         InitialiseControls()
         AFMProfileFunctions.modProfile.SetHelpString(Me, "ConfiguringInternetConnection.htm")
+        MyBase.OnLoad(e)
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
@@ -140,6 +141,7 @@ Public Class frmSettings
                 txtLoginPassword.Enabled = False
                 txtLoginName.BackColor = System.Drawing.SystemColors.InactiveBorder
                 txtLoginPassword.BackColor = System.Drawing.SystemColors.InactiveBorder
+                If chkAuthenticate.Checked Then chkAuthenticate_CheckStateChanged(chkAuthenticate, New System.EventArgs())
                 pnlConnectionType.Show()
             End If
 
@@ -293,7 +295,16 @@ Public Class frmSettings
         Catch ex As System.IO.FileNotFoundException
             ShowMsgBox(AFM_Message.AFM_Messages.AFM_NO_DIALUP, Me)
         Catch ex As Exception
-
+            Dim objErrorHandler As New frmSendError
+            With objErrorHandler
+                .FormNameForBug = Me.Name
+                .SubroutineNameForBug = "FillDialUpCombo"
+                .ErrDescriptionForBug = ex.Message
+                .Errn = -1 '(-1)
+                .ErrStacktrace = ex.StackTrace
+                .Errp = ex.Source
+            End With
+            objErrorHandler.ShowDialog()
         End Try
     End Sub
 
