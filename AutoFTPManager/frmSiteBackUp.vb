@@ -92,7 +92,7 @@ Public Class frmSiteBackUp
     End Sub
     Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
 
-        Me.Close()
+        MyBase.OnClosing(e)
 
     End Sub
 
