@@ -434,6 +434,7 @@ Friend Class frmTaskScheduler
             Dim szbuf As String
 
             szFinalString = GatherInput(m_iTaskNumber)
+            If szFinalString Is Nothing Then Exit Sub
             iFnumLocal = FreeFile()
 
 
@@ -534,7 +535,9 @@ Friend Class frmTaskScheduler
             Dim szbuf As String
 
             ' New tasks always carry NOTINVOKED as their last field.
-            szFinalString = GatherInput(0) & "?" & Trim(Str(SchedulerStates.NOTINVOKED))
+            szFinalString = GatherInput(0)
+            If szFinalString Is Nothing Then Exit Sub
+            szFinalString = szFinalString & "?" & Trim(Str(SchedulerStates.NOTINVOKED))
             CheckSchedulerFileForChange()
 
             iFnumLocal = FreeFile()
@@ -695,7 +698,7 @@ Friend Class frmTaskScheduler
                     ' The stored Once date is read as month/day/year: part 2 is the year, part 0
                     ' the month and part 1 the day.
                     dtpOnce.Value = New Date(CInt(rowvalues(5).Split(CType("/", Char()))(2)), CInt(rowvalues(5).Split(CType("/", Char()))(0)), CInt(rowvalues(5).Split(CType("/", Char()))(1)))
-                    iDayIndex = Val(temparray(0)) - 1
+                    iDayIndex = Val(temparray(1)) - 1
 
                     temparray = Split(rowvalues(6), ":")
                     ' The string is parsed into the picker's Value as a Windows picker parses its
@@ -752,7 +755,7 @@ Friend Class frmTaskScheduler
                         iDate = iDate + 1
                     Loop
                     cmbMonthly.SelectedIndex = Val(rowvalues(5)) - 1
-                    iDayIndex = CShort(temparray(5))
+                    iDayIndex = CShort(temparray(5)) - 1
 
                 Case 6 'yearly
                     frYearly.Visible = True
@@ -853,6 +856,7 @@ Friend Class frmTaskScheduler
                 Me.cmbProfiles.Visible = True
                 Me.cmbBackupLabels.Visible = False
                 Me.cmbOperation.SelectedIndex = 0
+                Me.cmbProfiles.Items.Clear()
                 szProfileDescriptions = GetProfileDescList()
                 For iLoop = 1 To UBound(szProfileDescriptions)
                     If isQuickConnectProfile(szProfileDescriptions(iLoop)) = False Then
@@ -1156,6 +1160,7 @@ Friend Class frmTaskScheduler
                 ' When modifying, a day that is already selected means InitialiseControls filled
                 ' the list, so it is not filled again.
                 If Me.m_bIsModify = False Or (Me.cmbMonthly.SelectedIndex = -1) Then
+                    Me.cmbMonthly.Items.Clear()
                     indx = 1
 
                     Do While indx <= 28
@@ -1652,6 +1657,7 @@ Friend Class frmTaskScheduler
                 Dim iDialogResult As System.Windows.Forms.DialogResult
                 objConflictTaskListForm.Owner = CType(Me, System.Windows.Forms.Form)
                 iDialogResult = objConflictTaskListForm.ShowDialog(CType(Me, System.Windows.Forms.IWin32Window))
+                objConflictTaskListForm.Dispose()
                 ' Yes continues the save, No closes this dialog as cancelled, and Cancel returns
                 ' to it. Any other result counts as no conflict.
                 If iDialogResult = System.Windows.Forms.DialogResult.Yes Then
