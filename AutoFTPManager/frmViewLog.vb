@@ -45,7 +45,7 @@ Partial Public Class frmViewLog
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         SetHelpString(Me, "WhatAreErrorLogs.htm")
-
+        MyBase.OnLoad(e)
     End Sub
 
     ''' <summary>
