@@ -40,8 +40,8 @@ Public Class frmabout
     Private Sub btnsupport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnsupport.Click
         Dim sSupportMail As String
         sSupportMail = "explorer " & Chr(34) & "http://www.talnevel.com/email_technical_support.aspx" & Chr(34)
-        ' Passing True for Wait blocks this form until the launched explorer process exits.
-        Shell(sSupportMail, AppWinStyle.MaximizedFocus, True)
+        ' Passing False for Wait returns at once, leaving this form usable while explorer runs.
+        Shell(sSupportMail, AppWinStyle.MaximizedFocus, False)
 
     End Sub
 
