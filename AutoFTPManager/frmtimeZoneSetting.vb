@@ -61,6 +61,7 @@ Public Class frmtimeZoneSetting
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         'set the icon
         Me.Icon = gfrm_main.Icon
+        MyBase.OnLoad(e)
     End Sub
 
     Private Sub optmanually_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optmanually.CheckedChanged
