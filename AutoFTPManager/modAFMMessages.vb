@@ -77,13 +77,14 @@ Public Module modAFMMessages
     ''' This gives the caller no result, unlike the other helpers here.
     ''' </summary>
     Sub ShowCustomMsgBox(ByVal MsgID As AFMCustomMessages, ByRef oWin32Window As System.Windows.Forms.IWin32Window)
-        Dim frm As New frmAutoSizeMessage(MsgID, oWin32Window)
+        Using frm As New frmAutoSizeMessage(MsgID, oWin32Window)
 
         ' The form itself decides whether this message is shown. When it declines, the call
         ' returns without showing anything.
         If frm.ShouldShowMessage() Then
             frm.ShowDialog(oWin32Window)
         End If
+        End Using
     End Sub
 
     ''' <summary>
