@@ -44,6 +44,7 @@ Public Module modBackupDeclaration
     ''' Declares no return type and returns no value, so callers always get Nothing.
     ''' </summary>
     Function modDeleteBackupEntries(ByVal szProfileName As String)
+        Dim bRewriting As Boolean = False
         Try
             Dim arBackupInfo() As structBackupInfo
             Dim objRdrWrtr As New clsBackupFileHandling
@@ -85,6 +86,7 @@ Public Module modBackupDeclaration
             End If
             ' All records have been read and the reader closed before the file is removed, because
             ' the kept records are written back to the same file name.
+            bRewriting = True
             If File.Exists(Application.StartupPath & "\" & "backupinfo.bkf") Then
                 File.Delete(Application.StartupPath & "\" & "backupinfo.bkf")
             End If
@@ -95,9 +97,11 @@ Public Module modBackupDeclaration
             Next
             objRdrWrtr.closeBackupFile()
         Catch ex As Exception
-            ' I/O-type failures are ignored without any message. Anything else opens the error
-            ' report form.
+            ' I/O-type failures are ignored without any message, except while the kept records
+            ' are being written back, when they are passed on to the caller. Anything else opens
+            ' the error report form.
             If IsGenIOException(ex) = True Then
+                If bRewriting Then Throw
             Else
                 Dim frmBug As New frmSendError
                 With frmBug
