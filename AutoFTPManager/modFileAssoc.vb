@@ -17,6 +17,7 @@ Module modFileAssoc
     Public g_sFileAssocFileName As String
     Public g_iAssocRecNumber As Integer
     Public Const UNIX_DEFAULT As Short = 0
+    Private ReadOnly m_oAssocLock As New Object
 
     ''' <summary>
     ''' One rule. In a stored record m_sExtensions is a comma-separated list of patterns such as
@@ -62,7 +63,7 @@ Module modFileAssoc
             ' The repair pass runs first so the count read below matches the lines on disk. Its
             ' result is not checked here, so the add goes ahead even after a repair.
             CheckAssociationFileForChange()
-            Monitor.Enter(AssocAsyncFile)
+            Monitor.Enter(m_oAssocLock)
             iFileNumber = FreeFile()
             bFileOpened = False
             ' Retries with no limit while the open throws IOException; any other exception goes to
@@ -120,7 +121,7 @@ Module modFileAssoc
             End If
             AssocAsyncFile.PrintLine(CryptString(sBuffer, True))
             AssocAsyncFile.Close()
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
             AddFileAssoc = True
 
         Catch ThreadEx As Threading.ThreadAbortException
@@ -129,13 +130,13 @@ Module modFileAssoc
             If AssocAsyncFile IsNot Nothing Then
                 AssocAsyncFile.Close()
             End If
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
         Catch ex As Exception
             If AssocAsyncFile IsNot Nothing Then
                 AssocAsyncFile.Close()
             End If
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
             ' Other failures are reported through frmSendError, and the function then returns its
             ' default value.
@@ -174,7 +175,7 @@ Module modFileAssoc
                 DeleteFileAssoc = False
                 Exit Function
             End If
-            Monitor.Enter(AssocAsyncFile)
+            Monitor.Enter(m_oAssocLock)
             bFileOpened = False
             Do While bFileOpened = False
                 Try
@@ -227,7 +228,7 @@ Module modFileAssoc
                 AssocAsyncFile.PrintLine(CryptString(sAssocFileData(iCurRecord), True))
             Next
             AssocAsyncFile.Close()
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
             DeleteFileAssoc = True
 
@@ -235,13 +236,13 @@ Module modFileAssoc
             If AssocAsyncFile IsNot Nothing Then
                 AssocAsyncFile.Close()
             End If
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
         Catch ex As Exception
             If AssocAsyncFile IsNot Nothing Then
                 AssocAsyncFile.Close()
             End If
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
             Dim fNewErr As New frmSendError
             With fNewErr
@@ -360,7 +361,7 @@ Module modFileAssoc
                 Exit Function
             End If
 
-            Monitor.Enter(AssocAsyncFile)
+            Monitor.Enter(m_oAssocLock)
             bFileOpened = False
             Do While bFileOpened = False
                 Try
@@ -401,11 +402,11 @@ Module modFileAssoc
             Next
 
             If FileAssocRec.m_bEnabled = True Then
-                sBuffer = Trim(Str(iAssocRecNumber - 1)) & "?" & FileAssocRec.m_sAssocName & "?" & FileAssocRec.m_sExtensions & _
+                sBuffer = Trim(Str(iAssocRecNumber)) & "?" & FileAssocRec.m_sAssocName & "?" & FileAssocRec.m_sExtensions & _
                                                        "?1?" & Trim(Str(FileAssocRec.m_iTransferType)) & "?" & Trim(Str(FileAssocRec.m_iPriority)) & _
                                                        "?" & Trim(Str(FileAssocRec.m_iUnixPermissions))
             Else
-                sBuffer = Trim(Str(iAssocRecNumber - 1)) & "?" & FileAssocRec.m_sAssocName & "?" & FileAssocRec.m_sExtensions & _
+                sBuffer = Trim(Str(iAssocRecNumber)) & "?" & FileAssocRec.m_sAssocName & "?" & FileAssocRec.m_sExtensions & _
                                                        "?0?" & Trim(Str(FileAssocRec.m_iTransferType)) & "?" & Trim(Str(FileAssocRec.m_iPriority)) & _
                                                        "?" & Trim(Str(FileAssocRec.m_iUnixPermissions))
             End If
@@ -416,7 +417,7 @@ Module modFileAssoc
                 AssocAsyncFile.PrintLine(CryptString(sAssocFileData(iLoop), True))
             Next
             AssocAsyncFile.Close()
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
             ModifyFileAssoc = True
 
@@ -424,13 +425,13 @@ Module modFileAssoc
             If AssocAsyncFile IsNot Nothing Then
                 AssocAsyncFile.Close()
             End If
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
         Catch ex As Exception
             If AssocAsyncFile IsNot Nothing Then
                 AssocAsyncFile.Close()
             End If
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
             Dim fNewErr As New frmSendError
             With fNewErr
@@ -563,7 +564,7 @@ Module modFileAssoc
                 SetDefaultAssociations()
                 CheckAssociationFileForChange = True
             End If
-            Monitor.Enter(AssocAsyncFile)
+            Monitor.Enter(m_oAssocLock)
 
             bFileOpened = False
             Do While bFileOpened = False
@@ -810,19 +811,19 @@ Module modFileAssoc
 
             AssocAsyncFile.Close()
 
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
         Catch ThreadEx As Threading.ThreadAbortException
             If AssocAsyncFile IsNot Nothing Then
                 AssocAsyncFile.Close()
             End If
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
 
         Catch ex As Exception
             If AssocAsyncFile IsNot Nothing Then
                 AssocAsyncFile.Close()
             End If
-            Monitor.Exit(AssocAsyncFile)
+            Monitor.Exit(m_oAssocLock)
             ' An ObjectDisposedException ends the call silently, without the error form, and the
             ' result stays False.
             If ex.GetType().Equals(GetType(System.ObjectDisposedException)) Then
