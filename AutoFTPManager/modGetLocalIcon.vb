@@ -55,7 +55,7 @@ Module modGetLocalIcon
 
     Private filedescr As SHFILEINFO
 
-    Public Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As Integer) As Integer
+    Public Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Integer
 
     Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hWnd As Long, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
 
@@ -90,7 +90,11 @@ Module modGetLocalIcon
             ' zero hIcon ends in Nothing.
             Dim uflags As Integer = 257 'just small icon.. az ikon ba van állítva basic icon or large
             SHGetFileInfo(szFilename, 0, fileinfo, cbFileinfo, uFlags)
-            Return Icon.FromHandle(fileinfo.hIcon)
+            Try
+                Return CType(Icon.FromHandle(fileinfo.hIcon).Clone(), Icon)
+            Finally
+                DestroyIcon(fileinfo.hIcon)
+            End Try
         Catch ex As Exception
             Return Nothing
         End Try
@@ -106,7 +110,11 @@ Module modGetLocalIcon
                 uflags = SHGFI.ICON
             End If
             SHGetFileInfo(szFile, 0, fileinfo, cbFileinfo, uFlags)
-            Return Icon.FromHandle(fileinfo.hIcon)
+            Try
+                Return CType(Icon.FromHandle(fileinfo.hIcon).Clone(), Icon)
+            Finally
+                DestroyIcon(fileinfo.hIcon)
+            End Try
         Catch ex As Exception
             Return Nothing
         End Try
@@ -129,7 +137,11 @@ Module modGetLocalIcon
             ' USEFILEATTRIBUTES with attributes 0 makes the shell answer without opening the path,
             ' so no file needs to exist.
             SHGetFileInfo("", 0, fileinfo, cbFileinfo, uFlags Or SHGFI.USEFILEATTRIBUTES)
-            Return Icon.FromHandle(fileinfo.hIcon)
+            Try
+                Return CType(Icon.FromHandle(fileinfo.hIcon).Clone(), Icon)
+            Finally
+                DestroyIcon(fileinfo.hIcon)
+            End Try
         Catch ex As Exception
             Return Nothing
         End Try
