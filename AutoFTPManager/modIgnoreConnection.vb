@@ -20,7 +20,7 @@ Public Module modIgnoreConnection
 		Dim m_bActive As Boolean
 		
 		
-		Protected Overrides Sub Finalize()
+		Private Sub ClearStrings()
 			m_sProfileName = Nothing
 			m_sHostName = Nothing
 			m_sUserName = Nothing
