@@ -25,6 +25,6 @@ Friend Module modLocalPropertyPage
 	Public Const SEE_MASK_CLASSNAME As Integer = &H1
 	Public Const SEE_MASK_DOENVSUBST As Integer = 512
 	
-	Declare Function ShellExecuteEx Lib "shell32" (ByRef SEI As SHELLEXECUTEINFO) As Long
+	Declare Function ShellExecuteEx Lib "shell32" (ByRef SEI As SHELLEXECUTEINFO) As Integer
 End Module
 End Namespace
