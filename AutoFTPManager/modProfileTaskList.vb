@@ -27,6 +27,7 @@ Module modProfileTaskList
             Dim SplitStr() As String
 
             Dim objProf As New clsProfileConflict
+            Erase objProfiles
 
             ' Keeps retrying the open for as long as it throws IOException; only a successful open
             ' leaves this loop.
@@ -153,6 +154,7 @@ Module modProfileTaskList
         sInputString = CryptString(objTaskFile.ReadLine, False)
 
 
+        Try
         Do Until objTaskFile.EOF()
             ' Input number of tasks.
             sInputString = CryptString(objTaskFile.ReadLine, False)
@@ -219,7 +221,9 @@ Module modProfileTaskList
             End If
         Loop
 
-        objTaskFile.Close()
+        Finally
+            objTaskFile.Close()
+        End Try
         ' Nothing is returned when no task was kept.
         Return arrTasks
 
