@@ -21,6 +21,7 @@ Module modProgress
 		Dim iWidth As Integer = CInt((lst.Columns(1).Width - tmp.Font.SizeInPoints * 4) * x / 100) - 1
 		' x = 100 still draws (width area - 1); only values above 100 reach this return.
 		If iWidth >= CInt(lst.Columns(1).Width - tmp.Font.SizeInPoints * 4) Then
+			g.Dispose()
 			Return -1
 		End If
         g.CompositingMode = System.Drawing.Drawing2D.CompositingMode.SourceCopy
@@ -28,10 +29,11 @@ Module modProgress
 		g.FillRectangle(Brushes.White, prgRect)
 		g.FillRectangle(Brushes.Blue, prgRect)
 		' Blanks the text area first so the new percentage does not overlap the old one.
-		g.FillRectangle(Brushes.White, CInt(lst.Columns(0).Width + lst.Columns(1).Width - (tmp.Font.SizeInPoints * 4)), lstItem.Bounds.Top - 2, CInt(tmp.Font.SizeInPoints * 4), lstItem.Bounds.Top - 2)
+		g.FillRectangle(Brushes.White, CInt(lst.Columns(0).Width + lst.Columns(1).Width - (tmp.Font.SizeInPoints * 4)), lstItem.Bounds.Top - 2, CInt(tmp.Font.SizeInPoints * 4), lstItem.Bounds.Height)
 
 		g.DrawString(CStr(x) + "%", System.Windows.Forms.SystemInformation.MenuFont, Brushes.Black, (lst.Columns(0).Width + lst.Columns(1).Width) - tmp.Font.SizeInPoints * 4, CSng(lstItem.Bounds.Top - 2))
 
+		g.Dispose()
 		Return 1
 	End Function
 End Module
