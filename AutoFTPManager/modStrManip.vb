@@ -69,7 +69,7 @@ Namespace AutoFTPManager
         Declare Function RemoveMenu Lib "user32" _
             (ByVal hMenu As IntPtr, _
             ByVal nPosition As Integer, _
-            ByVal wFlags As Int64) As IntPtr
+            ByVal wFlags As Integer) As IntPtr
 
         Declare Function GetSystemMenu Lib "user32" _
             (ByVal hWnd As IntPtr, _
@@ -84,14 +84,14 @@ Namespace AutoFTPManager
 
         Declare Function ShellExecute Lib "shell32.dll" _
             Alias "ShellExecuteA" _
-        (ByVal hwnd As Int64, _
+        (ByVal hwnd As IntPtr, _
        ByVal lpOperation As String, _
        ByVal lpFile As String, _
        ByVal lpParameters As String, _
        ByVal lpDirectory As String, _
-       ByVal nShowCmd As Int64) As Int64
+       ByVal nShowCmd As Integer) As Int64
 
-        Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal hProcess As IntPtr, ByVal dwMinimumWorkingSetSize As Int32, ByVal dwMaximumWorkingSetSize As Int32) As Int32
+        Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal hProcess As IntPtr, ByVal dwMinimumWorkingSetSize As IntPtr, ByVal dwMaximumWorkingSetSize As IntPtr) As Int32
 
         Declare Function OpenWithDialog Lib "shell32.dll" _
        Alias "OpenAs_RunDLL" (ByVal hWndOwner As IntPtr, _
@@ -129,7 +129,7 @@ Namespace AutoFTPManager
         Public Function SaveMemory() As Integer
             ' Passing -1 for both sizes asks Windows to trim the working set. Pages come back on
             ' demand, and a nonzero return means success.
-            Return SetProcessWorkingSetSize(System.Diagnostics.Process.GetCurrentProcess.Handle, -1, -1)
+            Return SetProcessWorkingSetSize(System.Diagnostics.Process.GetCurrentProcess.Handle, New IntPtr(-1), New IntPtr(-1))
         End Function
 
 
@@ -168,12 +168,14 @@ Namespace AutoFTPManager
                 Else
                     lblDestination.Text = lblDestination.Text & _
                            strPrevGroup & "..."
+                    g.Dispose()
                     Exit Sub
 
                 End If
             Next c
             ' Reached only when the whole text fits, so no ellipsis is added.
             lblDestination.Text = lblDestination.Text & strChar
+            g.Dispose()
         End Sub
 
         '' Wraps the given string (source) in the label (destination)
@@ -204,10 +206,12 @@ Namespace AutoFTPManager
                 Else
                     lblDestination.Text = lblDestination.Text & _
                            strPrevGroup & "..."
+                    g.Dispose()
                     Exit Sub
                 End If
             Next i
             lblDestination.Text = lblDestination.Text & strChar
+            g.Dispose()
         End Sub
 
         '' Sets the text of the label and grows its height by the number of lines the text needs
@@ -220,6 +224,7 @@ Namespace AutoFTPManager
             Dim tmplbl As Label
             tmplbl = New Label
             tmplbl.Width = lblDestination.Width
+            tmplbl.Font = lblDestination.Font
             g = tmplbl.CreateGraphics()
             newline = 0
             ' Counts wraps by measuring the text a character at a time on a hidden label of the
@@ -244,6 +249,8 @@ Namespace AutoFTPManager
                 End If
             Next
             lblDestination.Text = txtSource
+            g.Dispose()
+            tmplbl.Dispose()
 
             ' Height grows by one original height per wrap, e.g. height 13 with 2 wraps gives 13 +
             ' 26 = 39. The label is assumed to start one line high.
@@ -276,6 +283,8 @@ Namespace AutoFTPManager
                 ' an FtpException.
                 If ex.GetType.Equals(GetType(IO.FileNotFoundException)) Then
                     Throw New FtpException(modFTPDecl.FTPErrors.E_FILE_NOT_FOUND, "One or more temporary file required is missing")
+                Else
+                    Throw
                 End If
             End Try
         End Function
