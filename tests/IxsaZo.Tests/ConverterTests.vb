@@ -59,8 +59,8 @@ Public Class BackupConverterTests
 
         Call New IxsaZo.CBackupconverter().convertbackupfile(sBkf, sTasks)
 
-        ' A file record carries no overwrite line: the next label is read in its place and kept.
-        Assert.Equal(LocalFile.Concat(LocalFolder).ToArray(), File.ReadAllLines(sBkf))
+        ' A file record without an overwrite line is written back with one, as every record has.
+        Assert.Equal(LocalFile.Concat({"False"}).Concat(LocalFolder).ToArray(), File.ReadAllLines(sBkf))
         Assert.Equal({"2", "1?A?2?1?1?x?y?0", "2?p1?1?1?2?x?y?0"}, ReadEncrypted(sTasks))
     End Sub
 End Class
