@@ -62,6 +62,12 @@ Public Class BackupConverterTests
         ' A file record without an overwrite line is written back with one, as every record has.
         Assert.Equal(LocalFile.Concat({"False"}).Concat(LocalFolder).ToArray(), File.ReadAllLines(sBkf))
         Assert.Equal({"2", "1?A?2?1?1?x?y?0", "2?p1?1?1?2?x?y?0"}, ReadEncrypted(sTasks))
+
+        ' When every task belongs to a dropped backup, the task file keeps its count line.
+        File.WriteAllLines(sBkf, Remote)
+        WriteEncrypted(sTasks, "1", "1?B?2?1?1?x?y?0")
+        Call New IxsaZo.CBackupconverter().convertbackupfile(sBkf, sTasks)
+        Assert.Equal({"0"}, ReadEncrypted(sTasks))
     End Sub
 End Class
 
@@ -75,6 +81,14 @@ Public Class ScheduledTaskTests
         Assert.Equal({"2", "1?p1?1?1?1?x?y?0", "2?p2?3?1?1?x?y?0"}, ReadEncrypted(sTasks))
         oTasks.RemoveTasksForCleanup(sTasks)
         Assert.Equal({"1", "1?p1?1?1?1?x?y?0"}, ReadEncrypted(sTasks))
+
+        ' When no task is left, the file keeps its count line.
+        WriteEncrypted(sTasks, "1", "1?<ALL>?1?1?1?x?y?0")
+        oTasks.ConvertTaskFile(sTasks)
+        Assert.Equal({"0"}, ReadEncrypted(sTasks))
+        WriteEncrypted(sTasks, "1", "1?p2?3?1?1?x?y?0")
+        oTasks.RemoveTasksForCleanup(sTasks)
+        Assert.Equal({"0"}, ReadEncrypted(sTasks))
     End Sub
 
     <Fact>
