@@ -33,6 +33,7 @@ public class EventsTests
 
         events.GetStatus -= status;
         Assert.Equal(0, component.AdvisedCount);
+        events.GetStatus -= status;
         component.Raise(sink => sink.GetStatus(4, 10));
         Assert.Single(got);
     }
