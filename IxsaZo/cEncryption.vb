@@ -13,11 +13,11 @@ Public Class cEncryption
 		If myCryptoService.LegalKeySizes.Length > 0 Then
 			'Key sizes are in bits.
 			Dim lessSize As Integer = 0, moreSize As Integer = myCryptoService.LegalKeySizes(0).MinSize
-			While (key.Length * 8 > moreSize)
+			While (key.Length * 8 > moreSize) AndAlso moreSize < myCryptoService.LegalKeySizes(0).MaxSize
 				lessSize = moreSize
 				moreSize += myCryptoService.LegalKeySizes(0).SkipSize
 			End While
-			sTemp = key.PadRight(moreSize \ 8, " "c)
+			sTemp = key.PadRight(moreSize \ 8, " "c).Substring(0, moreSize \ 8)
 
 		Else
 			sTemp = key
@@ -47,7 +47,9 @@ Public Class cEncryption
 			Dim key As Byte() = GetLegalKey(vKey)
 			'Set the algorithm key and IV
 			myCryptoService.Key = key
-			myCryptoService.IV = key
+			Dim IV(myCryptoService.BlockSize \ 8 - 1) As Byte
+			Array.Copy(key, IV, IV.Length)
+			myCryptoService.IV = IV
 			Dim tempInt As Integer
 
 			'now loop through memory stream and transform the data sent to it by cryptostream
@@ -99,7 +101,9 @@ Public Class cEncryption
 			'Create a key.
 			Dim key As Byte() = GetLegalKey(vkey)
 			myCryptoService.Key = key
-			myCryptoService.IV = key
+			Dim IV(myCryptoService.BlockSize \ 8 - 1) As Byte
+			Array.Copy(key, IV, IV.Length)
+			myCryptoService.IV = IV
 			'"CreateDecryptor()" will determine what algorithm and key to test based on 
 			'the supplied parameters.  
 
