@@ -124,6 +124,10 @@ Public Class FileManagerTests
             Assert.False(Directory.Exists(Path.Combine(sLocal, "lsub")))
             Assert.Equal({"b.txt"}, H.Names(H.LocalList(oFM)))
 
+            ' A link in a deleted folder goes itself; the folder it points to stays.
+            Dim sKeep As String = ProgramHost.FtpRoot & ProgramHost.RemoteFolder("jkeep")
+            File.WriteAllText(Path.Combine(sKeep, "k.txt"), "keep")
+            Process.Start("ln", "-s /jkeep """ & Path.Combine(sRemote, "rsub", "jlink") & """").WaitForExit()
             H.SelectItems(oFM, H.RemoteList(oFM), "r.txt", "rsub")
             H.AnswerMessage("btnYes")
             H.Key(oFM, H.RemoteList(oFM), Keys.Delete)
@@ -132,6 +136,8 @@ Public Class FileManagerTests
             Assert.False(File.Exists(Path.Combine(sRemote, "r.txt")))
             Assert.False(Directory.Exists(Path.Combine(sRemote, "rsub")))
             Assert.Equal({"s.txt"}, H.Names(H.RemoteList(oFM)))
+            Assert.Equal("keep", File.ReadAllText(Path.Combine(sKeep, "k.txt")))
+            Directory.Delete(sKeep, True)
             Assert.Equal("", ProgramHost.TakeErrors())
         Finally
             H.Close(oFM)
@@ -630,6 +636,17 @@ Public Class FileManagerTests
             Assert.Equal("old a|old b", Remote())
             Dim sBeside As String = Directory.GetFiles(sRemote, "a*.txt").Single(Function(x) Path.GetFileName(x) <> "a.txt")
             Assert.Equal("local a", File.ReadAllText(sBeside))
+            ' Resume answers for its own file only: the next file's answer, Skip, is kept to.
+            File.WriteAllText(Path.Combine(sLocal, "r.txt"), "remote")
+            File.WriteAllText(Path.Combine(sLocal, "s.txt"), "local")
+            For i As Integer = 1 To 2
+                ProgramHost.WhenShown(Of frmOverWriteFile)(Sub(f) H.Click(f, If(f.lblFileName.Text.Trim("'"c) = "r.txt", "btnResume", "btnNo")))
+            Next
+            H.SelectItems(oFM, oRemote, "r.txt", "s.txt")
+            H.ToolBar("tbDownload")
+            ProgramHost.WaitAnswered()
+            H.WaitTransfer(oFM)
+            Assert.Equal("remote r|local", File.ReadAllText(Path.Combine(sLocal, "r.txt")) & "|" & File.ReadAllText(Path.Combine(sLocal, "s.txt")))
 
             Directory.CreateDirectory(Path.Combine(sLocal, "rsub"))
             For Each sButton As String In {"btnNo", "btnYes"}
