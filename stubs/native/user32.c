@@ -11,7 +11,9 @@
  *   SetForegroundWindow          - Mono itself activates the owner when a modal dialog closes,
  *                                  which is when the program calls it: TRUE,
  *   GetDesktopWindow, GetDC, ReleaseDC - a token desktop window and screen device context, whose
- *                                  only use is the stand-in GetDeviceCaps (gdi32.c). */
+ *                                  only use is the stand-in GetDeviceCaps (gdi32.c),
+ *   DestroyIcon                  - an icon handle of the stand-in shell32 (shell32.c) is a
+ *                                  libgdiplus bitmap, so it is freed as one. */
 #define DESKTOP_WINDOW ((void *)0x10010)
 #define SCREEN_DC ((void *)0x1001)
 
@@ -36,3 +38,7 @@ void *GetDesktopWindow(void) { return DESKTOP_WINDOW; }
 void *GetDC(void *hWnd) { (void)hWnd; return SCREEN_DC; }
 
 int ReleaseDC(void *hWnd, void *hDC) { (void)hWnd; return hDC == SCREEN_DC; }
+
+int GdipDisposeImage(void *image); /* libgdiplus (linked) */
+
+int DestroyIcon(void *hIcon) { return hIcon != 0 && GdipDisposeImage(hIcon) == 0; }
