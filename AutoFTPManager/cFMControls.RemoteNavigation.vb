@@ -43,7 +43,7 @@ Partial Public Class cFMControls
             ' While this flag is set, the menu is left exactly as it was.
             If m_bIsStartOfFilesPrev Then Exit Sub
             If bIsRemoteFocused = False Then Call HighLightRemote()
-            If areLocalFilesPresentInClipboard() = True Then
+            If areLocalFilesPresentInClipboard() = True And Not IsAnyDataTransferOn() Then
                 CMnuRtClicklvItemRemPaste.Enabled = True
             Else
                 CMnuRtClicklvItemRemPaste.Enabled = False
