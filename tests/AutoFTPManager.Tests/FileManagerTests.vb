@@ -213,6 +213,36 @@ Public Class FileManagerTests
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 
+    ' A folder whose every item is marked for download is queued whole when it is left; the marks
+    ' made in a sibling folder whose name begins with its name stay queued.
+    <Fact>
+    Public Sub MarksOfAFullyMarkedFolderLeaveASiblingFoldersMarks()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("sibling", sLocal, sRemote)
+        Try
+            Dim oRemote As ListView = H.RemoteList(oFM)
+            Directory.CreateDirectory(Path.Combine(sRemote, "rsub2"))
+            File.WriteAllText(Path.Combine(sRemote, "rsub2", "u.txt"), "remote u")
+            Process.Start("chmod", "-R 777 """ & sRemote & """").WaitForExit()
+            H.SelectItems(oFM, oRemote)
+            H.ToolBar("tbRefresh")
+            For Each sFolder As String In {"rsub2", "rsub"}
+                H.SelectItems(oFM, oRemote, sFolder)
+                H.Key(oFM, oRemote, Keys.Enter)
+                H.SelectItems(oFM, oRemote, H.Names(oRemote))
+                H.ToolBar("tbMarkForDownload")
+                H.Menu(gfrm_main, "mnuViewGoOneLevelUp")
+            Next
+            H.ToolBar("tbApplyActions")
+            H.WaitTransfer(oFM)
+            Assert.Equal("remote t", File.ReadAllText(Path.Combine(sLocal, "rsub", "t.txt")))
+            Assert.Equal("remote u", File.ReadAllText(Path.Combine(sLocal, "rsub2", "u.txt")))
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
     ' Marks: an item carries one mark at a time (the toolbar's mark moves it), marks stay through a
     ' new listing of the folder,
     ' Clear Mark takes off the selected items' marks, Clear All Marks every mark, and Start
@@ -230,8 +260,12 @@ Public Class FileManagerTests
             H.ToolBar("tbMarkForDelete")
             H.ToolBar("tbRefresh")
             Assert.Equal("a.txt:0 b.txt:2 lsub:0", Marked(oLocal))
+            ' A file marked twice for upload is queued once, so one Clear Mark takes it off.
             H.SelectItems(oFM, oLocal, "a.txt")
+            H.ToolBar("tbMarkForUpload")
             H.Menu(oFM, "cmnuclearloc")
+            Assert.Equal("b.txt:2 lsub:0", Marked(oLocal))
+            H.ToolBar("tbRefresh")
             Assert.Equal("b.txt:2 lsub:0", Marked(oLocal))
 
             H.SelectItems(oFM, oRemote, "r.txt", "rsub")
