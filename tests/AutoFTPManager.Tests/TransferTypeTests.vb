@@ -85,6 +85,13 @@ Public Class TransferTypeTests
                     ProgramHost.UI(Sub() gfrm_main.mnuToolsTransferModeBinary.PerformClick())
                     Assert.Equal(Binary, TransferType("/site/index.html"))
                 Next
+                ' An edited rule keeps its number, so the lookup right after the edit reads the rules.
+                oRule.m_iTransferType = modFTPDecl.FTPTransferType.TRANSFER_ASCII
+                ProgramHost.UI(Sub()
+                                   gfrm_main.mnuToolsTransferModeAuto.PerformClick()
+                                   modFileAssoc.ModifyFileAssoc(modFileAssoc.GetAssociationNameList().Length, oRule)
+                               End Sub)
+                Assert.Equal(ASCII, CInt(ProgramHost.UI(Function() ProgramHost.CallPrivate(FormatterServices.GetUninitializedObject(GetType(cDownLoader)), "getFileTransferTypeForDirect", "/site/server.log"))))
             Finally
                 ProgramHost.UI(Sub()
                                    gfrm_main.mnuToolsTransferModeAuto.PerformClick()
