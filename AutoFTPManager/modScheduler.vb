@@ -1203,7 +1203,7 @@ Module modScheduler
             iDay = CInt(Val(Mid(sFirstTask(2), 4, 2)))
 
             If Mid(sFirstTask(2), 21, 2) = "AM" Then
-                iHour = CInt(Val(Mid(sFirstTask(2), 12, 2)))
+                iHour = CInt(Val(Mid(sFirstTask(2), 12, 2))) Mod 12
                 iMinute = CInt(Val(Mid(sFirstTask(2), 15, 2)))
                 iSecond = CInt(Val(Mid(sFirstTask(2), 18, 2)))
             Else
@@ -2171,8 +2171,8 @@ Module modScheduler
     End Function
 
     ''' <summary>
-    ''' Parses "MM/dd/yyyy?hh:mm:ss?AM" into a Date. Hour 12 with PM stays 12, and hour 00 with AM
-    ''' is midnight. A malformed string throws, and SortTasks catches that.
+    ''' Parses "MM/dd/yyyy?hh:mm:ss?AM" into a Date. Hour 12 with PM stays 12, and hour 12 or 00
+    ''' with AM is midnight. A malformed string throws, and SortTasks catches that.
     ''' </summary>
     Private Function GetDateForSortFromString(ByVal sDateString As String) As Date
         Dim retDate As Date
@@ -2197,7 +2197,7 @@ Module modScheduler
         sAMPM = sarr(2)
 
         If sAMPM = "AM" Then
-            iHH = CInt(Val(sarr2(0)))
+            iHH = CInt(Val(sarr2(0))) Mod 12
             iTT = CInt(Val(sarr2(1)))
             iSS = CInt(Val(sarr2(2)))
         Else
