@@ -1216,8 +1216,8 @@ Public Class frmScheduleManager
     End Function
 
     ''' <summary>
-    ''' Adds 12 to PM hours other than 12 and pads the hour to two digits. Minutes and seconds pass
-    ''' through, e.g. ("3:45:00", "PM") gives "15:45:00".
+    ''' Adds 12 to PM hours other than 12, turns 12 AM into 00 and pads the hour to two digits.
+    ''' Minutes and seconds pass through, e.g. ("3:45:00", "PM") gives "15:45:00".
     ''' </summary>
     Public Shared Function convert24hrNextLaunch(ByVal sztime As String, ByVal szAmPmsymbol As String) As String
         Dim szTempHrs As String
@@ -1230,7 +1230,7 @@ Public Class frmScheduleManager
                 iHours = Val(szTempHrs) + 12
             End If
         Else
-            iHours = Val(szTempHrs)
+            iHours = Val(szTempHrs) Mod 12
         End If
         sztime = Format(iHours, "00") + sztime.Substring(sztime.IndexOf(":"))
 
