@@ -1245,8 +1245,8 @@ Public Class frmScheduleManager
         Dim tmpString As String
         Dim arrCfgItm() As String
         Dim intScheduleEnable As Integer
+        Dim oAsFiles As New cAsyncFile()
         Try
-            Dim oAsFiles As New cAsyncFile()
             Dim arrCfgValue(11) As String
             Dim i As Int16
             Dim FileNumber1 As Integer = FreeFile()
@@ -1256,11 +1256,13 @@ Public Class frmScheduleManager
                     FileNumber1 = FreeFile()
                     oAsFiles.Open(g_sTaskFileName, FileMode.Open)
                     bfileOpenstate = True
+                Catch fnfExcp As FileNotFoundException
+                    Throw
                 Catch ex1 As IOException
                     bfileOpenstate = False
                     oAsFiles.Close()
                     ' Each failed open shows a message box, so a locked file repeats the message
-                    ' until it opens.
+                    ' until it opens. A missing file goes to the error dialog instead.
                     MsgBox(ex1.Message)
                 End Try
             End While
@@ -1280,6 +1282,7 @@ Public Class frmScheduleManager
             intScheduleEnable = Val(arrCfgValue(3))
             Return intScheduleEnable
         Catch ex As Exception
+            oAsFiles.Close()
             Dim ofrmSendBug As New frmSendError
             With ofrmSendBug
                 .FormNameForBug = "frmScheduleManager"
