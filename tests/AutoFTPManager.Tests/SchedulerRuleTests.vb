@@ -190,6 +190,15 @@ Public Class SchedulerRuleTests
                      End Sub)
         Assert.Equal({"first", "2", sDay2 & "?11:00:00?AM", " 4"}, sFirst)
         Assert.Equal(5, iEntries)
+
+        ' 12 AM is midnight, before the morning of the same day.
+        WithTaskFile({"1?morning?1?1?2?NA?" & sDay1 & "?11:00:00?AM?0",
+                      "2?midnight?1?1?2?NA?" & sDay1 & "?12:30:00?AM?0"},
+                     Sub()
+                         modScheduler.BuildScheduleStack(New System.Timers.Timer)
+                         sFirst = CType(modScheduler.sFirstTask.Clone(), String())
+                     End Sub)
+        Assert.Equal({"midnight", "1", sDay1 & "?12:30:00?AM", " 2"}, sFirst)
     End Sub
 
     ' Each schedule type due this minute, run now: the previous launch is the run, the next launch
