@@ -65,7 +65,8 @@ Public Class SchedulerTests
         Dim sShown As String = Nothing
         Try
             ProgramHost.WhenShown(Of frmTaskScheduler)(Sub(f)
-                                                           sShown = f.Text & "|" & f.cmbProfiles.Text & "|" & f.cmbProfiles.Enabled & "|" & f.cmbOperation.Enabled
+                                                           sShown = f.Text & "|" & f.cmbProfiles.Text & "|" & f.cmbProfiles.Enabled & "|" & f.cmbOperation.Enabled &
+                                                                    "|" & (f.cmbProfiles.Items.Cast(Of Object).Distinct().Count() = f.cmbProfiles.Items.Count)
                                                            f.DtpTime.Value = Now.AddHours(3)
                                                            SchedulerHost.ClickLater(f, "cmdOK_Click", f.cmdOK)
                                                        End Sub)
@@ -73,7 +74,7 @@ Public Class SchedulerTests
                                            gfrm_main.trvProfiles.SelectedNode = gfrm_main.trvProfiles.Nodes(1).Nodes(0)
                                            Return CBool(ProgramHost.CallPrivate(gfrm_main, "AddTaskForProfile", sProfile))
                                        End Function))
-            Assert.Equal("New Scheduled Task|" & sProfile & "|False|False", sShown)
+            Assert.Equal("New Scheduled Task|" & sProfile & "|False|False|True", sShown)
             Assert.Equal({sProfile, "1", "1", "3"}, TaskFields(iTask).Skip(1).Take(4))
             Assert.Equal(sProfile, Node(iTask).Text)
             Assert.Equal("", ProgramHost.TakeErrors())
@@ -126,6 +127,43 @@ Public Class SchedulerTests
             Assert.Equal(SchedulerHost.TaskTime(dtNew), sTask(5) & "?" & sTask(6))
             Assert.Equal(NextDaily(dtNew), SchedulerHost.Launch(sTask(8), sTask(9), sTask(10)))
             Assert.Equal(Format(NextDaily(dtNew), "MM/dd/yyyy HH:mm"), Row(iTask)(4))
+        Finally
+            SchedulerHost.DeleteTasksFrom(iTask)
+        End Try
+    End Sub
+
+    ' A monthly task on day 28 and a once task on March 15 keep their day when the edit switches
+    ' them to Yearly and February.
+    <Fact>
+    Public Sub EditTaskSwitchedToYearlyKeepsTheStoredDay()
+        Dim sProfile As String = SchedulerHost.AllowedProfile()
+        Dim iTask As Integer = TaskCount() + 1
+        Dim dtOnce As New Date(Today.Year + 1, 3, 15, 10, 0, 0)
+        Dim sDays As New List(Of String)
+        Try
+            SchedulerHost.AddTask(Sub(f)
+                                      f.cmbProfiles.SelectedIndex = f.cmbProfiles.FindStringExact(sProfile)
+                                      f.cmbWhen.SelectedIndex = f.cmbWhen.FindStringExact("Monthly")
+                                      f.cmbMonthly.SelectedIndex = 27
+                                  End Sub)
+            SchedulerHost.AddTask(Sub(f)
+                                      f.cmbProfiles.SelectedIndex = f.cmbProfiles.FindStringExact(sProfile)
+                                      f.cmbWhen.SelectedIndex = f.cmbWhen.FindStringExact("Once at")
+                                      f.dtpOnce.Value = dtOnce
+                                      f.DtpTime.Value = dtOnce
+                                  End Sub)
+            For Each iEdit As Integer In {iTask, iTask + 1}
+                ProgramHost.WhenShown(Of frmTaskScheduler)(Sub(f) f.BeginInvoke(New MethodInvoker(Sub()
+                                                                                                     f.cmbWhen.SelectedIndex = f.cmbWhen.FindStringExact("Yearly")
+                                                                                                     f.cmbYearlyMonth.SelectedIndex = f.cmbYearlyMonth.FindStringExact("Feb")
+                                                                                                     sDays.Add(f.cmbYearlyDay.Text)
+                                                                                                     ProgramHost.CallPrivate(f, "cmdCancel_Click", f.cmdCancel, EventArgs.Empty)
+                                                                                                 End Sub)))
+                SchedulerHost.OnTask(iEdit - 1, Function() gfrm_main.MnuEditTask)
+                ProgramHost.WaitAnswered()
+            Next
+            Assert.Equal({"28", "15"}, sDays)
+            Assert.Equal("", ProgramHost.TakeErrors())
         Finally
             SchedulerHost.DeleteTasksFrom(iTask)
         End Try
