@@ -233,6 +233,7 @@ Public Class ProfileTests
     Public Sub IgnoreListTakesLocalRemoteAndTypeEntriesIntoTheProfile()
         Dim sLocal As String = ProgramHost.LocalFolder("ign")
         File.WriteAllText(Path.Combine(sLocal, "a.txt"), "a")
+        File.WriteAllText(Path.Combine(sLocal, "b.txt"), "b")
         Dim sRemote As String = ProgramHost.RemoteFolder("j-profiles-ign")
         File.WriteAllText(Path.Combine(ProgramHost.FtpRoot, "j-profiles-ign", "r.txt"), "r")
         ProgramHost.Start()
@@ -248,6 +249,13 @@ Public Class ProfileTests
 
         ' Each view: tick an entry that is not selected (a click on its check box), then Add.
         CheckAndAdd(f, Function() f.trvLocalList.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "a.txt"))
+        ' A right click on b.txt, then Refresh: Add Selected finds no selection and adds nothing.
+        ProgramHost.UI(Sub()
+                           Dim oNode As TreeNode = f.trvLocalList.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "b.txt")
+                           ProgramHost.CallPrivate(f, "trvLocalList_MouseDown", f.trvLocalList, New MouseEventArgs(MouseButtons.Right, 1, oNode.Bounds.X + 1, oNode.Bounds.Y + 1, 0))
+                       End Sub)
+        ClickToolBar(f, f.tlbIgnoreType, 3)
+        ProgramHost.UI(Sub() f.mnuAddSel.PerformClick())
         ClickToolBar(f, f.tlbIgnoreType, 0)
         CheckAndAdd(f, Function() If(f.trvList.Nodes.Count = 0, Nothing, f.trvList.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "r.txt")))
         ClickToolBar(f, f.tlbIgnoreType, 2)
