@@ -66,7 +66,7 @@ Partial Public Class clsSynchronize
                         If objDir.Count = 2 Then
                             If objDir.Item(0) Is Nothing Then
                                 If (objDir.Item(1).m_bDirectory And ((objDir.Item(1).m_sFileName = ".") Or (objDir.Item(1).m_sFileName = ".."))) _
-                                   Or (objDir.Item(2).m_bDirectory And ((objDir.Item(2).m_sFileName = ".") Or (objDir.Item(2).m_sFileName = ".."))) Then
+                                   And (objDir.Item(2).m_bDirectory And ((objDir.Item(2).m_sFileName = ".") Or (objDir.Item(2).m_sFileName = ".."))) Then
                                     'To handle root folders
                                     Try
                                         ' The folder is recorded before RemoveFTPDirectory, and
