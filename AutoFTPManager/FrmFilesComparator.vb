@@ -517,12 +517,12 @@ Public Class FrmFilesComparator
                                 objFTP.FTPChangeDirectory(szCrFol)
                                 Dim objCurDir As cFTPDirList = objFTP.GetDirectoryListing("")
                                 ' A remote folder counts as empty and is not listed when its
-                                ' listing is empty, or has two entries of which one is "." or
+                                ' listing is empty, or has two entries that are both "." or
                                 ' "..". Any other count is listed.
                                 If objCurDir.Count = 0 Or objCurDir.Count = 2 Then
                                     If objCurDir.Count = 2 Then
                                         If objCurDir.Item(0) Is Nothing Then
-                                            If Not ((objCurDir.Item(1).m_bDirectory And (objCurDir.Item(1).m_sFileName = "." Or objCurDir.Item(1).m_sFileName = "..")) Or (objCurDir.Item(2).m_bDirectory And (objCurDir.Item(2).m_sFileName = "." Or objCurDir.Item(2).m_sFileName = ".."))) Then
+                                            If Not ((objCurDir.Item(1).m_bDirectory And (objCurDir.Item(1).m_sFileName = "." Or objCurDir.Item(1).m_sFileName = "..")) And (objCurDir.Item(2).m_bDirectory And (objCurDir.Item(2).m_sFileName = "." Or objCurDir.Item(2).m_sFileName = ".."))) Then
                                                 addItemToListView(lvRname, objDir.Item(nCount).m_sFileName, objDir.Item(nCount).m_sParentDir, True, 2, True)
                                             End If
                                         End If
