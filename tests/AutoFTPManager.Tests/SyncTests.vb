@@ -214,6 +214,24 @@ Public Class SyncTests
         File.Delete(sPart)
     End Sub
 
+    <Fact>
+    Public Sub WithUploadResumeOffTheNextRunSendsAStoppedUploadAfresh()
+        Dim oSite As New SyncSite("freshup")
+        oSite.LocalFile("part.txt", "the whole local file")
+        ' What a stopped upload leaves: the part sent under the passing name, and its record.
+        oSite.RemoteFile("part.txt$SafeTransfer$", "stale")
+        oSite.Save()
+        ProgramHost.UI(Sub()
+                           modSynchAborted.modFnwriteAbortedFilesInfo(oSite.ProfileName, oSite.RemotePath & "/part.txt", "")
+                           modFTPSetting.g_FTPSetting.bResumeUpload = False
+                       End Sub)
+        SyncSite.ClickToolbar(Function(f) f.tbSynchronize)
+        oSite.WaitScanned()
+        Assert.Equal("Automated Transfer Completed ", oSite.Transfer())
+        Assert.Equal("the whole local file", oSite.RemoteText("part.txt"))
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
     ' Rows of a list of the Compare Files window: name, folder, and "icon" when the row shows a
     ' file's icon (a folder's is the first image).
     Private Shared Function Rows(ByVal oForm As FrmFilesComparator, ByVal sList As String) As List(Of String)
