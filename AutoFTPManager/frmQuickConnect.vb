@@ -264,10 +264,10 @@ Partial Public Class frmQuickConnect
         Dim sKeyAscii As Int16
 
         sKeyAscii = Asc(e.KeyChar)
-        ' The key is tested as if appended to the end of the text, before the digit filter. For
-        ' example, "6553" plus "6" gives 65536 and is rejected, while backspace gives Val("6553")
-        ' and passes.
-        If Val(txtPort.Text + e.KeyChar) > 65535 Then
+        ' The key is tested as replacing the selection at the caret, before the digit filter. For
+        ' example, "6553" plus "6" at the end gives 65536 and is rejected, while backspace stops
+        ' Val at its place and passes.
+        If Val(txtPort.Text.Remove(txtPort.SelectionStart, txtPort.SelectionLength).Insert(txtPort.SelectionStart, e.KeyChar)) > 65535 Then
             e.Handled = True
         Else
 
