@@ -633,6 +633,7 @@ Partial Public Class frmProfileNewWizard
                 .ErrStacktrace = ex.StackTrace
                 .Errp = ex.Source
             End With
+            objfrmSenderror.ShowDialog()
         End Try
 
     End Sub
