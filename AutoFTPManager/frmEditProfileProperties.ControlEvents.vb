@@ -79,10 +79,10 @@ Partial Friend Class frmEditProfileProperties
                     txtIgnoringList.Text = Str(m_oIgnoreList.Count) & " items included"
                 End If
             Else
-                ' On cancel, the snapshot is restored only when it held items. If the list started
-                ' as Nothing or empty, m_oIgnoreList keeps whatever the dialog left in it.
+                ' On cancel, the snapshot is restored whenever the form had a list, so a list that
+                ' started empty is empty again.
                 If Not otempIgnoreList Is Nothing Then
-                    If otempIgnoreList.Count > 0 Then
+                    If Not m_oIgnoreList Is Nothing Then
                         m_oIgnoreList = otempIgnoreList
                     End If
                 End If
@@ -387,9 +387,7 @@ Partial Friend Class frmEditProfileProperties
                 End If
             Else
                 If Not m_oIncludeList Is Nothing Then
-                    If otempIncludeList.Count > 0 Then
-                        m_oIncludeList = otempIncludeList
-                    End If
+                    m_oIncludeList = otempIncludeList
                 End If
             End If
 
