@@ -134,6 +134,7 @@ Public Class ProfileTests
                            e.cmbLfnp.SelectedIndex = 3
                            e.chkMDTM.Checked = False
                            e.txtUserName.Text = "anonymous"
+                           e.chkSubFolder.Checked = False
                        End Sub)
         ' Without MDTM there is no time zone to set; the anonymous user name ticks the box.
         Assert.False(ProgramHost.UI(Function() e.btntimezonesetting.Enabled))
@@ -156,6 +157,14 @@ Public Class ProfileTests
         Assert.False(p.m_bChangeModificationTimeAfterUpload)
         Assert.Equal("anonymous", p.m_sUserName)
         Assert.Equal(ProgramHost.FtpPassword, p.m_sPassWord)
+        Assert.False(p.m_bInclSubFol)
+
+        ' Opened again, the properties keep sub-folders off.
+        oDone = Post(Sub() gfrm_main.mnuEditProfProps.PerformClick())
+        e = WaitShown(Of frmEditProfileProperties)()
+        Assert.False(ProgramHost.UI(Function() e.chkSubFolder.Checked))
+        ProgramHost.UI(Sub() e.cmdCancel.PerformClick())
+        WaitDone(oDone)
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 
@@ -244,6 +253,14 @@ Public Class ProfileTests
         ProgramHost.UI(Sub() w.btnNext.PerformClick())
         FillServerPage(w, "jp ign", sLocal, sRemote)
         ProgramHost.UI(Sub() w.btnNext.PerformClick())
+        ' A type added to the empty list and then cancelled is not kept.
+        Dim oCancelled As Threading.ManualResetEvent = Post(Sub() w.cmdIgnoringList.PerformClick())
+        Dim c As frmIgnore = WaitShown(Of frmIgnore)()
+        ClickToolBar(c, c.tlbIgnoreType, 2)
+        ProgramHost.UI(Sub() c.lstExtension.Items.Cast(Of ListViewItem).First(Function(i) i.Text = ".htm").Checked = True)
+        ClickToolBar(c, c.tlbOperation, 0)
+        ProgramHost.UI(Sub() c.cmdCancel.PerformClick())
+        WaitDone(oCancelled)
         Dim oListed As Threading.ManualResetEvent = Post(Sub() w.cmdIgnoringList.PerformClick())
         Dim f As frmIgnore = WaitShown(Of frmIgnore)()
 
