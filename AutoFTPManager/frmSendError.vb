@@ -417,7 +417,7 @@ errhandl:
         URLendcoder = URLendcoder & "<body onload='justSubmit()'>"
         ' The page submits itself on load, so just opening it is enough to post the report.
         URLendcoder = URLendcoder & "<form name=frmlogin action='" & LINK_ERRMAIL & "' method=post>"
-        URLendcoder = URLendcoder & "<INPUT type='hidden' NAME='bodytext' value='" & Bugtext & "'>"
+        URLendcoder = URLendcoder & "<INPUT type='hidden' NAME='bodytext' value='" & System.Net.WebUtility.HtmlEncode(Bugtext) & "'>"
         URLendcoder = URLendcoder & "</form>"
         URLendcoder = URLendcoder & "</body>"
         URLendcoder = URLendcoder & "</html>"

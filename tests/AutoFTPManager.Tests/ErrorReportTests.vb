@@ -47,7 +47,7 @@ Public Class ErrorReportTests
                              .SubroutineNameForBug = "Report"
                              .ErrDescriptionForBug = sDescription
                              .Errn = -1
-                             .ErrStacktrace = "  at j-tools.Report ()"
+                             .ErrStacktrace = "  at j-tools.Report () in /home/o'neil/Report.vb"
                              .Errp = "tests"
                          End With
                          Return oReport
@@ -70,7 +70,9 @@ Public Class ErrorReportTests
         ProgramHost.UI(Sub() ProgramHost.CallPrivate(Report("Second failure"), "cmdsendreport_Click", Nothing, EventArgs.Empty))
         Dim sPage As String = File.ReadAllText(PageFile)
         Assert.Contains("<form name=frmlogin action='" & frmSendError.LINK_ERRMAIL & "' method=post>", sPage)
-        Assert.Matches("value='PID : 15 <br>.*Description : First failure.* <br>PID : 15 <br>.*Description : Second failure", sPage)
+        ' The posted value is the whole log, apostrophes included.
+        Dim sValue As String = System.Net.WebUtility.HtmlDecode(Regex.Match(sPage, "value='([^']*)'>").Groups(1).Value)
+        Assert.Matches("^PID : 15 <br>.*Description : First failure.* <br>PID : 15 <br>.*Description : Second failure.*o'neil/Report\.vb $", sValue)
         Assert.False(File.Exists(LogFile))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
