@@ -26,8 +26,6 @@ Public Class frmFileAssoc
             ' user to correct the input.
             If Not ValidateInputs() Then Exit Sub
 
-            Me.DialogResult = DialogResult.OK
-
             Dim udtFileAssocX As udtFileAssoc = Nothing
 
             udtFileAssocX.m_sAssocName = txtAssocName.Text

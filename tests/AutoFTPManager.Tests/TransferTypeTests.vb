@@ -53,6 +53,22 @@ Public Class TransferTypeTests
                            End Sub)
             ProgramHost.WaitAnswered()
             Assert.Equal(3, Rows(oManager).Length)
+
+            ' An edit that is not saved (the rules file changed on disk meanwhile, a line more than
+            ' its count) keeps the dialog open.
+            Dim eResult As DialogResult = DialogResult.Abort
+            ProgramHost.WhenShown(Of frmFileAssoc)(Sub(f)
+                                                       IO.File.AppendAllLines(modFileAssoc.g_sFileAssocFileName, {IO.File.ReadAllLines(modFileAssoc.g_sFileAssocFileName).Last()})
+                                                       f.cmdOk.PerformClick()
+                                                       eResult = f.DialogResult
+                                                       f.cmdCancel.PerformClick()
+                                                   End Sub)
+            ProgramHost.UI(Sub()
+                               oManager.lstAssociation.Items(0).Selected = True
+                               oManager.btnEdit.PerformClick()
+                           End Sub)
+            ProgramHost.WaitAnswered()
+            Assert.Equal(DialogResult.None, eResult)
         Finally
             ProgramHost.UI(Sub() oManager.btnClose.PerformClick())
         End Try
