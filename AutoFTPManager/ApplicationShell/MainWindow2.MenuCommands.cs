@@ -114,7 +114,7 @@ namespace ApplicationShell
 
             // This must name the same handler that was added to SystemColorChanged, or the
             // subscription stays in place.
-            appearanceMonitor.SystemColorChanged -= OnWindowClosed;
+            appearanceMonitor.SystemColorChanged -= OnSystemColorChanged;
 
             launchMenuItem.KeyDown -= OnMenuItemKeyDown;
 

@@ -62,8 +62,7 @@ namespace ApplicationShell
             startupPage.OpenApplicationSettingsRequested += OnStartupPageOpenApplicationSettingsRequested;
             startupPage.ViewUserGuideRequested += OnStartupPageViewUserGuideRequested;
 
-            // SystemColorChanged is handled by OnWindowClosed.
-            appearanceMonitor.SystemColorChanged += OnWindowClosed;
+            appearanceMonitor.SystemColorChanged += OnSystemColorChanged;
             ApplicationSettingsManager.Instance.ApplicationSettingsUpdated += OnApplicationSettingsUpdated;
             ApplicationSettingsWatcher.Instance.PropertyChanged += HandleLicenseChanged;
             AutomatedTransferHub.AddRunAutomatedTransferRequestedHandler(OnRunAutomatedTransferRequested);
@@ -73,6 +72,11 @@ namespace ApplicationShell
             scheduleOverviewPage.EnableDisableScheduleRequested += OnEnableDisableScheduleRequested;
             scheduleOverviewPage.EditScheduleRequested += OnEditScheduleRequested;
             scheduleOverviewPage.ViewScheduleReportRequested += OnViewScheduleReportRequested;
+        }
+
+        private void OnSystemColorChanged(object sender, EventArgs e)
+        {
+            ApplyTheme();
         }
 
         private void OnConfigureScheduleRequested(object sender, EventArgs e)
