@@ -151,8 +151,8 @@ Partial Public Class cFMControls
                 End Try
 
                 ' The recursion still runs when the create failed, so files below an existing
-                ' remote folder are still uploaded.
-                traverseLocalForDirect(objSubDirs.FullName)
+                ' remote folder are still uploaded. A stop in it ends this folder too.
+                If Not traverseLocalForDirect(objSubDirs.FullName) Then Return False
             Next
 
             'for each file in the current folder

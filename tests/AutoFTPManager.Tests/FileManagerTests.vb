@@ -760,7 +760,8 @@ Public Class FileManagerTests
     End Sub
 
     ' A remote file that is gone when it is downloaded, and an upload that the server refuses, are
-    ' reported in the error list; its Retransfer button tries them again.
+    ' reported in the error list; its Retransfer button tries them again. A refused upload in a
+    ' sub-folder ends the run.
     <Fact>
     Public Sub FailedTransfersAreListedAndRetransferred()
         Dim sLocal As String = Nothing, sRemote As String = Nothing
@@ -799,6 +800,20 @@ Public Class FileManagerTests
             H.WaitTransfer(oFM)
             Assert.Equal("1|" & Path.Combine(sLocal, "a.txt") & "|Error in uploading file|553 Could not create file.", sRow)
             Assert.Equal("local a", File.ReadAllText(Path.Combine(sRemote, "a.txt")))
+
+            ' With continue-on-error off (the default), a refused upload in a sub-folder ends the
+            ' run: the files of the folders above it are not sent.
+            Directory.CreateDirectory(Path.Combine(sLocal, "lsub", "deep"))
+            File.WriteAllText(Path.Combine(sLocal, "lsub", "deep", "d.txt"), "local d")
+            Directory.CreateDirectory(Path.Combine(sRemote, "lsub", "deep"))
+            File.WriteAllText(Path.Combine(sRemote, "lsub", "deep", "d.txt"), "not theirs")
+            Process.Start("chmod", "777 """ & Path.Combine(sRemote, "lsub") & """ """ & Path.Combine(sRemote, "lsub", "deep") & """").WaitForExit()
+            H.AnswerMessage("btnNo")
+            H.SelectItems(oFM, H.LocalList(oFM), "lsub")
+            H.Menu(oFM, "cmnuUpload")
+            ProgramHost.WaitAnswered()
+            H.WaitTransfer(oFM)
+            Assert.False(File.Exists(Path.Combine(sRemote, "lsub", "c.txt")))
         Finally
             H.Close(oFM)
         End Try
