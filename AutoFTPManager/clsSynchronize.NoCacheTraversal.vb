@@ -223,8 +223,8 @@ Partial Public Class clsSynchronize
                 szLocalStartPath = m_szLocalRootFolder & "\" & szLocalFolder
                 ' Each pass enters one remote segment and cuts it from szLocalFolder, so after the
                 ' loop szLocalFolder holds only the last segment. The first segment that can't be
-                ' entered ends the method: the folder is queued for creation, the remote start
-                ' folder is restored and everything below is queued for upload.
+                ' entered ends the method: the start folder's whole remote path is queued for creation,
+                ' the remote start folder is restored and everything below is queued for upload.
                 Do While (InStr(szLocalFolder, "\") <> 0)
 
                     Dim szTemp As String = szLocalFolder.Substring(0, szLocalFolder.IndexOf("\"))
@@ -236,7 +236,7 @@ Partial Public Class clsSynchronize
                     Catch
 
 
-                        Dim szNewRemoteDir As String = m_szRemoteRootFolder & "/" & szLocalFolder
+                        Dim szNewRemoteDir As String = m_szRemoteRootFolder & "/" & szLocalStartPath.Substring(Len(m_szLocalRootFolder) + 1)
 
                         szNewRemoteDir = szNewRemoteDir.Replace("\", "/")
                         szNewRemoteDir = szNewRemoteDir.Replace("//", "/")
@@ -260,7 +260,7 @@ Partial Public Class clsSynchronize
 
                 Catch
 
-                    Dim szNewRemoteDir As String = m_szRemoteRootFolder & "/" & szLocalFolder
+                    Dim szNewRemoteDir As String = m_szRemoteRootFolder & "/" & szLocalStartPath.Substring(Len(m_szLocalRootFolder) + 1)
 
                     szNewRemoteDir = szNewRemoteDir.Replace("\", "/")
                     szNewRemoteDir = szNewRemoteDir.Replace("//", "/")
