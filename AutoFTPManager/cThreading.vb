@@ -395,7 +395,7 @@ Public Class cThreading
             If iThreadNumber = -1 Then
                 For iCnt = 0 To thdTasks.Length - 1
                     If thdTasks(iCnt).IsAlive Then
-                        thdTasks(iCnt).Suspend()
+                        If Not thdTasks(iCnt) Is Thread.CurrentThread Then thdTasks(iCnt).Suspend()
                         If thdLiveTasks Is Nothing Then
                             ReDim thdLiveTasks(0)
                         ElseIf thdLiveTasks.Length = 1 Then
@@ -404,10 +404,10 @@ Public Class cThreading
                             ReDim Preserve thdLiveTasks(thdLiveTasks.Length)
                         End If
                         thdLiveTasks(thdLiveTasks.Length - 1) = thdTasks(iCnt)
-                        ' Resume only when the state is exactly Suspended. A thread still in
-                        ' SuspendRequested is not resumed here, and Resume on a thread that is not
-                        ' suspended throws, hence the local catch.
-                        If thdLiveTasks(thdLiveTasks.Length - 1).ThreadState = Threading.ThreadState.Suspended Then
+                        ' Resume when the thread is suspended or still in SuspendRequested (a
+                        ' sleeping or waiting thread). The calling thread is never suspended.
+                        ' Resume on a thread that is not suspended throws, hence the local catch.
+                        If (thdLiveTasks(thdLiveTasks.Length - 1).ThreadState And (Threading.ThreadState.Suspended Or Threading.ThreadState.SuspendRequested)) <> 0 Then
                             Try
                                 thdLiveTasks(thdLiveTasks.Length - 1).Resume()
                             Catch exp As Exception

@@ -268,6 +268,21 @@ Public Class SchedulerRuleTests
     End Sub
 
     <Fact>
+    Public Sub ReArrangeLeavesTheTasksItKeepsRunningASleepingOneAndTheFinishingCaller()
+        Dim oThreading As New cThreading
+        Dim tSleeping As New System.Threading.Thread(Sub() System.Threading.Thread.Sleep(1000))
+        Dim tCaller As New System.Threading.Thread(Sub()
+                                                       System.Threading.Thread.Sleep(200)
+                                                       oThreading.ReArrange()
+                                                   End Sub)
+        oThreading.thdTasks = {tSleeping, tCaller}
+        tSleeping.Start()
+        tCaller.Start()
+        Assert.True(tCaller.Join(10000))
+        Assert.True(tSleeping.Join(10000))
+    End Sub
+
+    <Fact>
     Public Sub GetBackUpRecordOfAMissingLabelEndsAndLeavesTheBackupFileFree()
         ProgramHost.Start()
         Dim sFile As String = ProgramHost.UI(Function() Path.Combine(Application.StartupPath, "backupinfo.bkf"))
