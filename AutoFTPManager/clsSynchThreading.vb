@@ -323,17 +323,20 @@ Public Class clsSynchThreading
                     End If
                 Else
                     ' The thread has already ended, so only the progress controls are cleared. The
-                    ' slot stays in arUdtSynch because removeThread is not called here.
+                    ' slot stays in arUdtSynch because removeThread is not called here, so a second
+                    ' stop finds its labels already cleared.
                     ShowMsgBox(AFM_Message.AFM_Messages.Addl_Message__Synchronization_is_already_stopped, ModuleMain.gfrm_main)
                     frmMain.oSynchMutex.WaitOne()
                     frmMain.arUdtSynch(iSynchIndex).lTotalLength = -1
-                    frmMain.arUdtSynch(iSynchIndex).lblProgress.Visible = False
-                    frmMain.arUdtSynch(iSynchIndex).lblTextProgress.Visible = False
-                    frmMain.arUdtSynch(iSynchIndex).picProgress.Visible = False
-                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblProgress)
-                    frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblTextProgress)
-                    frmMain.arUdtSynch(iSynchIndex).lblProgress = Nothing
-                    frmMain.arUdtSynch(iSynchIndex).lblTextProgress = Nothing
+                    If Not frmMain.arUdtSynch(iSynchIndex).lblProgress Is Nothing Then
+                        frmMain.arUdtSynch(iSynchIndex).lblProgress.Visible = False
+                        frmMain.arUdtSynch(iSynchIndex).lblTextProgress.Visible = False
+                        frmMain.arUdtSynch(iSynchIndex).picProgress.Visible = False
+                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblProgress)
+                        frmMain.lstP.Controls.Remove(frmMain.arUdtSynch(iSynchIndex).lblTextProgress)
+                        frmMain.arUdtSynch(iSynchIndex).lblProgress = Nothing
+                        frmMain.arUdtSynch(iSynchIndex).lblTextProgress = Nothing
+                    End If
                     frmMain.oSynchMutex.ReleaseMutex()
                 End If
 

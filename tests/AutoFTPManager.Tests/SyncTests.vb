@@ -215,6 +215,27 @@ Public Class SyncTests
     End Sub
 
     <Fact>
+    Public Sub StopTwiceOnAnEndedTransferSaysSoAndLeavesTheLockFree()
+        ProgramHost.Start()
+        Dim tEnded As New Thread(Sub() Return)
+        tEnded.Start()
+        tEnded.Join()
+        ' The slot of a transfer whose thread has ended and whose end was not handled yet.
+        ProgramHost.UI(Sub() frmMain.arUdtSynch = {New udtSynch With {.szSynchProfile = "j-sync ended", .threadSynch = tEnded,
+                                                   .picProgress = New PictureBox, .lblProgress = New Label, .lblTextProgress = New Label}})
+        For iStop As Integer = 1 To 2
+            ProgramHost.WhenShown(Of frmAutoSizeMessage)(Sub(f) f.btnOk.PerformClick())
+            ProgramHost.UI(Sub() ModuleMain.gfrm_main.objMainSynchThread.stopSynchronization("j-sync ended"))
+        Next
+        Assert.True(Tasks.Task.Run(Function()
+                                       If Not frmMain.oSynchMutex.WaitOne(5000) Then Return False
+                                       frmMain.oSynchMutex.ReleaseMutex()
+                                       Return True
+                                   End Function).Result)
+        ProgramHost.UI(Sub() frmMain.arUdtSynch = Nothing)
+    End Sub
+
+    <Fact>
     Public Sub WithUploadResumeOffTheNextRunSendsAStoppedUploadAfresh()
         Dim oSite As New SyncSite("freshup")
         oSite.LocalFile("part.txt", "the whole local file")
