@@ -338,7 +338,7 @@ Public Class clsBackupFileHandling
 
                     'Must change the archive name and the structbackupinfo.arlstfilenames
 
-                    For iFileIndex = 0 To structBackupInfo.infoFiles.arLstFileNames.Count - 1
+                    For iFileIndex = 0 To structBackupInfo.infoFiles.iNoOfFiles - 1
                         ' Replace the first occurrence of the label
                         structBackupInfo.infoFiles.arLstFileNames.Item(iFileIndex) = Replace(structBackupInfo.infoFiles.arLstFileNames.Item(iFileIndex), szLabel, szSuffixedLabel, 1, 1)
                     Next

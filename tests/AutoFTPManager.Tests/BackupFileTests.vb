@@ -20,7 +20,9 @@ Public Class BackupFileTests
     End Function
 
     ' Records written one after another are read back field by field, the list of names in its
-    ' place; a label is found whatever its case, and the reader starts again after each search.
+    ' place; a label is found whatever its case, and the reader starts again after each search. The
+    ' scheduler's look-up gives a record that asks for a new folder each time (one without names
+    ' too) its label with the date and time added.
     <Fact>
     Public Sub RecordsAreReadBackAsWrittenAndFoundByLabel()
         ProgramHost.Start()
@@ -44,6 +46,15 @@ Public Class BackupFileTests
                            Assert.True(oRead.bFolder)
                            Assert.True(oRead.overwriteflag)
                            Assert.Equal({"*/tmp/j-backup-records/j-backup-r1/a.txt*5", "/tmp/j-backup-records/j-backup-r1/sub"}, oRead.infoFiles.arLstFileNames.Cast(Of String))
+                           oFile = New clsBackupFileHandling
+                           ModFunction.m_iBackupRestoreFlag = 1
+                           Try
+                               oRead = oFile.getBackupInformation("j-backup-r2")
+                           Finally
+                               ModFunction.m_iBackupRestoreFlag = -1
+                           End Try
+                           oFile.closeBackupFile()
+                           Assert.StartsWith("j-backup-r2_", oRead.szBackupLabel)
                        End Sub)
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
