@@ -1902,6 +1902,8 @@ Public Class frmScheduleManager
 
             If bIsAutomation Then
                 ofrmtaskSch = New frmTaskScheduler("1", szProfileName)
+            Else
+                ofrmtaskSch = New frmTaskScheduler()
             End If
             Application.DoEvents()
             ofrmtaskSch.Text = "New Scheduled Task"

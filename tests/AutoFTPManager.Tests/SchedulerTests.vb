@@ -83,6 +83,20 @@ Public Class SchedulerTests
         End Try
     End Sub
 
+    ' A profile that is not an automated one gets the task dialog for any profile.
+    <Fact>
+    Public Sub AProfileOutsideTheAutomatedOnesIsScheduledThroughTheOpenTaskDialog()
+        Dim sProfile As String = SchedulerHost.AllowedProfile()
+        Dim sShown As String = Nothing
+        ProgramHost.WhenShown(Of frmTaskScheduler)(Sub(f)
+                                                       sShown = f.Text & "|" & f.cmbProfiles.Enabled
+                                                       f.DialogResult = DialogResult.Cancel
+                                                   End Sub)
+        Assert.False(ProgramHost.UI(Function() New frmScheduleManager().AddProfileToSchedule(sProfile, False)))
+        Assert.Equal("New Scheduled Task|True", sShown)
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
     ' With another task enabled, so that the conflict check runs too.
     <Fact>
     Public Sub AddTaskWarnsOfATimeInThePastAndNoLeavesWithoutSaving()
