@@ -447,8 +447,10 @@ Public Class frmRemoteFolder
 
             GetHierarchyOfRemote(tvnEmptyNode, sHost)
 
-            lblLoading.Hide()
-            cmdOK.Enabled = True
+            trvRemote.Invoke(New MethodInvoker(Sub()
+                                                   lblLoading.Hide()
+                                                   cmdOK.Enabled = True
+                                               End Sub))
         Catch ex As ThreadAbortException
             ' The runtime raises an abort again at the end of the handler. This catch only keeps
             ' it out of the bug report.

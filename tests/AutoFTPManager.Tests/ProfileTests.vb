@@ -84,18 +84,24 @@ Public Class ProfileTests
         Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuFileQuickConnect.PerformClick())
         Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
         FillServerPage(w, "jp browse", ProgramHost.LocalFolder("browse"), "")
-        Dim oBrowsed As Threading.ManualResetEvent = Post(Sub() w.cmdRemoteBrowse.PerformClick())
-        Dim r As frmRemoteFolder = WaitShown(Of frmRemoteFolder)()
-        Dim oFolder As TreeNode = Nothing
-        Dim dtEnd As Date = Date.Now.AddSeconds(30)
-        While oFolder Is Nothing AndAlso Date.Now < dtEnd
-            Threading.Thread.Sleep(200)
-            oFolder = ProgramHost.UI(Function() If(r.trvRemote.Nodes.Count = 0, Nothing, r.trvRemote.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "j-profiles-browse")))
-        End While
-        Assert.NotNull(oFolder)
-        ProgramHost.UI(Sub() r.trvRemote.SelectedNode = oFolder)
-        ProgramHost.UI(Sub() r.cmdOK.PerformClick())
-        WaitDone(oBrowsed)
+        ' As under a debugger, a control touched from another thread than its own throws.
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            Dim oBrowsed As Threading.ManualResetEvent = Post(Sub() w.cmdRemoteBrowse.PerformClick())
+            Dim r As frmRemoteFolder = WaitShown(Of frmRemoteFolder)()
+            Dim oFolder As TreeNode = Nothing
+            Dim dtEnd As Date = Date.Now.AddSeconds(30)
+            While oFolder Is Nothing AndAlso Date.Now < dtEnd
+                Threading.Thread.Sleep(200)
+                oFolder = ProgramHost.UI(Function() If(r.trvRemote.Nodes.Count = 0, Nothing, r.trvRemote.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "j-profiles-browse")))
+            End While
+            Assert.NotNull(oFolder)
+            ProgramHost.UI(Sub() r.trvRemote.SelectedNode = oFolder)
+            ProgramHost.UI(Sub() r.cmdOK.PerformClick())
+            WaitDone(oBrowsed)
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
         Assert.Equal("/j-profiles-browse", ProgramHost.UI(Function() w.txtRemoteFolder.Text))
         ProgramHost.UI(Sub() w.btnCancel.PerformClick())
         WaitDone(oDone)
