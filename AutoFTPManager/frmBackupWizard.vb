@@ -596,8 +596,8 @@ Public Class frmBackupWizard
                     For iChld = 0 To Me.comboRemote.Items.Count - 1
                         Dim szComboFolder As String
                         szComboFolder = CStr(comboRemote.Items(iChld))
-                        'if the item contains szFolder in the begining then it is a child directory
-                        If (szComboFolder.StartsWith(szfolder & "/")) Then
+                        'if the item is the row's folder or begins with it then it lies under the row
+                        If ((szComboFolder & "/").StartsWith(szfolder & "/" & lstRemote.Items(iCount).Text & "/")) Then
                             For intIndex = 0 To arLstChecked(iChld).Count - 1
                                 arLstChecked(iChld)(intIndex) = 1
                             Next
@@ -607,8 +607,8 @@ Public Class frmBackupWizard
                     For iChld = 0 To Me.comboRemote.Items.Count - 1
                         Dim szComboFolder As String
                         szComboFolder = CStr(comboRemote.Items(iChld))
-                        'if the item contains szFolder in the begining then it is a child directory
-                        If (szComboFolder.StartsWith(szfolder & "/")) Then
+                        'if the item is the row's folder or begins with it then it lies under the row
+                        If ((szComboFolder & "/").StartsWith(szfolder & "/" & lstRemote.Items(iCount).Text & "/")) Then
                             For intIndex = 0 To arLstChecked(iChld).Count - 1
                                 arLstChecked(iChld)(intIndex) = 0
                             Next

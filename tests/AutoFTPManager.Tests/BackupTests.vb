@@ -200,5 +200,37 @@ Public Class BackupTests
                                         Return bFound
                                     End Function))
     End Sub
-End Class
 
+    ' Leaving a folder through the folder box: a visited sub-folder's rows keep the check of its own
+    ' row (here checked), not that of a later row (here an unchecked file).
+    <Fact>
+    Public Sub TheFolderBoxKeepsTheCheckOfAVisitedSubFolder()
+        Dim sRemote As String = ProgramHost.RemoteFolder("j-backup-site10")
+        BackupHost.RemoteFile(sRemote & "/a/f.txt", "f")
+        BackupHost.RemoteFile(sRemote & "/z.txt", "z")
+        BackupHost.NewProfile("j-backup site ten", ProgramHost.LocalFolder("j-backup-prof10"), sRemote)
+        Dim iState As Integer = -1
+        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
+                                                                              f.btnBackup.PerformClick()
+                                                                              f.Close()
+                                                                          End Sub))
+        ProgramHost.WhenShown(Of frmBackupWizard)(Sub(w) BackupHost.Later(w, Sub()
+                                                                                w.btnNext.PerformClick()
+                                                                                w.optSpecific.Checked = True
+                                                                                w.btnNext.PerformClick()   ' -> the site's files
+                                                                                w.lstRemote.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "a").Selected = True
+                                                                                ProgramHost.CallPrivate(w, "lstRemote_DoubleClick", w.lstRemote, EventArgs.Empty)   ' into a
+                                                                                w.btnUpRemote.PerformClick()
+                                                                                w.lstRemote.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "a").Selected = True
+                                                                                ProgramHost.CallPrivate(w, "lstRemote_Click", w.lstRemote, EventArgs.Empty)
+                                                                                w.btnSelectSource.PerformClick()   ' a checked, z.txt not
+                                                                                w.comboRemote.SelectedItem = sRemote & "/a"
+                                                                                iState = w.lstRemote.Items(0).StateImageIndex
+                                                                                w.btnCancel.PerformClick()
+                                                                            End Sub))
+        BackupHost.Run(Sub() BackupHost.ClickToolbar(gfrm_main.tbBackup))
+        ProgramHost.WaitAnswered()
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Equal(1, iState)
+    End Sub
+End Class
