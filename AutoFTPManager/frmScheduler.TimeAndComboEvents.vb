@@ -413,6 +413,10 @@ Partial Friend Class frmScheduler
 						cmdOK.Enabled = False
 					End If
 				End If
+				' On later switches the placeholder is selected, and OK stays disabled.
+				If cmbBackupLabels.Text = "No Backup present" Then
+					cmdOK.Enabled = False
+				End If
 				
 				If cmbBackupLabels.Items.Count = 0 Then
 					' The placeholder is added as an item, so the combo shows a message instead of
