@@ -62,11 +62,11 @@ Public Class cFTPDirList
             .m_sDate = GetDateString(.m_dtDate)
             .m_sTime = GetTimeString(.m_dtDate)
 
-            ' A link name reads "name -> target": the part before "-" is the name and the part
-            ' after, with ">" removed, is the target. "docs -> /var/docs" gives "docs" and
-            ' "/var/docs".
+            ' A link name reads "name -> target": the part before the first "->" is the name and
+            ' the part after, with ">" removed, is the target. "my-docs -> /var/my-docs" gives
+            ' "my-docs" and "/var/my-docs".
             If .m_bIsLink = True Then
-                sLinkParts = sFileName.Split("-".ToCharArray)
+                sLinkParts = sFileName.Split(New String() {"->"}, 2, StringSplitOptions.None)
                 .m_sLinkString = Trim(sLinkParts(1)).Replace(">", "").Trim
                 ' For a relative target, doubled slashes are collapsed to one.
                 If .m_sLinkString.StartsWith("/") = False Then

@@ -21,6 +21,8 @@ Public Class FileManagerRulesTests
                            "-rw-r--r--    1 owner                  77 Feb  7  2020 a.txt" & vbCrLf))
         ' A time instead of a year is this year's (or last year's, for a date still ahead).
         Assert.EndsWith(" 10:30", Parse("-rw-r--r--    1 1000     1000         9 Jan  1 10:30 new.txt" & vbCrLf)(0))
+        ' A link line gives the name before the arrow, hyphens and all.
+        Assert.Equal("web-link|False|7|14 Mar 2019 00:00", Parse("lrwxrwxrwx    1 1000     1000            7 Mar 14  2019 web-link -> my-docs" & vbCrLf)(0))
     End Sub
 
     <Fact>
