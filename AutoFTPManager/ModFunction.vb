@@ -95,7 +95,7 @@ Module ModFunction
             Dim hostNamePattern As New Regex("^([a-zA-Z0-9]*)(([-\._@a-zA-Z0-9])*)([a-zA-Z]|[0-9])$")
             Dim ipAddressPattern As New Regex("^(([0-9]{1,3})\.([0-9]{1,3})\.([0-9]{1,3})\.([0-9]{1,3}))$")
             
-            Dim trailingNumberPattern As New Regex("[\d.]+$")
+            Dim trailingNumberPattern As New Regex("^[\d.]+$")
             Dim trailingNumberMatch As Match = trailingNumberPattern.Match(sHostName)
             If ((trailingNumberMatch.Success)) Then
                 If ((ipAddressPattern.Match(sHostName).Success)) Then

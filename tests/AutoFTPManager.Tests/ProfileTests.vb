@@ -523,6 +523,15 @@ Public Class ProfileTests
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
 
+    ' The server page's host check: a name may end in a digit; text of digits and dots only must
+    ' be a full IP address.
+    <Fact>
+    Public Sub HostCheckTakesANameEndingInADigit()
+        Assert.True(ProgramHost.UI(Function() ModFunction.CheckHostNameForRegularExpression("server1")))
+        Assert.True(ProgramHost.UI(Function() ModFunction.CheckHostNameForRegularExpression("127.0.0.1")))
+        Assert.False(ProgramHost.UI(Function() ModFunction.CheckHostNameForRegularExpression("192.168.1")))
+    End Sub
+
     ' Fifty profiles are the most the program keeps: File > New Profile then shows the limit.
     <Fact>
     Public Sub FiftyProfilesAreTheLimit()
