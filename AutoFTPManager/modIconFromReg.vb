@@ -459,6 +459,10 @@ Module modIconFromReg
                             End Try
 
                         End If
+                    Else
+                        If hIconLarge.ToInt32 <> 0 Then Return hIconLarge
+                        hLibrary = ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", 0, hIconLarge, hIconSmall, 1)
+                        Return hIconLarge
                     End If
                 Else
                     ' A CLSID icon string without a comma falls back to shell32 icon 0.
