@@ -62,7 +62,7 @@ Namespace AutoFTPManager
             Dim hdr As NMHDR
             Dim iItem As Integer
             Dim iButton As Integer
-            Dim pitem As HD_ITEM 'pointer to HDItem
+            Dim pitem As IntPtr 'pointer to HDItem
         End Structure
 
         ' System menu helpers
