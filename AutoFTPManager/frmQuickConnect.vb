@@ -118,14 +118,14 @@ Partial Public Class frmQuickConnect
 
             If Not (oProfile.m_sUserName = txtUser.Text.Trim) Or _
                Not (oProfile.m_sPassWord = txtPassword.Text) Or _
-               Not (oProfile.m_iServerPort = CDbl(txtPort.Text.Trim())) Or _
+               Not (oProfile.m_iServerPort = Val(txtPort.Text.Trim())) Or _
                Not (oProfile.m_sRemoteFolder = txtRemoteFolder.Text.Trim()) Then
 
                 ' The user name is trimmed here but the password is kept exactly as typed.
                 ' Whitespace inside it counts.
                 oProfile.m_sUserName = txtUser.Text.Trim
                 oProfile.m_sPassWord = txtPassword.Text
-                oProfile.m_iServerPort = CInt(txtPort.Text.Trim)
+                oProfile.m_iServerPort = CInt(Val(txtPort.Text.Trim))
                 oProfile.m_sRemoteFolder = txtRemoteFolder.Text.Trim
 
                 If Len(oProfile.m_sRemoteFolder) > 1 And Strings.Right(oProfile.m_sRemoteFolder, 1) = "/" Then
