@@ -177,6 +177,14 @@ Partial Public Class cFMControls
         Catch ex As Exception
             Me.oFrmFileOpenProgress.Close()
             ShowMsgBoxWithOneString(102, ex.Message, gfrm_main)
+        Finally
+            ' The connection of this open ends with it. FTPDisconnect throws after closing the
+            ' control socket when no data socket was opened (Cancel), and there is no engine when
+            ' the name was refused before the first connect.
+            Try
+                objOpenFileFTP.FTPDisconnect()
+            Catch exDisconnect As Exception
+            End Try
         End Try
 
     End Sub

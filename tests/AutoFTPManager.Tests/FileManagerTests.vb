@@ -750,6 +750,8 @@ Public Class FileManagerTests
             Dim sTemp As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "temp", "r.txt")
             Assert.Equal("remote r", File.ReadAllText(sTemp))
             Assert.Equal("notepad " & sTemp, Opened(3).Last())
+            ' The download's own connection ends with the open.
+            Assert.False(oFM.objOpenFileFTP.IsConnected())
             H.Menu(oFM, "cmnuROpenWith")
             Assert.Equal("xdg-open ftp://ftptest:ftptest@127.0.0.1/j-filemgr-openwith/r.txt", Opened(4).Last())
         Finally
