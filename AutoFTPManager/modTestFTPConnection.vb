@@ -99,7 +99,7 @@ Module modTestFTPConnection
                     Result = objTestFTP.FTPConnect(sHostNm, sUserNm, sPassWd, bAutoDialupParam, sDialUpConnectionNameParam, iFTPServerPortParam, Nothing, bActive, False)
             End Select
             ConnectToserverForTestConnection = Result
-            Return True
+            Return Result
         Catch ftpEx As FtpException
             Throw ftpEx
         Catch ex1 As Exception
