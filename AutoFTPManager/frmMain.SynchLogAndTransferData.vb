@@ -576,6 +576,7 @@ Partial Public Class frmMain
                     If ShowMsgBox(AFM_Message.AFM_Messages.msgClosePrevTab, Me) = MsgBoxResult.Yes Then
                         _filler_ClosePressed(_filler, New System.EventArgs)
                     Else
+                        oSynchMutex.ReleaseMutex()
                         bIsSynchComplete = False
                         Exit Function
                     End If
@@ -585,6 +586,8 @@ Partial Public Class frmMain
                 ' -1 means no synch tab to use, and the run is not queued.
                 [iF] = checkAnyEarlierSynchTab(GetProfileDescForName(szprofilename), True)
                 If [iF] = -1 Then
+                    oSynchMutex.ReleaseMutex()
+                    bIsSynchComplete = False
                     Exit Function
                 End If
                 Dim tbTab As Crownwood.Magic.Controls.TabPage = _filler.TabPages([iF])

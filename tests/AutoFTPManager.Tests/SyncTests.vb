@@ -236,6 +236,22 @@ Public Class SyncTests
     End Sub
 
     <Fact>
+    Public Sub AContinueThatFindsNoTabOfItsProfileLeavesLaterTransfersFree()
+        ' With " [" in its description, Continue File Transfer finds no tab of the profile.
+        Dim oBracket As New SyncSite("bracket [1]")
+        oBracket.LocalFile("a.txt", "a")
+        oBracket.Scan()
+        oBracket.Continue()
+
+        ' Another profile's automated transfer still starts, and its bytes still arrive.
+        Dim oSite As New SyncSite("afterbracket")
+        oSite.LocalFile("b.txt", "b")
+        oSite.Scan()
+        Assert.Equal("Automated Transfer Completed ", oSite.Transfer())
+        Assert.Equal("b", oSite.RemoteText("b.txt"))
+    End Sub
+
+    <Fact>
     Public Sub WithUploadResumeOffTheNextRunSendsAStoppedUploadAfresh()
         Dim oSite As New SyncSite("freshup")
         oSite.LocalFile("part.txt", "the whole local file")
