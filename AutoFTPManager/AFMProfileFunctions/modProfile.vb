@@ -14,6 +14,7 @@ Public Module modProfile
     ''' </summary>
     Private Const m_iProfileFileParamCount As Integer = 41
     Public g_sProfileFileName As String
+    Private ReadOnly m_oProfileLock As New Object
 
     ''' <summary>
     ''' Maps "user@host" (host with any suffix) to description. It is filled only by
@@ -208,7 +209,7 @@ Public Module modProfile
         Try
             If CheckProfileFileForChange() Then Return Nothing
 
-            System.Threading.Monitor.Enter(oAsyncFile)
+            System.Threading.Monitor.Enter(m_oProfileLock)
 
 
             bFileOp = False
@@ -269,7 +270,7 @@ Public Module modProfile
 
             chSeparator = New System.Char() {g_sProfileFileSep}
             sProfileRecord = sTempRecord.Split(chSeparator)
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
 
             ' Index 30 is the description, because index 0 of sTempRecord is the record number.
             Return sProfileRecord(30)
@@ -277,12 +278,12 @@ Public Module modProfile
             ' A thread abort closes the file and returns the default value without a report. The
             ' runtime raises the abort again when this handler ends.
             If Not oAsyncFile Is Nothing Then oAsyncFile.Close()
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             Exit Function
         Catch oException As Exception
             'Clean up resources before displaying an error message
             If Not oAsyncFile Is Nothing Then oAsyncFile.Close()
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             oBugReport = New frmSendError
             With oBugReport
                 .FormNameForBug = "modProfile"
@@ -873,7 +874,7 @@ Public Module modProfile
         Try
             If CheckProfileFileForChange() Then Return False
 
-            System.Threading.Monitor.Enter(oAsyncFile)
+            System.Threading.Monitor.Enter(m_oProfileLock)
 
             bFileOp = False
             While Not bFileOp
@@ -936,15 +937,15 @@ Public Module modProfile
                 oAsyncFile.PrintLine(CryptString(sProfile(i), True))
             Next
             oAsyncFile.Close()
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             Return True
         Catch oThreadException As Threading.ThreadAbortException
             If Not oAsyncFile Is Nothing Then oAsyncFile.Close()
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             Exit Function
         Catch oException As Exception
             If Not oAsyncFile Is Nothing Then oAsyncFile.Close()
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             oBugReport = New frmSendError
             With oBugReport
                 .FormNameForBug = "modProfile"
@@ -1165,6 +1166,7 @@ Public Module modProfile
         Try
             If CheckProfileFileForChange() Then Return Nothing
 
+            System.Threading.Monitor.Enter(m_oProfileLock)
             ' The count comes from a separate open, and the array holds indexes 1 to that count.
             iProfileCount = GetProfilesCount()
             If iProfileCount = 0 Then
@@ -1172,8 +1174,6 @@ Public Module modProfile
             Else
                 ReDim sProfileRecords(iProfileCount)
             End If
-
-            System.Threading.Monitor.Enter(oAsyncFile)
 
             bFileOp = False
             While Not bFileOp
@@ -1225,15 +1225,15 @@ Public Module modProfile
             oAsyncFile.Close()
             chSeparator = New System.Char() {g_sProfileFileSep}
             sProfileRecord = sTempProfileData.Split(chSeparator)
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             Return sProfileRecord(30)
         Catch oThreadException As Threading.ThreadAbortException
             If Not oAsyncFile Is Nothing Then oAsyncFile.Close()
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             Exit Function
         Catch oException As Exception
             If Not oAsyncFile Is Nothing Then oAsyncFile.Close()
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             oBugReport = New frmSendError
             With oBugReport
                 .FormNameForBug = "modProfile"
@@ -1273,7 +1273,7 @@ Public Module modProfile
         Try
             iRecordToModify = -1
             iFileHandle = FreeFile()
-            System.Threading.Monitor.Enter(oAsyncFile)
+            System.Threading.Monitor.Enter(m_oProfileLock)
             'If the file does not exist then create it and write the first line into it
             'showing the profile count as zero. This ensures that the file is always available
 
@@ -1637,16 +1637,16 @@ Public Module modProfile
                 oAsyncFile.Close()
             End If
 
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
 
             oAsyncFile.Close()
         Catch oThreadException As Threading.ThreadAbortException
             If Not oAsyncFile Is Nothing Then oAsyncFile.Close()
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             Exit Function
         Catch oException As Exception
             If Not oAsyncFile Is Nothing Then oAsyncFile.Close()
-            System.Threading.Monitor.Exit(oAsyncFile)
+            System.Threading.Monitor.Exit(m_oProfileLock)
             ' An exception that modExceptionHandling.IsGenIOException accepts ends the check
             ' without any report. The function returns whatever result was set before the
             ' exception.

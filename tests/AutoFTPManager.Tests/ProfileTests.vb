@@ -532,6 +532,32 @@ Public Class ProfileTests
         Assert.False(ProgramHost.UI(Function() ModFunction.CheckHostNameForRegularExpression("192.168.1")))
     End Sub
 
+    ' Profiles written from two threads at once: every record is kept.
+    <Fact>
+    Public Sub ProfilesWrittenFromTwoThreadsAtOnceAreAllKept()
+        Dim iBefore As Integer = ProgramHost.UI(Function() modProfile.GetProfilesCount())
+        modProfile.g_bModifyProfile = False
+        Dim oWriters() As Threading.Thread = Enumerable.Range(0, 2).Select(Function(t) New Threading.Thread(
+            Sub()
+                For i As Integer = 1 To 10
+                    modProfile.ProfileWrite(New modProfile.udtProfileRec With {.m_sHostName = "race" & t & "x" & i & ".example",
+                        .m_sUserName = "u", .m_sPassWord = "p", .m_sLocalFolder = "/", .m_sRemoteFolder = "/", .m_sProfileDesc = "jp race " & t & " " & i})
+                Next
+            End Sub)).ToArray()
+        Array.ForEach(oWriters, Sub(o) o.Start())
+        Array.ForEach(oWriters, Sub(o) o.Join())
+        Try
+            Assert.Equal(iBefore + 20, ProgramHost.UI(Function() CInt(modProfile.GetProfilesCount())))
+        Finally
+            ProgramHost.UI(Sub()
+                               For i As Integer = modProfile.GetProfilesCount() To iBefore + 1 Step -1
+                                   modProfile.DeleteProfile(CShort(i))
+                               Next
+                           End Sub)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
+
     ' Fifty profiles are the most the program keeps: File > New Profile then shows the limit.
     <Fact>
     Public Sub FiftyProfilesAreTheLimit()
