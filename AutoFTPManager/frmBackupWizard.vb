@@ -802,11 +802,11 @@ Public Class frmBackupWizard
                                 ' which moved into its place is not skipped.
                                 While intIndexOfItem <= arLstItemsSelected.Count - 1
                                     szTemp = CStr(arLstItemsSelected(intIndexOfItem))
-                                    If (szTemp.StartsWith(comboRemote.Text & "/" & litem.Text)) Then
+                                    If ((szTemp & "/").StartsWith(comboRemote.Text & "/" & litem.Text & "/")) Then
                                         arLstItemsSelected.RemoveAt(intIndexOfItem)
                                         intIndexOfItem -= 1
                                     ElseIf (szTemp.StartsWith("*" & comboRemote.Text & _
-                                            "/" & litem.Text)) Then
+                                            "/" & litem.Text & "/")) Then
                                         arLstItemsSelected.RemoveAt(intIndexOfItem)
                                         intIndexOfItem -= 1
                                     End If
@@ -826,11 +826,11 @@ Public Class frmBackupWizard
                                 intIndexOfItem = 0
                                 While intIndexOfItem <= arLstItemsSelected.Count - 1
                                     szTemp = CStr(arLstItemsSelected(intIndexOfItem))
-                                    If (szTemp.StartsWith(comboRemote.Text & "/" & litem.Text)) Then
+                                    If ((szTemp & "/").StartsWith(comboRemote.Text & "/" & litem.Text & "/")) Then
                                         arLstItemsSelected.RemoveAt(intIndexOfItem)
                                         intIndexOfItem -= 1
                                     ElseIf (szTemp.StartsWith("*" & comboRemote.Text & _
-                                            "/" & litem.Text)) Then
+                                            "/" & litem.Text & "/")) Then
                                         arLstItemsSelected.RemoveAt(intIndexOfItem)
                                         intIndexOfItem -= 1
                                     End If

@@ -233,4 +233,44 @@ Public Class BackupTests
         Assert.Equal("", ProgramHost.TakeErrors())
         Assert.Equal(1, iState)
     End Sub
+
+    ' Checking a folder by its box keeps a chosen file whose name begins with the folder's name.
+    <Fact>
+    Public Sub CheckingAFolderKeepsAChosenFileWhoseNameBeginsWithIt()
+        Dim sRemote As String = ProgramHost.RemoteFolder("j-backup-site11")
+        BackupHost.RemoteFile(sRemote & "/ab/x.txt", "x")
+        BackupHost.RemoteFile(sRemote & "/abc.txt", "abc")
+        Dim sDest As String = ProgramHost.LocalFolder("j-backup-dest11")
+        BackupHost.NewProfile("j-backup site eleven", ProgramHost.LocalFolder("j-backup-prof11"), sRemote)
+        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
+                                                                              f.btnBackup.PerformClick()
+                                                                              f.Close()
+                                                                          End Sub))
+        ProgramHost.WhenShown(Of frmBackupWizard)(Sub(w) BackupHost.Later(w, Sub()
+                                                                                w.btnNext.PerformClick()
+                                                                                w.optSpecific.Checked = True
+                                                                                w.btnNext.PerformClick()   ' -> the site's files
+                                                                                w.lstRemote.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "abc.txt").Selected = True
+                                                                                ProgramHost.CallPrivate(w, "lstRemote_Click", w.lstRemote, EventArgs.Empty)
+                                                                                w.btnSelectSource.PerformClick()   ' abc.txt chosen
+                                                                                Dim oFolder As ListViewItem = w.lstRemote.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "ab")
+                                                                                Dim oClick As New MouseEventArgs(MouseButtons.Left, 1, oFolder.Bounds.Left + 5, oFolder.Bounds.Top + 2, 0)
+                                                                                ProgramHost.CallPrivate(w, "lstRemote_MouseDown", w.lstRemote, oClick)
+                                                                                ProgramHost.CallPrivate(w, "lstRemote_MouseUp", w.lstRemote, oClick)   ' ab checked by its box
+                                                                                w.btnNext.PerformClick()   ' -> destination
+                                                                                w.txtDestination.Text = sDest
+                                                                                w.txtIdentifier.Text = "prefix"
+                                                                                w.txtDescription.Text = "ab and abc.txt"
+                                                                                w.btnNext.PerformClick()   ' -> summary
+                                                                                Desktop.XDoTool("windowfocus --sync " & w.Handle.ToString())
+                                                                                w.btnNext.PerformClick()   ' Finish
+                                                                            End Sub))
+        BackupHost.Answer()
+        BackupHost.Run(Sub() gfrm_main.mnuToolsBackup.PerformClick())
+        ProgramHost.WaitAnswered()
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Equal("The backup has been completed.", BackupHost.TakeMessages())
+        Assert.Equal("x", File.ReadAllText(Path.Combine(sDest, "prefix", "ab", "x.txt")))
+        Assert.Equal("abc", File.ReadAllText(Path.Combine(sDest, "prefix", "abc.txt")))
+    End Sub
 End Class
