@@ -124,14 +124,16 @@ Public Class cCleanUpCache
     End Function
     ''' <summary>
     ''' Deletes each record on the server, folders recursively and files one by one. bFailed ends
-    ''' the retry loop for an item: it is set after a successful delete as well as after giving up.
-    ''' Returns True when the list is Nothing or every item was attempted. An exception other than
-    ''' FtpException skips the remaining items, shows the error dialog and returns False.
+    ''' the retry loop for an item: it is set after a successful delete as well as after giving up,
+    ''' and at once for an item inside a folder that an earlier record deleted. Returns True when
+    ''' the list is Nothing or every item was attempted. An exception other than FtpException skips
+    ''' the remaining items, shows the error dialog and returns False.
     ''' </summary>
     Public Function CleanUp(ByVal oCleanUpFileRecs() As udtCleanupFileRec) As Boolean
         Dim bFailed As Boolean
         Dim i As Int32
         Dim iErrCount As Int16
+        Dim arLstDeletedDirs As New ArrayList
 
         Try
             If oCleanUpFileRecs Is Nothing Then
@@ -140,6 +142,10 @@ Public Class cCleanUpCache
             End If
             For i = LBound(oCleanUpFileRecs) To UBound(oCleanUpFileRecs)
                 bFailed = False
+                ' An item inside a folder deleted above went with that folder's recursive delete.
+                For Each szDeletedDir As String In arLstDeletedDirs
+                    If oCleanUpFileRecs(i).m_sName.StartsWith(szDeletedDir & "/") Then bFailed = True
+                Next
                 If oCleanUpFileRecs(i).m_bIsDirectory = True Then
                     While Not bFailed
                         Try
@@ -148,6 +154,7 @@ Public Class cCleanUpCache
                             End If
                             RaiseEvent eStartingDelete(oCleanUpFileRecs(i).m_sName, True)
                             objFTP.RecurseFolderDelete(oCleanUpFileRecs(i).m_sName)
+                            arLstDeletedDirs.Add(oCleanUpFileRecs(i).m_sName)
                             ' i is zero-based, so the first of 5 items reports 0 of 5 and the last
                             ' reports 4 of 5.
                             RaiseEvent eDeletionComplete(oCleanUpFileRecs(i).m_sName, oCleanUpFileRecs(i).m_bIsDirectory, i, oCleanUpFileRecs.Length)

@@ -37,6 +37,24 @@ Public Class CleanupTests
         Assert.Equal({"b.txt"}, Directory.GetFileSystemEntries(ProgramHost.FtpRoot & sRemote & "/keep").Select(Function(s) Path.GetFileName(s)))
     End Sub
 
+    ' The scheduled cleanup deletes a folder that only the server has, with all that it holds, and
+    ' reports no failure for what went with it.
+    <Fact>
+    Public Sub TheScheduledCleanupDeletesAServerOnlyFolderWithoutFailures()
+        Dim sRemote As String = ProgramHost.RemoteFolder("j-backup-clean5")
+        BackupHost.RemoteFile(sRemote & "/gone/inner.txt", "stale")
+        BackupHost.RemoteFile(sRemote & "/gone/deep/deep.txt", "stale")
+        Dim sDesc As String = BackupHost.NewProfile("j-backup clean five", ProgramHost.LocalFolder("j-backup-clean5"), sRemote)
+        Dim oCleanUp As New cCleanUpCache(AFMProfileFunctions.modProfile.GetProfileNameForDesc(sDesc))
+        Dim oFailed As New List(Of String)
+        AddHandler oCleanUp.eDeletionFailed, Sub(sName As String, bIsDirectory As Boolean, sError As String) oFailed.Add(sName)
+
+        Assert.Null(oCleanUp.CleanUpForScheduler())
+        Assert.Equal("", ProgramHost.TakeErrors())
+        Assert.Empty(oFailed)
+        Assert.Empty(Directory.GetFileSystemEntries(ProgramHost.FtpRoot & sRemote))
+    End Sub
+
     ' The notice shows while the server is asked; Cancel then stops the cleanup midway (here while
     ' a server that never answers keeps it waiting) and frees the profile for the next operation.
     <Fact>
