@@ -614,7 +614,7 @@ Public Class frmRemoteFolder
             ' The placeholder is removed only after the listing succeeded. A folder whose listing
             ' failed keeps it and can be expanded again to retry.
             If tvnLast.FirstNode.Text = m_sDummyString Then
-                tvnLast.FirstNode.Remove()
+                trvRemote.Invoke(New MethodInvoker(AddressOf tvnLast.FirstNode.Remove))
             End If
 
             For i = 1 To objNewFolder.Count()
@@ -628,12 +628,14 @@ Public Class frmRemoteFolder
 
             trvRemote.Invoke(New CollapseTreeViewDelegate(AddressOf CollapseTreeView))
 
-            lblLoading.Hide()
-            Me.cmdOK.Enabled = True
-            tvnExpandNode.EnsureVisible()
-            tvnExpandNode.Expand()
-            trvRemote.SelectedNode = tvnExpandNode
-            trvRemote.Focus()
+            trvRemote.Invoke(New MethodInvoker(Sub()
+                                                   lblLoading.Hide()
+                                                   Me.cmdOK.Enabled = True
+                                                   tvnExpandNode.EnsureVisible()
+                                                   tvnExpandNode.Expand()
+                                                   trvRemote.SelectedNode = tvnExpandNode
+                                                   trvRemote.Focus()
+                                               End Sub))
         Catch ex As ThreadAbortException
             trvRemote.Focus()
             lblLoading.Hide()

@@ -81,6 +81,7 @@ Public Class ProfileTests
     <Fact>
     Public Sub RemoteFolderBrowseListsTheServersFoldersAndReturnsTheChosenOne()
         ProgramHost.RemoteFolder("j-profiles-browse")
+        Directory.CreateDirectory(Path.Combine(ProgramHost.FtpRoot, "j-profiles-browse", "inner"))
         Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuFileQuickConnect.PerformClick())
         Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
         FillServerPage(w, "jp browse", ProgramHost.LocalFolder("browse"), "")
@@ -96,6 +97,13 @@ Public Class ProfileTests
                 oFolder = ProgramHost.UI(Function() If(r.trvRemote.Nodes.Count = 0, Nothing, r.trvRemote.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "j-profiles-browse")))
             End While
             Assert.NotNull(oFolder)
+            ' Expanding the folder lists its sub-folder in place of the placeholder.
+            ProgramHost.UI(Sub() oFolder.Expand())
+            dtEnd = Date.Now.AddSeconds(30)
+            While ProgramHost.UI(Function() oFolder.Nodes.Count = 0 OrElse oFolder.Nodes(0).Text <> "inner" OrElse Not r.cmdOK.Enabled) AndAlso Date.Now < dtEnd
+                Threading.Thread.Sleep(200)
+            End While
+            Assert.Equal({"inner"}, ProgramHost.UI(Function() oFolder.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()))
             ProgramHost.UI(Sub() r.trvRemote.SelectedNode = oFolder)
             ProgramHost.UI(Sub() r.cmdOK.PerformClick())
             WaitDone(oBrowsed)
