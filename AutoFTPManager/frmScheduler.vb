@@ -84,6 +84,7 @@ Partial Friend Class frmScheduler
 				frMonthly.Visible = True
 				If Not m_bIsModify Or cmbMonthly.SelectedIndex = - 1 Then
 					' Days are limited to 1-28 so the chosen day exists in every month.
+					cmbMonthly.Items.Clear()
 					For i = 1 To 28
 						cmbMonthly.Items.Add(Format(i, "00"))
 					Next 
