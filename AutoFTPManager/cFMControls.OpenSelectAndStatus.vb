@@ -43,6 +43,7 @@ Partial Public Class cFMControls
                 End If
 
                 'Create Thread
+                m_oFileToOpen = lstFMRemote.SelectedItems(0)
                 threadFileOpen = New Thread(New ThreadStart(AddressOf openRemoteFile))
                 threadFileOpen.Name = "Open File for File Manager"
                 ' The window is created and shown here, before Start, because openRemoteFile
@@ -94,22 +95,22 @@ Partial Public Class cFMControls
     End Function
 
     ''' <summary>
-    ''' Runs on threadFileOpen, not the UI thread. It downloads the first selected remote file into
-    ''' StartupPath\temp and then opens it. Every handler closes the progress window, and an aborted
-    ''' thread ends in the ThreadAbortException branch.
+    ''' Runs on threadFileOpen, not the UI thread. It downloads m_oFileToOpen, the remote file that
+    ''' was selected when Open was chosen, into StartupPath\temp and then opens it. Every handler
+    ''' closes the progress window, and an aborted thread ends in the ThreadAbortException branch.
     ''' </summary>
     Private Sub openRemoteFile()
         ' Defaults to Yes, so a file that is not yet in temp is downloaded without asking.
         Dim iConfirmationForOverWriteLocalFile As ConfirmActionForOpenRemoteFile = ConfirmActionForOpenRemoteFile.Yes
         Dim sCurrentAddressBar As String = Me.GetLastItemFromRemoteAddressbar()
-        Dim sName As String = lstFMRemote.SelectedItems(0).Text
-        Dim sPath As String = Me.GetLastItemFromRemoteAddressbar() & "/" & Me.lstFMRemote.SelectedItems(0).Text
+        Dim sName As String = m_oFileToOpen.Text
+        Dim sPath As String = Me.GetLastItemFromRemoteAddressbar() & "/" & m_oFileToOpen.Text
         ' Collapses the doubled slash that appears at the root. For example, "/" & "/" & "a.txt"
         ' gives "//a.txt", which becomes "/a.txt".
         sPath = sPath.Replace("//", "/")
         ' Val yields 0 for text that does not start with a number, so the size passed to the
         ' download can be 0.
-        Dim lSize As Long = CLng(Val(lstFMRemote.SelectedItems(0).SubItems(1).Text))
+        Dim lSize As Long = CLng(Val(m_oFileToOpen.SubItems(1).Text))
         Dim sLocalPath As String = System.Windows.Forms.Application.StartupPath & "\temp\" & sName
         Try
             oFrmFileOpenProgress.Text = "0% - Downloading: " & sName & " (0%)"
@@ -136,7 +137,7 @@ Partial Public Class cFMControls
             ' Asks only when a local copy already exists. Yes re-downloads the file, Resume
             ' continues the existing copy, and Cancel opens nothing.
             If File.Exists(sLocalPath) Then
-                Dim sModTime As String = lstFMRemote.SelectedItems(0).SubItems(3).Text
+                Dim sModTime As String = m_oFileToOpen.SubItems(3).Text
                 iConfirmationForOverWriteLocalFile = IsOverwriteLocalFile(sLocalPath, CStr(lSize), sModTime)
             End If
 

@@ -142,6 +142,8 @@ Partial Public Class cFMControls
     Private Const DROPEFFECT_LINK As Integer = 4
     Private oFrmFileOpenProgress As frmFMProgress
     Private threadFileOpen As System.Threading.Thread
+    ' The remote item that Open downloads, taken on the UI thread before threadFileOpen starts.
+    Private m_oFileToOpen As ListViewItem
     Private m_lvLocCurrentItem As ListViewItem
     Private m_lvRemCurrentItem As ListViewItem
     Private New9m_iUploadLimit As Integer

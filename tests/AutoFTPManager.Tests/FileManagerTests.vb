@@ -745,13 +745,19 @@ Public Class FileManagerTests
             Assert.Equal("xdg-open " & Path.Combine(sLocal, "a.txt"), Opened(2).Last())
 
             H.SelectItems(oFM, oRemote, "r.txt")
-            H.Menu(oFM, "CMnuRtClicklvItemRemOpen")
+            ' A right-click beside the name clears the selection as the download starts; the file
+            ' chosen is still the one opened.
+            ProgramHost.UI(Sub()
+                               DirectCast(H.Field(oFM, "CMnuRtClicklvItemRemOpen"), MenuItem).PerformClick()
+                               oRemote.SelectedItems.Clear()
+                           End Sub)
             H.WaitTransfer(oFM)
             Dim sTemp As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "temp", "r.txt")
             Assert.Equal("remote r", File.ReadAllText(sTemp))
             Assert.Equal("notepad " & sTemp, Opened(3).Last())
             ' The download's own connection ends with the open.
             Assert.False(oFM.objOpenFileFTP.IsConnected())
+            H.SelectItems(oFM, oRemote, "r.txt")
             H.Menu(oFM, "cmnuROpenWith")
             Assert.Equal("xdg-open ftp://ftptest:ftptest@127.0.0.1/j-filemgr-openwith/r.txt", Opened(4).Last())
         Finally
