@@ -86,6 +86,15 @@ Public NotInheritable Class BackupHost
         f.BeginInvoke(oAction)
     End Sub
 
+    ' When the site's Backup and Restore dialog shows: presses its Backup button (or Restore) and
+    ' closes it, which opens that wizard.
+    Public Shared Sub OpenFromSiteBackUp(Optional ByVal bRestore As Boolean = False)
+        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) Later(f, Sub()
+                                                                If bRestore Then f.btnRestore.PerformClick() Else f.btnBackup.PerformClick()
+                                                                f.Close()
+                                                            End Sub))
+    End Sub
+
     ' The texts of the program's messages (frmAutoSizeMessage) answered by Answer.
     Public Shared Messages As New List(Of String)
 

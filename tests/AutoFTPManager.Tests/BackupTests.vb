@@ -14,10 +14,7 @@ Public Class BackupTests
         Dim sDest As String = ProgramHost.LocalFolder("j-backup-dest1")
         Dim sDesc As String = BackupHost.NewProfile("j-backup site one", ProgramHost.LocalFolder("j-backup-prof1"), sRemote)
 
-        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
-                                                                              f.btnBackup.PerformClick()
-                                                                              f.Close()
-                                                                          End Sub))
+        BackupHost.OpenFromSiteBackUp()
         ProgramHost.WhenShown(Of frmBackupWizard)(Sub(w) BackupHost.Later(w, Sub()
                                                                                 w.btnNext.PerformClick()   ' welcome -> what to back up
                                                                                 w.optSpecific.Checked = True
@@ -78,10 +75,7 @@ Public Class BackupTests
                        End Sub)
         Dim sPages As New List(Of String)
 
-        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
-                                                                              f.btnBackup.PerformClick()
-                                                                              f.Close()
-                                                                          End Sub))
+        BackupHost.OpenFromSiteBackUp()
         ProgramHost.WhenShown(Of frmBackupWizard)(Sub(w) BackupHost.Later(w, Sub()
                                                                                 w.btnNext.PerformClick()
                                                                                 w.optSpecific.Checked = True
@@ -175,10 +169,7 @@ Public Class BackupTests
     Public Sub ABackupThatCannotLogOnSaysSoAndLeavesNothing()
         Dim sDest As String = ProgramHost.LocalFolder("j-backup-dest9")
         BackupHost.NewProfile("j-backup site nine", ProgramHost.LocalFolder("j-backup-prof9"), ProgramHost.RemoteFolder("j-backup-site9"), "wrong")
-        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
-                                                                              f.btnBackup.PerformClick()
-                                                                              f.Close()
-                                                                          End Sub))
+        BackupHost.OpenFromSiteBackUp()
         ProgramHost.WhenShown(Of frmBackupWizard)(Sub(w) BackupHost.Later(w, Sub()
                                                                                 w.btnNext.PerformClick()
                                                                                 w.btnNext.PerformClick()
@@ -210,10 +201,7 @@ Public Class BackupTests
         BackupHost.RemoteFile(sRemote & "/z.txt", "z")
         BackupHost.NewProfile("j-backup site ten", ProgramHost.LocalFolder("j-backup-prof10"), sRemote)
         Dim iState As Integer = -1
-        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
-                                                                              f.btnBackup.PerformClick()
-                                                                              f.Close()
-                                                                          End Sub))
+        BackupHost.OpenFromSiteBackUp()
         ProgramHost.WhenShown(Of frmBackupWizard)(Sub(w) BackupHost.Later(w, Sub()
                                                                                 w.btnNext.PerformClick()
                                                                                 w.optSpecific.Checked = True
@@ -242,10 +230,7 @@ Public Class BackupTests
         BackupHost.RemoteFile(sRemote & "/abc.txt", "abc")
         Dim sDest As String = ProgramHost.LocalFolder("j-backup-dest11")
         BackupHost.NewProfile("j-backup site eleven", ProgramHost.LocalFolder("j-backup-prof11"), sRemote)
-        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
-                                                                              f.btnBackup.PerformClick()
-                                                                              f.Close()
-                                                                          End Sub))
+        BackupHost.OpenFromSiteBackUp()
         ProgramHost.WhenShown(Of frmBackupWizard)(Sub(w) BackupHost.Later(w, Sub()
                                                                                 w.btnNext.PerformClick()
                                                                                 w.optSpecific.Checked = True

@@ -5,10 +5,7 @@ Public Class RestoreTests
     ' Opens the Restore Wizard from the toolbar's Backup window, picks the backup, sets the
     ' destination and clicks Finish.
     Private Shared Sub Restore(ByVal sLabel As String, ByVal bRemote As Boolean, ByVal sTo As String, ByVal sBackups As List(Of String))
-        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
-                                                                              f.btnRestore.PerformClick()
-                                                                              f.Close()
-                                                                          End Sub))
+        BackupHost.OpenFromSiteBackUp(True)
         ProgramHost.WhenShown(Of frmRestorationWizard)(Sub(w) BackupHost.Later(w, Sub()
                                                                                      w.btnRestoreNext.PerformClick()   ' welcome -> the backups
                                                                                      For Each o As Object In w.comboSelectBackup.Items
@@ -100,10 +97,7 @@ Public Class RestoreTests
     Public Sub TheRestoreWizardsCancelClosesIt()
         BackupHost.NewProfile("j-backup site eight", ProgramHost.LocalFolder("j-backup-prof8"), ProgramHost.RemoteFolder("j-backup-site8"))
         Dim oWizard As frmRestorationWizard = Nothing
-        ProgramHost.WhenShown(Of frmSiteBackUp)(Sub(f) BackupHost.Later(f, Sub()
-                                                                              f.btnRestore.PerformClick()
-                                                                              f.Close()
-                                                                          End Sub))
+        BackupHost.OpenFromSiteBackUp(True)
         ProgramHost.WhenShown(Of frmRestorationWizard)(Sub(w) BackupHost.Later(w, Sub()
                                                                                      oWizard = w
                                                                                      w.btnRestoreNext.PerformClick()
