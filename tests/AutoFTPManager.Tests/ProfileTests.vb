@@ -92,7 +92,8 @@ Public Class ProfileTests
             Dim r As frmRemoteFolder = WaitShown(Of frmRemoteFolder)()
             Dim oFolder As TreeNode = Nothing
             Dim dtEnd As Date = Date.Now.AddSeconds(30)
-            While oFolder Is Nothing AndAlso Date.Now < dtEnd
+            ' Until the first listing has ended too: a folder expanded while a listing runs is refused.
+            While (oFolder Is Nothing OrElse CType(FileManagerHost.Field(r, "thdGetHierarchy"), Threading.Thread).IsAlive) AndAlso Date.Now < dtEnd
                 Threading.Thread.Sleep(200)
                 oFolder = ProgramHost.UI(Function() If(r.trvRemote.Nodes.Count = 0, Nothing, r.trvRemote.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "j-profiles-browse")))
             End While
