@@ -630,6 +630,7 @@ Public Class cThreading
             Next iCnt
 
             If iTempCount = -1 Then
+                g_ThreadRearrangeMutex.ReleaseMutex()
                 Exit Sub
             End If
 

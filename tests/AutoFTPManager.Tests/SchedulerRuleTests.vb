@@ -283,6 +283,18 @@ Public Class SchedulerRuleTests
     End Sub
 
     <Fact>
+    Public Sub AStopOfAProfileThatIsNotRunningLeavesTheNextTaskFreeToStop()
+        Dim oThreading As New cThreading
+        Dim tTask As New System.Threading.Thread(Sub() oThreading.StopThread("j-sched running", "0", False)) With {.Name = "j-sched task"}
+        oThreading.oThreadInfos = {New cThreading.udtThreadInfo With {.m_sProfileName = "j-sched running", .m_sThreadName = "j-sched task", .m_iTaskNumber = -1}}
+        oThreading.thdTasks = {tTask}
+        ProgramHost.UI(Sub() oThreading.StopThread("j-sched not running", "Aborted", True))
+        tTask.Start()
+        Assert.True(tTask.Join(10000))
+        Assert.Null(oThreading.oThreadInfos)
+    End Sub
+
+    <Fact>
     Public Sub GetBackUpRecordOfAMissingLabelEndsAndLeavesTheBackupFileFree()
         ProgramHost.Start()
         Dim sFile As String = ProgramHost.UI(Function() Path.Combine(Application.StartupPath, "backupinfo.bkf"))
