@@ -11,7 +11,7 @@ Imports AFMUIL.uilButton
 Namespace AutoFTPManager
 Partial Friend Class frmScheduler
 	Inherits System.Windows.Forms.Form
-    Private Sub ModifyTask()
+    Private Function ModifyTask() As Boolean
         Dim oTaskFile As New cAsyncFile
         Dim TaskInput As String
         Dim iTaskFIleNum As Integer
@@ -25,6 +25,7 @@ Partial Friend Class frmScheduler
             ' Passing the task number keeps the previous launch when modifying and appends the
             ' state field.
             TaskInput = Me.GatherInput(m_iTaskNumber)
+            If TaskInput Is Nothing Then Exit Function
 
 
             iTaskFIleNum = FreeFile()
@@ -111,6 +112,7 @@ Partial Friend Class frmScheduler
             Next
 
             oTaskFile.Close()
+            Return True
 
         Catch excep As System.Exception
             oTaskFile.Close()
@@ -127,7 +129,7 @@ Partial Friend Class frmScheduler
 
             errorBug.ShowDialog()
         End Try
-    End Sub
+    End Function
 
     Private Function GatherInput(Optional ByVal iTaskNumber As Short = 0) As String
         Dim iMonth As Short
@@ -272,8 +274,7 @@ Partial Friend Class frmScheduler
             End If
 
         Catch excep As System.Exception
-            ' After the dialog the function returns Nothing. ModifyTask would then write only the
-            ' task number and "?".
+            ' After the dialog the function returns Nothing, and the task is not saved.
             Dim errorBug As New frmSendError
             With errorBug
                 .FormNameForBug = "frmSchduler"
