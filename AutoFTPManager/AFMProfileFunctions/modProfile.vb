@@ -1894,10 +1894,9 @@ Public Module modProfile
     End Function
 
     ''' <summary>
-    ''' Reads every record into a 0-based array in file order, so index 0 is record 1. Unlike
-    ''' ProfileRead, it never sets fields 30 to 34 (description, include list, the two newer
-    ''' settings and the modification-time flag), so these stay at their defaults. Returns Nothing
-    ''' when the file has no records, or when CheckProfileFileForChange created or repaired it.
+    ''' Reads every record into a 0-based array in file order, so index 0 is record 1, with the
+    ''' fields that ProfileRead sets. Returns Nothing when the file has no records, or when
+    ''' CheckProfileFileForChange created or repaired it.
     ''' </summary>
     Public Function GetAllProfileRecords() As udtProfileRec()
         Dim iFileHandle As Short
@@ -1997,6 +1996,11 @@ Public Module modProfile
                     udtProfileReturn.m_bRemoteCache = False
                 End If
                 udtProfileReturn.m_iCacheExpiry = CType(Val(sProfileRecords(29)), Integer)
+                udtProfileReturn.m_sProfileDesc = sProfileRecords(30)
+                udtProfileReturn.m_oIncludeList = GetIncludeList(sProfileRecords(31))
+                udtProfileReturn.m_iLfNewer = CType(Val(Trim(sProfileRecords(32))), Short)
+                udtProfileReturn.m_iRfNewer = CType(Val(Trim(sProfileRecords(33))), Short)
+                udtProfileReturn.m_bChangeModificationTimeAfterUpload = (Val(Trim(sProfileRecords(34))) = 1)
                 udtProfileReturn.m_ilsize = CType(Val(Trim(sProfileRecords(35))), Short)
                 udtProfileReturn.m_irsize = CType(Val(Trim(sProfileRecords(36))), Short)
                 udtProfileReturn.m_actionrule = CType(Val(Trim(sProfileRecords(37))), Short)

@@ -456,6 +456,10 @@ Public Class ProfileTests
         Assert.Equal({"/r/x.txt"}, p.m_oIgnoreList.GetRemoteIgnoreList())
         Assert.Equal({".tmp"}, p.m_oIgnoreList.GetExtensionIgnoreList())
         Assert.Equal({"/l\y.txt"}, p.m_oIncludeList.GetLocalFileIncludeList())
+        ' The bulk reader reads the same fields.
+        Dim a As modProfile.udtProfileRec = ProgramHost.UI(Function() modProfile.GetAllProfileRecords()(iCount - 1))
+        Assert.Equal({"jp record", "1", "3", "True"}, {a.m_sProfileDesc, CStr(a.m_iLfNewer), CStr(a.m_iRfNewer), CStr(a.m_bChangeModificationTimeAfterUpload)})
+        Assert.Equal({"/l\y.txt"}, a.m_oIncludeList?.GetLocalFileIncludeList())
         Assert.Equal("", ProgramHost.TakeErrors())
         ProgramHost.UI(Sub() modProfile.DeleteProfile(CShort(iCount)))
     End Sub
