@@ -598,4 +598,17 @@ Public Class ProfileTests
         End Try
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    ' The wizard keeps a network share's leading double backslash and collapses doubled ones
+    ' after it.
+    <Fact>
+    Public Sub WizardKeepsTheLeadingDoubleBackslashOfANetworkShare()
+        Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuFileNewProfile.PerformClick())
+        Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
+        ProgramHost.UI(Sub() w.OptAutomation.Checked = True)
+        FillServerPage(w, "jp share", "\\jpshare\\in", "/")
+        Assert.Equal("\\jpshare\in", ProgramHost.UI(Function() CType(ProgramHost.CallPrivate(w, "GetProfile", 1), modProfile.udtProfileRec).m_sLocalFolder))
+        ProgramHost.UI(Sub() w.btnCancel.PerformClick())
+        WaitDone(oDone)
+    End Sub
 End Class
