@@ -178,6 +178,9 @@ Public Class ProfileTests
         oDone = Post(Sub() gfrm_main.mnuEditProfProps.PerformClick())
         e = WaitShown(Of frmEditProfileProperties)()
         Assert.False(ProgramHost.UI(Function() e.chkSubFolder.Checked))
+        ' A local folder on a network share keeps its leading double backslash.
+        ProgramHost.UI(Sub() e.txtLocalFolder.Text = "\\jpshare\\in")
+        Assert.Equal("\\jpshare\in", ProgramHost.UI(Function() CType(ProgramHost.CallPrivate(e, "GetProfile"), modProfile.udtProfileRec).m_sLocalFolder))
         ProgramHost.UI(Sub() e.cmdCancel.PerformClick())
         WaitDone(oDone)
         Assert.Equal("", ProgramHost.TakeErrors())
