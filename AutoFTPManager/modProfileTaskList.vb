@@ -9,8 +9,9 @@ Module modProfileTaskList
     Private objProfiles() As clsProfileConflict
 
     ''' <summary>
-    ''' Any file that fails to open with IOException is retried without limit, and every other
-    ''' exception goes to the outer handlers, so callers get Nothing rather than an exception.
+    ''' A file that fails to open with IOException, other than a missing file, is retried without
+    ''' limit, and every other exception goes to the outer handlers, so callers get Nothing rather
+    ''' than an exception.
     ''' </summary>
     Public Function GetAutomationProfileList(ByVal sProfileFileName As String, ByVal sProfileFileSep As String) As clsProfileConflict()
         Dim objProfileFile As New cAsyncFile
@@ -29,13 +30,15 @@ Module modProfileTaskList
             Dim objProf As New clsProfileConflict
             Erase objProfiles
 
-            ' Keeps retrying the open for as long as it throws IOException; only a successful open
-            ' leaves this loop.
+            ' Keeps retrying the open for as long as it throws IOException; a missing file goes to
+            ' the error dialog instead.
             Do Until bFileOpened = True
                 Try
                     iFileNumber = CShort(FreeFile())
                     Call objProfileFile.Open(sProfileFileName, IO.FileMode.Open)
                     bFileOpened = True
+                Catch ex As FileNotFoundException
+                    Throw
                 Catch ex As IOException
                     e = ex
                     bFileOpened = False

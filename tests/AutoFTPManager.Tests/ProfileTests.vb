@@ -614,4 +614,15 @@ Public Class ProfileTests
         ProgramHost.UI(Sub() w.btnCancel.PerformClick())
         WaitDone(oDone)
     End Sub
+
+    ' The scheduler's profile list of a missing profile file is reported, not retried forever.
+    <Fact>
+    Public Sub AutomationProfileListOfAMissingFileEnds()
+        Dim oList As Object = "not ended"
+        Dim oThread As New Threading.Thread(Sub() oList = GetAutomationProfileList(Path.Combine(Application.StartupPath, "Data", "jp-missing.WUM"), "?")) With {.IsBackground = True}
+        oThread.Start()
+        Assert.True(oThread.Join(20000))
+        Assert.Null(oList)
+        Assert.Contains("GetAutomationProfileList", ProgramHost.TakeErrors())
+    End Sub
 End Class
