@@ -637,12 +637,14 @@ Public Class frmRemoteFolder
                                                    trvRemote.Focus()
                                                End Sub))
         Catch ex As ThreadAbortException
-            trvRemote.Focus()
-            lblLoading.Hide()
-            Me.cmdOK.Enabled = True
-            tvnExpandNode.EnsureVisible()
-            tvnExpandNode.Expand()
-            trvRemote.SelectedNode = tvnExpandNode
+            trvRemote.Invoke(New MethodInvoker(Sub()
+                                                   trvRemote.Focus()
+                                                   lblLoading.Hide()
+                                                   Me.cmdOK.Enabled = True
+                                                   tvnExpandNode.EnsureVisible()
+                                                   tvnExpandNode.Expand()
+                                                   trvRemote.SelectedNode = tvnExpandNode
+                                               End Sub))
         Catch ex As Exception
             Dim frmBugReport As New frmSendError
             With frmBugReport

@@ -625,4 +625,42 @@ Public Class ProfileTests
         Assert.Null(oList)
         Assert.Contains("GetAutomationProfileList", ProgramHost.TakeErrors())
     End Sub
+
+    ' Stop during an expanded folder's listing ends it; its end touches the controls on their own
+    ' thread only.
+    <Fact>
+    Public Sub RemoteFolderStopEndsAnExpandedFoldersListing()
+        ProgramHost.RemoteFolder("j-profiles-stop")
+        For i As Integer = 1 To 3000
+            Directory.CreateDirectory(Path.Combine(ProgramHost.FtpRoot, "j-profiles-stop", "d" & i))
+        Next
+        Dim oDone As Threading.ManualResetEvent = Post(Sub() gfrm_main.mnuFileQuickConnect.PerformClick())
+        Dim w As frmNewProfileWizard = WaitShown(Of frmNewProfileWizard)()
+        FillServerPage(w, "jp stop", ProgramHost.LocalFolder("stop"), "")
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            Dim oBrowsed As Threading.ManualResetEvent = Post(Sub() w.cmdRemoteBrowse.PerformClick())
+            Dim r As frmRemoteFolder = WaitShown(Of frmRemoteFolder)()
+            Dim oFolder As TreeNode = Nothing
+            Dim dtEnd As Date = Date.Now.AddSeconds(30)
+            While (oFolder Is Nothing OrElse Not ProgramHost.UI(Function() r.cmdOK.Enabled)) AndAlso Date.Now < dtEnd
+                Threading.Thread.Sleep(200)
+                oFolder = ProgramHost.UI(Function() If(r.trvRemote.Nodes.Count = 0, Nothing, r.trvRemote.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "j-profiles-stop")))
+            End While
+            ProgramHost.UI(Sub() oFolder.Expand())
+            While ProgramHost.UI(Function() oFolder.Nodes.Count < 2) AndAlso Date.Now < dtEnd
+                Threading.Thread.Sleep(20)
+            End While
+            ProgramHost.UI(Sub() ProgramHost.CallPrivate(r, "btnWaitCancel_Click", Nothing, EventArgs.Empty))
+            Assert.InRange(ProgramHost.UI(Function() oFolder.Nodes.Count), 2, 2999)
+            Assert.True(ProgramHost.UI(Function() Not r.lblLoading.Visible AndAlso r.cmdOK.Enabled))
+            ProgramHost.UI(Sub() r.cmdCancel.PerformClick())
+            WaitDone(oBrowsed)
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
+        ProgramHost.UI(Sub() w.btnCancel.PerformClick())
+        WaitDone(oDone)
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
