@@ -180,9 +180,9 @@ Partial Friend Class frmScheduler
 			'--------------------------------------------------------------------------------------------------------------------------
 			_txtTime_6.Text = "00"
 			If Not m_bIsModify Then
-				AddTask()
+				If Not AddTask() Then Exit Sub
 			Else
-				ModifyTask()
+				If Not ModifyTask() Then Exit Sub
 			End If
 			' When taskcount is 1, the conflict check is skipped.
 			If taskcount = 1 Then
@@ -615,9 +615,9 @@ out:
 	''' <summary>
 	''' Appends one task to the task file by rewriting the whole file. The first line holds the task
 	''' count. Each later line holds one record, numbered from 1. The second argument to CryptString
-	''' is False when reading a line and True when writing one.
+	''' is False when reading a line and True when writing one. Returns True once the task is written.
 	''' </summary>
-	Private Sub AddTask()
+	Private Function AddTask() As Boolean
 		Dim oTaskFile As New cAsyncFile
 		Try
 			Dim bOpened As Boolean
@@ -629,7 +629,9 @@ out:
 			Dim ff As Integer
 			' The new record is the gathered input plus "?" and the NOTINVOKED state, so a freshly
 			' added task always starts as not yet run.
-			sTempRec = GatherInput(0) & "?" & Trim(Str(modScheduler.SchedulerStates.NOTINVOKED))
+			sTempRec = GatherInput(0)
+			If sTempRec Is Nothing Then Exit Function
+			sTempRec = sTempRec & "?" & Trim(Str(modScheduler.SchedulerStates.NOTINVOKED))
 			CheckSchedulerFileForChange()
 			ff = FreeFile()
 			bOpened = False
@@ -683,6 +685,7 @@ out:
 			' The new record is numbered one past the old count and written last.
 			oTaskFile.PrintLine(CryptString(Trim(Str(iUpperBound + 1)) & "?" & (sTempRec), True))
 			oTaskFile.Close()
+			Return True
 		Catch exc As Exception
 			' Display Error Message
             oTaskFile.Close()
@@ -697,6 +700,6 @@ out:
             End With
 			SendErrObj.ShowDialog()
 		End Try
-	End Sub
+	End Function
 End Class
 End Namespace
