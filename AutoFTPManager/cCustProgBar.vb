@@ -119,9 +119,9 @@ Partial Public Class cCustProgBar
         oBrush.Dispose()
     End Sub
     Private Sub DrawProgressBar(ByVal e As System.Drawing.Graphics)
-        ' Bar width scales Value against Maximum. Example: Width 150, Value 25, Maximum 100 gives
-        ' 37.5, which CInt rounds to 38 pixels.
-        Dim barRect As New Rectangle(0, 0, CInt((Width * m_iValue) / m_iMaximum), Height)
+        ' Bar width scales Value against the span from Minimum to Maximum. Example: Width 150,
+        ' Value 25, Minimum 0, Maximum 100 gives 37.5, which CInt rounds to 38 pixels.
+        Dim barRect As New Rectangle(0, 0, CInt((Width * (m_iValue - m_iMinimum)) / (m_iMaximum - m_iMinimum)), Height)
         Dim barBrush As New SolidBrush(m_FillColor1)
         Dim fillBrush As New System.Drawing.Drawing2D.LinearGradientBrush(barRect, m_FillColor1, m_FillColor2, System.Drawing.Drawing2D.LinearGradientMode.Horizontal)
 
@@ -151,9 +151,9 @@ Partial Public Class cCustProgBar
         If Me.m_bAuto Then
             AutoDrawProgressBar(pe.Graphics)
         Else
-            ' A Value of zero or less gives a zero-width rectangle, and a LinearGradientBrush
-            ' cannot be built on that, so nothing is drawn.
-            If m_iValue > 0 Then
+            ' A Value at or below Minimum gives a zero-width rectangle, and a LinearGradientBrush
+            ' cannot be built on that, so nothing is drawn; nor with no span to scale against.
+            If m_iValue > m_iMinimum And m_iMaximum > m_iMinimum Then
                 DrawProgressBar(pe.Graphics)
             End If
         End If

@@ -1,4 +1,5 @@
 Imports System.Diagnostics
+Imports System.Drawing
 Imports System.IO
 Imports System.Reflection
 Imports System.Threading
@@ -156,6 +157,26 @@ Public Class WindowTests
                     End Try
                 End Using
             End Using
+        End Using
+    End Sub
+
+    ' The progress bar of the waiting panels fills the share of its width that Value takes of the
+    ' span from Minimum to Maximum; with no span it paints no bar.
+    <Fact>
+    Public Sub TheProgressBarFillsValuesShareOfItsSpan()
+        Using oBar As New cCustProgBar, oBitmap As New Bitmap(200, 10)
+            oBar.Size = oBitmap.Size
+            oBar.FillColor1 = Color.Black
+            oBar.FillColor2 = Color.Black
+            oBar.Minimum = 50
+            oBar.Maximum = 150
+            oBar.Value = 100
+            oBar.DrawToBitmap(oBitmap, New Rectangle(Point.Empty, oBitmap.Size))
+            Assert.Equal(Color.Black.ToArgb(), oBitmap.GetPixel(95, 5).ToArgb())
+            Assert.NotEqual(Color.Black.ToArgb(), oBitmap.GetPixel(105, 5).ToArgb())
+            oBar.Minimum = 0
+            oBar.Maximum = 0
+            oBar.DrawToBitmap(oBitmap, New Rectangle(Point.Empty, oBitmap.Size))
         End Using
     End Sub
 End Class
