@@ -314,16 +314,17 @@ Public Class FrmFilesComparator
         If bDirExists = True Then
             addDirsToDownloadList(objDir, objLocalDir)
         End If
-        ' Probes the folder for access. When the folder is in step with the server, the remote
-        ' side is moved back to the parent and listed again, so the caller's state still matches.
+        ' Probes the folder for access; a folder that can't be read is skipped. When the folder is
+        ' in step with the server, the remote side is moved back to the parent and listed again,
+        ' so the caller's state still matches.
         Try
             objLocalDir.GetDirectories("*")
         Catch ex As UnauthorizedAccessException
             If bDirExists Then
                 objFTP.SetFTPParentDirectory()
                 objDir = objFTP.GetDirectoryListing("")
-                Exit Function
             End If
+            Exit Function
         End Try
         For Each dirInfo In objLocalDir.GetDirectories("*")
             If bDirExists Then
