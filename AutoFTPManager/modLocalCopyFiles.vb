@@ -66,7 +66,7 @@ Module modLocalCopyFiles
 	Function modFnFileCopy(ByVal handle As IntPtr, ByVal fromPath As String, ByVal toPath As String, Optional ByVal silent As Boolean = False) As Boolean
 		' fromPath - can be single file or path with wildcard
 		' toPath - can be single file or path but cannot contain wildcard
-		toPath = toPath.Replace("\\", "\")
+		toPath = Left(toPath, 1) & Mid(toPath, 2).Replace("\\", "\") ' a UNC path keeps its leading "\\"
 		Dim flags As FOF = FOF.NOFLAG
 		' NOERRORUI replaces NOFLAG, so copy failures raise no shell dialog and show only in the
 		' return value.
@@ -116,7 +116,7 @@ Module modLocalCopyFiles
 	Function modFnFileMove(ByVal fromPath As String, ByVal toPath As String, Optional ByVal silent As Boolean = False) As Boolean
 		' fromPath - can be single file or path with wildcard
 		' toPath - can be single file or path but cannot contain wildcard
-        toPath = toPath.Replace("\\", "\")
+        toPath = Left(toPath, 1) & Mid(toPath, 2).Replace("\\", "\") ' a UNC path keeps its leading "\\"
         Dim flags As FOF = FOF.NOFLAG
         If silent Then
 			flags = flags Or FOF.SILENT
@@ -133,7 +133,7 @@ Module modLocalCopyFiles
 	''' </summary>
 	Public Function LocalFileDelete(ByVal filepath As String)
 		Dim fileOp As New SHFILEOPSTRUCT
-        filepath = filepath.Replace("\\", "\")
+        filepath = Left(filepath, 1) & Mid(filepath, 2).Replace("\\", "\") ' a UNC path keeps its leading "\\"
         With fileOp
             .wFunc = FO.DELETE
             .fFlags = FOF.ALLOWUNDO Or FOF.NOCONFIRMATION Or FOF.SILENT
