@@ -9,7 +9,8 @@ Namespace AutoFTPManager
 ''' <summary>
 ''' The lookup goes from HKCR\&lt;ext&gt; to its default value, then to that key's DefaultIcon
 ''' value, a "path,index" string. Any failure falls back to icon 0 of shell32.dll, and the last
-''' resort is IntPtr.Zero. The caller owns every returned icon handle.
+''' resort is IntPtr.Zero. The caller owns every returned icon handle; the one of the other size
+''' that ExtractIconEx makes alongside is destroyed here.
 ''' </summary>
 Module modIconFromReg
 
@@ -84,6 +85,7 @@ Module modIconFromReg
                 Else
                     hIconEx = hIconSmall
                 End If
+                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                 Return hIconEx
             Catch ex As Exception
                 Return hNoIcon
@@ -93,6 +95,7 @@ Module modIconFromReg
         If ext.ToUpper = ".EXE" Then
             hLibrary = ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", 2, hIconLarge, hIconSmall, 1)
             If bLarge Then hIconEx = hIconLarge Else hIconEx = hIconSmall
+            DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
             Return hIconEx
         End If
         Try
@@ -103,6 +106,7 @@ Module modIconFromReg
             Try
                 hLibrary = ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", 0, hIconLarge, hIconSmall, 1)
                 If bLarge Then hIconEx = hIconLarge Else hIconEx = hIconSmall
+                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                 Return hIconEx
             Catch exg As Exception
                 mRegKey.Close()
@@ -117,6 +121,7 @@ Module modIconFromReg
             Try
                 hLibrary = ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", 0, hIconLarge, hIconSmall, 1)
                 If bLarge Then hIconEx = hIconLarge Else hIconEx = hIconSmall
+                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                 Return hIconEx
             Catch exh As Exception
                 Return hNoIcon
@@ -135,6 +140,7 @@ Module modIconFromReg
             Try
                 hLibrary = ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", 0, hIconLarge, hIconSmall, 1)
                 If bLarge Then hIconEx = hIconLarge Else hIconEx = hIconSmall
+                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                 Return hIconEx
             Catch exj As Exception
                 Return hNoIcon
@@ -156,6 +162,7 @@ Module modIconFromReg
             ' Only the handle for the requested size is tested. Zero means the file gave no icon
             ' at that index.
             hLibrary = ExtractIconEx(szIconFilenm, iIconIndex, hIconLarge, hIconSmall, 1)
+            DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
             If bLarge = False Then
                 If hIconSmall.ToInt32 <> 0 Then
                     Return hIconSmall
@@ -167,6 +174,7 @@ Module modIconFromReg
                         Else
                             hIconEx = hIconSmall
                         End If
+                        DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                         Return hIconEx
                     Catch inner As Exception
                         Return hNoIcon
@@ -183,6 +191,7 @@ Module modIconFromReg
                         Else
                             hIconEx = hIconSmall
                         End If
+                        DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                         Return hIconEx
                     Catch inner As Exception
                         Return hNoIcon
@@ -198,6 +207,7 @@ Module modIconFromReg
                 Else
                     hIconEx = hIconSmall
                 End If
+                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                 Return hIconEx
             Catch inner As Exception
                 Return hNoIcon
@@ -305,6 +315,7 @@ Module modIconFromReg
                 Else
                     hIconEx = hIconSmall
                 End If
+                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                 Return hIconEx
             Catch ex As Exception
                 Return hNoIcon
@@ -313,6 +324,7 @@ Module modIconFromReg
         If ext.ToUpper = ".EXE" Then
             hLibrary = ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", 2, hIconLarge, hIconSmall, 1)
             If bLarge Then hIconEx = hIconLarge Else hIconEx = hIconSmall
+            DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
             Return hIconEx
         End If
         Try
@@ -325,6 +337,7 @@ Module modIconFromReg
                 Else
                     hIconEx = hIconSmall
                 End If
+                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                 Return hIconEx
             Catch exg As Exception
                 mRegKey.Close()
@@ -341,6 +354,7 @@ Module modIconFromReg
                 Else
                     hIconEx = hIconSmall
                 End If
+                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                 Return hIconEx
             Catch exh As Exception
                 Return hNoIcon
@@ -357,6 +371,7 @@ Module modIconFromReg
             Try
                 hLibrary = ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", 0, hIconLarge, hIconSmall, 1)
                 If bLarge Then hIconEx = hIconLarge Else hIconEx = hIconSmall
+                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                 Return hIconEx
             Catch exj As Exception
                 Return hNoIcon
@@ -375,6 +390,7 @@ Module modIconFromReg
             Dim SplitAux2() As String = Split(SplitAux(1), vbNullChar)
             iIconIndex = CInt(SplitAux2(0))
             hLibrary = ExtractIconEx(szSwapDLL, iIconIndex, hIconLarge, hIconSmall, 1)
+            DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
             If bLarge = False Then
                 If hIconSmall.ToInt32 <> 0 Then
                     Return hIconSmall
@@ -386,6 +402,7 @@ Module modIconFromReg
                         Else
                             hIconEx = hIconSmall
                         End If
+                        DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                         Return hIconEx
                     Catch inner As Exception
                         Return hNoIcon
@@ -402,6 +419,7 @@ Module modIconFromReg
                         Else
                             hIconEx = hIconSmall
                         End If
+                        DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                         Return hIconEx
                     Catch inner As Exception
                         Return hNoIcon
@@ -442,6 +460,7 @@ Module modIconFromReg
                     Dim SplitAux2() As String = Split(SplitAux(1), vbNullChar)
                     iIconIndex = CInt(SplitAux2(0))
                     hLibrary = ExtractIconEx(szSwapDLL, iIconIndex, hIconLarge, hIconSmall, 1)
+                    DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                     If bLarge = False Then
                         If hIconSmall.ToInt32 <> 0 Then
                             Return hIconSmall
@@ -453,6 +472,7 @@ Module modIconFromReg
                                 Else
                                     hIconEx = hIconSmall
                                 End If
+                                DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                                 Return hIconEx
                             Catch inner As Exception
                                 Return hNoIcon
@@ -462,6 +482,7 @@ Module modIconFromReg
                     Else
                         If hIconLarge.ToInt32 <> 0 Then Return hIconLarge
                         hLibrary = ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", 0, hIconLarge, hIconSmall, 1)
+                        DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                         Return hIconLarge
                     End If
                 Else
@@ -472,6 +493,7 @@ Module modIconFromReg
                     Else
                         hIconEx = hIconSmall
                     End If
+                    DestroyIcon(If(bLarge, hIconSmall, hIconLarge))
                     Return hIconEx
                 End If
             Catch ex As Exception
