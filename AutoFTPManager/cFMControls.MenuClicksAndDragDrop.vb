@@ -471,13 +471,14 @@ Partial Public Class cFMControls
                 'This statement starts the drag and drop.
                 Try
                     ' The remote list stops taking drops while its own items are dragged, so they
-                    ' cannot land back on it. It is turned back on when a drop reaches it.
+                    ' cannot land back on it. It is turned back on when the drag ends.
                     lstFMRemote.AllowDrop = False
                 Catch ex As Exception
 
                 End Try
                 ' DoDragDrop blocks until the drag ends.
                 lstFMRemote.DoDragDrop(DragData, DragDropEffects.All)
+                lstFMRemote.AllowDrop = True
             End If
         Catch oExcep As Threading.ThreadAbortException
         Catch oExcep As Exception
@@ -580,6 +581,7 @@ Partial Public Class cFMControls
                     DragData = New System.Windows.Forms.DataObject("Local AFM Format", "From Local")
                     'This statement starts the drag and drop.
                     lstFMLocal.DoDragDrop(DragData, DragDropEffects.All)
+                    lstFMLocal.AllowDrop = True
                 Else
                     lstFMLocal.DoDragDrop(DragData, DragDropEffects.Copy)
                 End If

@@ -166,6 +166,17 @@ Public NotInheritable Class FileManagerHost
                                             End Sub))
     End Sub
 
+    ' Starts a drag of the list's selection as its ItemDrag handler does, and lets it go with
+    ' Escape (a key message posted to Mono's drag loop, which DoDragDrop runs until then).
+    Public Shared Sub DragAndLetGo(ByVal oFM As cFMControls, ByVal oList As ListView)
+        ProgramHost.UI(Sub()
+                           Dim oXplat As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
+                           Dim oMsg As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.Msg")
+                           oList.BeginInvoke(New MethodInvoker(Sub() oXplat.GetMethod("PostMessage", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static, Nothing, {GetType(IntPtr), oMsg, GetType(IntPtr), GetType(IntPtr)}, Nothing).Invoke(Nothing, {oList.Handle, [Enum].ToObject(oMsg, &H100), New IntPtr(Keys.Escape), IntPtr.Zero})))
+                           CallPrivate(oFM, If(oList Is LocalList(oFM), "lstFMLocal_ItemDrag", "lstFMRemote_ItemDrag"), oList, New ItemDragEventArgs(MouseButtons.Left))
+                       End Sub)
+    End Sub
+
     ' Types a new label into the list's in-place editor that BeginEdit opened and ends the edit
     ' as Enter does (Mono's ListView: the editor of its item control, then LabelEditFinished).
     Public Shared Sub TypeLabel(ByVal oList As ListView, ByVal sText As String)

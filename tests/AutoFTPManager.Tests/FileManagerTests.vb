@@ -633,6 +633,10 @@ Public Class FileManagerTests
             ProgramHost.UI(Sub() H.CallPrivate(oFM, "lstFMLocal_DragDrop", oLocal, New DragEventArgs(New DataObject("Remote AFM Format", "From Remote"), 0, 10, 10, DragDropEffects.All, DragDropEffects.Copy)))
             H.WaitTransfer(oFM)
             Assert.Equal("remote r", File.ReadAllText(Path.Combine(sLocal, "r.txt")))
+
+            ' A drag of remote items that is let go leaves the remote list taking drops again.
+            H.DragAndLetGo(oFM, oRemote)
+            Assert.True(ProgramHost.UI(Function() oRemote.AllowDrop))
         Finally
             H.Close(oFM)
         End Try
