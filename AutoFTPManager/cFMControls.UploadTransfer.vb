@@ -245,8 +245,8 @@ Partial Public Class cFMControls
 		Dim iType As Integer
 		Dim iCount As Integer
 
-		' The outer handler swallows everything rethrown inside, except ThreadAbortException,
-		' which the runtime raises again at the end of the handler.
+		' The outer handler logs what is rethrown inside, which ends the remaining entries, except
+		' ThreadAbortException, which the runtime raises again at the end of its handler.
 		Try
 
 			' If the connection fails, neither the deletions nor the uploads run.
@@ -413,8 +413,12 @@ Partial Public Class cFMControls
 			Next
 			m_szUploadFileAborted = ""
 			m_oFrmTransferProgress.ProgressBar1.Value = 100
+		Catch oThrdEx As System.Threading.ThreadAbortException
 		Catch oEx As Exception
-			'just ignore
+			ModFnWriteErrorStatmtToErrorLog(m_sProfileName, "Server return error in uploading file : " & m_szUploadFileAborted & ". Reason : " & oEx.Message)
+			m_oFrmErrorLog.lvErrorLog.Items.Add(m_szUploadFileAborted)
+			m_oFrmErrorLog.lvErrorLog.Items(m_oFrmErrorLog.lvErrorLog.Items.Count - 1).SubItems.Add("Error in uploading file")
+			m_oFrmErrorLog.lvErrorLog.Items(m_oFrmErrorLog.lvErrorLog.Items.Count - 1).SubItems.Add(oEx.Message)
 		End Try
 
 	End Sub
