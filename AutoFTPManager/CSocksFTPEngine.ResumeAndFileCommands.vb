@@ -685,10 +685,13 @@ Partial Public Class CSocksFTPEngine
                             Throw New FtpException(CType(vbObjectError + 512 + Val(sFTPReturnCode), FTPErrors), sFTPError)
                         End Try
                         ' For "/a/b" this changes to "/a", removes "b" and then returns to the
-                        ' saved folder. A name without "/" makes Substring throw, and that is
-                        ' raised as an FtpException.
+                        ' saved folder; a refused RMD is raised once back there. A name without
+                        ' "/" makes Substring throw, and that is raised as an FtpException.
                         sFTPReturnCode = SendCommand("RMD " & sDirName.Substring(sDirName.LastIndexOf("/") + 1), True)
-                        sFTPReturnCode = SendCommand("CWD " & strOldPath, True)
+                        SendCommand("CWD " & strOldPath, True)
+                        If IsFTPError(sFTPReturnCode) Then Throw New FtpException(CType(vbObjectError + 512 + Val(sFTPReturnCode), FTPErrors), sFTPError)
+                        ResetVariables()
+                        Return True
                     Catch ex As System.Exception
                         ResetVariables()
                         Throw New FtpException(CType(vbObjectError + 512 + Val(sFTPReturnCode), FTPErrors), sFTPError)

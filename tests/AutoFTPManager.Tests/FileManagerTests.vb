@@ -853,4 +853,30 @@ Public Class FileManagerTests
         Assert.Equal(-1, ProgramHost.UI(Function() CInt(ProgramHost.CallPrivate(gfrm_main, "checkSpecificEarlierFMTab", sDesc))))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    <Fact>
+    Public Sub DeleteOfARemoteFolderThatTheServerKeepsIsListedAsAnError()
+        Dim sLocal As String = Nothing, sRemote As String = Nothing
+        Dim oFM As cFMControls = H.OpenOnNewFolders("delkept", sLocal, sRemote)
+        Try
+            ' The server refuses to remove a folder from a folder that the user may not write.
+            Process.Start("chmod", "a-w """ & sRemote & """").WaitForExit()
+            Dim sRow As String = Nothing
+            H.SelectItems(oFM, H.RemoteList(oFM), "rsub")
+            H.AnswerMessage("btnYes")
+            H.AnswerMessage("btnYes")
+            ProgramHost.WhenShown(Of frmViewLog)(Sub(f)
+                                                     sRow = f.lvErrorLog.Items.Count & "|" & f.lvErrorLog.Items(0).Text & "|" & f.lvErrorLog.Items(0).SubItems(1).Text
+                                                     H.Click(f, "btnClose")
+                                                 End Sub)
+            H.Key(oFM, H.RemoteList(oFM), Keys.Delete)
+            ProgramHost.WaitAnswered()
+            H.WaitTransfer(oFM)
+            Assert.True(Directory.Exists(Path.Combine(sRemote, "rsub")))
+            Assert.Equal("1|/j-filemgr-delkept/rsub|Error in delete", sRow)
+        Finally
+            H.Close(oFM)
+        End Try
+        Assert.Equal("", ProgramHost.TakeErrors())
+    End Sub
 End Class
