@@ -583,19 +583,17 @@ Public Class clsSynchThreading
                             Return True
                         End If
                         'checking parent child relationship in the remote root folders
+                        ' A folder that only begins like the other one's is no conflict; later
+                        ' running profiles are still checked.
                         If oMetaProfileRec.m_sRemoteFolder.StartsWith(oTMetaProfileRec.m_sRemoteFolder) Then
 
-                            Return IsRemoteFoldersConflicting(oMetaProfileRec.m_sRemoteFolder, oTMetaProfileRec.m_sRemoteFolder)
+                            If IsRemoteFoldersConflicting(oMetaProfileRec.m_sRemoteFolder, oTMetaProfileRec.m_sRemoteFolder) Then Return True
 
                         ElseIf oTMetaProfileRec.m_sRemoteFolder.StartsWith(oMetaProfileRec.m_sRemoteFolder) Then
 
                             If (IsRemoteFoldersConflicting(oTMetaProfileRec.m_sRemoteFolder, oMetaProfileRec.m_sRemoteFolder)) Then
 
                                 Return True
-
-                            Else
-
-                                Return False
 
                             End If
 

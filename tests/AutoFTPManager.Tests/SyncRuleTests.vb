@@ -192,4 +192,23 @@ Public Class SyncRuleTests
         Assert.Null(oSecond.RemoteText("waits.txt"))
         Assert.Equal("", ProgramHost.TakeErrors())
     End Sub
+
+    <Fact>
+    Public Sub AProfileOnTheFolderOfALaterRunningProfileIsTakenAsConflicting()
+        ' Running: one on a remote folder whose name only begins like the new one's, then one on
+        ' the new one's remote folder.
+        Dim oNameBegins As New SyncSite("pre")
+        oNameBegins.Save()
+        Dim oNew As New SyncSite("prefix")
+        Dim oSameFolder As New SyncSite("samefolder")
+        oSameFolder.Profile.m_sRemoteFolder = oNew.RemotePath
+        oSameFolder.Save()
+        oNew.Save()
+        ProgramHost.UI(Sub() frmMain.arUdtSynch = {New udtSynch With {.szSynchProfile = oNameBegins.ProfileName}, New udtSynch With {.szSynchProfile = oSameFolder.ProfileName}})
+        Try
+            Assert.True(ProgramHost.UI(Function() ModuleMain.gfrm_main.objMainSynchThread.checkConflictingProfile(oNew.ProfileName)))
+        Finally
+            ProgramHost.UI(Sub() frmMain.arUdtSynch = Nothing)
+        End Try
+    End Sub
 End Class
