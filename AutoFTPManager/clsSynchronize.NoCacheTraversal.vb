@@ -283,11 +283,12 @@ Partial Public Class clsSynchronize
                 fnCloseSyncronizationFiles()
                 Exit Function
             End If
-            objDir = objFTP.GetDirectoryListing(szcurremotedir)
+            ' A specific sub-folder keeps its own listing, taken above.
+            If szLocalFolder Is Nothing Then objDir = objFTP.GetDirectoryListing(szcurremotedir)
 
 
-            ' The count of items in the remote root is the total that the progress updates below
-            ' count against.
+            ' The count of items in the remote start folder is the total that the progress updates
+            ' below count against.
             m_iToltalRemoteRootItems = objDir.Count()
             m_iCurrentRemoteItem = 0
 
