@@ -207,17 +207,16 @@ Public Class cThreading
                                             Return True
                                         End If
 
-                                        ' The result of IsRemoteFoldersConflicting is returned as
-                                        ' it is, so no later profile pair is examined once one
-                                        ' remote folder starts with the other.
+                                        ' A remote folder that only begins like the other one's
+                                        ' is no clash, and later profile pairs are still examined.
                                         If udtProfile.m_sRemoteFolder.StartsWith(udtCheckProfile.m_sRemoteFolder) Then
-                                            Return IsRemoteFoldersConflicting(udtProfile.m_sRemoteFolder, _
-                                                    udtCheckProfile.m_sRemoteFolder)
+                                            If IsRemoteFoldersConflicting(udtProfile.m_sRemoteFolder, _
+                                                    udtCheckProfile.m_sRemoteFolder) Then Return True
                                         End If
 
                                         If udtCheckProfile.m_sRemoteFolder.StartsWith(udtProfile.m_sRemoteFolder) Then
-                                            Return IsRemoteFoldersConflicting(udtCheckProfile.m_sRemoteFolder, _
-                                                    udtProfile.m_sRemoteFolder)
+                                            If IsRemoteFoldersConflicting(udtCheckProfile.m_sRemoteFolder, _
+                                                    udtProfile.m_sRemoteFolder) Then Return True
                                         End If
 
                                     End If

@@ -267,6 +267,23 @@ Public Class SchedulerRuleTests
         Assert.True(ProgramHost.UI(Function() oThreading.CheckForConflicts(sRunning, {sRunning})))
     End Sub
 
+    ' The <ALL> task's check of every stored pair goes on past a pair whose remote folder only
+    ' begins like the other one's.
+    <Fact>
+    Public Sub AllProfilesConflictOnALaterPairOfNestedRemoteFolders()
+        ProgramHost.Start()
+        ProgramHost.UI(Sub()
+                           For i As Integer = modProfile.GetProfilesCount() To 1 Step -1
+                               modProfile.DeleteProfile(CShort(i))
+                           Next
+                       End Sub)
+        SchedulerHost.NewProfile("j-all a", ProgramHost.LocalFolder("j-all-a"), "/j-all")
+        SchedulerHost.NewProfile("j-all b", ProgramHost.LocalFolder("j-all-b"), "/j-all2")
+        SchedulerHost.NewProfile("j-all c", ProgramHost.LocalFolder("j-all-c"), "/j-all3/in")
+        SchedulerHost.NewProfile("j-all d", ProgramHost.LocalFolder("j-all-d"), "/j-all3")
+        Assert.True(ProgramHost.UI(Function() New cThreading().CheckForConflicts("<ALL>")))
+    End Sub
+
     <Fact>
     Public Sub ReArrangeLeavesTheTasksItKeepsRunningASleepingOneAndTheFinishingCaller()
         Dim oThreading As New cThreading
