@@ -126,6 +126,18 @@ Friend Module ProfileSupport
         Return ProgramHost.UI(Function() gfrm_main.trvProfiles.Nodes(iRoot).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = sName))
     End Function
 
+    ' The remote folder dialog's node of the server's folder of that name, once the dialog's first
+    ' listing has ended: a folder expanded while a listing runs is refused.
+    Function FirstListedFolder(ByVal r As frmRemoteFolder, ByVal sName As String) As TreeNode
+        Dim oFolder As TreeNode = Nothing
+        Dim dtEnd As Date = Date.Now.AddSeconds(30)
+        While (oFolder Is Nothing OrElse CType(FileManagerHost.Field(r, "thdGetHierarchy"), Thread).IsAlive) AndAlso Date.Now < dtEnd
+            Thread.Sleep(200)
+            oFolder = ProgramHost.UI(Function() If(r.trvRemote.Nodes.Count = 0, Nothing, r.trvRemote.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = sName)))
+        End While
+        Return oFolder
+    End Function
+
     ' The stored profile of that name, read back from Data\Profiles.WUM.
     Function StoredProfile(ByVal sName As String) As modProfile.udtProfileRec
         Return ProgramHost.UI(Function() modProfile.ProfileRead(modProfile.GetProfileNameForDesc(sName)))

@@ -90,17 +90,11 @@ Public Class ProfileTests
         Try
             Dim oBrowsed As Threading.ManualResetEvent = Post(Sub() w.cmdRemoteBrowse.PerformClick())
             Dim r As frmRemoteFolder = WaitShown(Of frmRemoteFolder)()
-            Dim oFolder As TreeNode = Nothing
-            Dim dtEnd As Date = Date.Now.AddSeconds(30)
-            ' Until the first listing has ended too: a folder expanded while a listing runs is refused.
-            While (oFolder Is Nothing OrElse CType(FileManagerHost.Field(r, "thdGetHierarchy"), Threading.Thread).IsAlive) AndAlso Date.Now < dtEnd
-                Threading.Thread.Sleep(200)
-                oFolder = ProgramHost.UI(Function() If(r.trvRemote.Nodes.Count = 0, Nothing, r.trvRemote.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "j-profiles-browse")))
-            End While
+            Dim oFolder As TreeNode = FirstListedFolder(r, "j-profiles-browse")
             Assert.NotNull(oFolder)
             ' Expanding the folder lists its sub-folder in place of the placeholder.
             ProgramHost.UI(Sub() oFolder.Expand())
-            dtEnd = Date.Now.AddSeconds(30)
+            Dim dtEnd As Date = Date.Now.AddSeconds(30)
             While ProgramHost.UI(Function() oFolder.Nodes.Count = 0 OrElse oFolder.Nodes(0).Text <> "inner" OrElse Not r.cmdOK.Enabled) AndAlso Date.Now < dtEnd
                 Threading.Thread.Sleep(200)
             End While
@@ -641,13 +635,9 @@ Public Class ProfileTests
         Try
             Dim oBrowsed As Threading.ManualResetEvent = Post(Sub() w.cmdRemoteBrowse.PerformClick())
             Dim r As frmRemoteFolder = WaitShown(Of frmRemoteFolder)()
-            Dim oFolder As TreeNode = Nothing
-            Dim dtEnd As Date = Date.Now.AddSeconds(30)
-            While (oFolder Is Nothing OrElse Not ProgramHost.UI(Function() r.cmdOK.Enabled)) AndAlso Date.Now < dtEnd
-                Threading.Thread.Sleep(200)
-                oFolder = ProgramHost.UI(Function() If(r.trvRemote.Nodes.Count = 0, Nothing, r.trvRemote.Nodes(0).Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = "j-profiles-stop")))
-            End While
+            Dim oFolder As TreeNode = FirstListedFolder(r, "j-profiles-stop")
             ProgramHost.UI(Sub() oFolder.Expand())
+            Dim dtEnd As Date = Date.Now.AddSeconds(30)
             While ProgramHost.UI(Function() oFolder.Nodes.Count < 2) AndAlso Date.Now < dtEnd
                 Threading.Thread.Sleep(20)
             End While
