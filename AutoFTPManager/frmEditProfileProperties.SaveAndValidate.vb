@@ -191,10 +191,7 @@ Partial Friend Class frmEditProfileProperties
             udtProfileTemp.m_sHostName = txtHostName.Text.Trim
             udtProfileTemp.m_sUserName = txtUserName.Text.Trim
             udtProfileTemp.m_sPassWord = txtPassword.Text
-            ' Doubled backslashes after the first character are collapsed, e.g. "C:\\Data\\In"
-            ' becomes "C:\Data\In", while a share's "\\server\share" is kept. Pairs are replaced
-            ' without overlap, so four backslashes become two.
-            udtProfileTemp.m_sLocalFolder = Strings.Left(txtLocalFolder.Text.Trim, 1) & Mid(txtLocalFolder.Text.Trim, 2).Replace("\\", "\")
+            udtProfileTemp.m_sLocalFolder = CollapseDoubledBackslashes(txtLocalFolder.Text.Trim)
             udtProfileTemp.m_sRemoteFolder = txtRemoteFolder.Text.Trim
             ' One trailing slash is removed unless the path is just "/". For example, "/pub/"
             ' becomes "/pub", while "/pub//" becomes "/pub/".

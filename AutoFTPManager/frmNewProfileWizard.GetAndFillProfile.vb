@@ -28,9 +28,7 @@ Partial Public Class frmNewProfileWizard
 				Profile.m_sHostName = txtHostName.Text.Trim
 				Profile.m_sUserName = txtUserName.Text.Trim
 				Profile.m_sPassWord = txtPassword.Text
-				' Doubled backslashes after the first character are collapsed. For example,
-				' "C:\\data\\" becomes "C:\data\", while a share's "\\server\share" is kept.
-				Profile.m_sLocalFolder = Microsoft.VisualBasic.Strings.Left(txtLocalFolder.Text.Trim, 1) & Mid(txtLocalFolder.Text.Trim, 2).Replace("\\", "\")
+				Profile.m_sLocalFolder = CollapseDoubledBackslashes(txtLocalFolder.Text.Trim)
 				Profile.m_sRemoteFolder = txtRemoteFolder.Text.Trim
 				' Only one trailing slash is removed, and a bare "/" is kept as the root. For
 				' example, "/pub/" becomes "/pub", "/" stays "/", and "/pub//" becomes "/pub/".

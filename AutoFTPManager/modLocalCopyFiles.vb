@@ -63,10 +63,18 @@ Module modLocalCopyFiles
 	End Structure
 	
 	
+	''' <summary>
+	''' Doubled backslashes after the first character become one, e.g. "C:\\data\\" becomes "C:\data\",
+	''' while a share's "\\server\share" keeps its leading "\\". Pairs are replaced without overlap.
+	''' </summary>
+	Function CollapseDoubledBackslashes(ByVal sPath As String) As String
+		Return Left(sPath, 1) & Mid(sPath, 2).Replace("\\", "\")
+	End Function
+
 	Function modFnFileCopy(ByVal handle As IntPtr, ByVal fromPath As String, ByVal toPath As String, Optional ByVal silent As Boolean = False) As Boolean
 		' fromPath - can be single file or path with wildcard
 		' toPath - can be single file or path but cannot contain wildcard
-		toPath = Left(toPath, 1) & Mid(toPath, 2).Replace("\\", "\") ' a UNC path keeps its leading "\\"
+		toPath = CollapseDoubledBackslashes(toPath)
 		Dim flags As FOF = FOF.NOFLAG
 		' NOERRORUI replaces NOFLAG, so copy failures raise no shell dialog and show only in the
 		' return value.
@@ -116,7 +124,7 @@ Module modLocalCopyFiles
 	Function modFnFileMove(ByVal fromPath As String, ByVal toPath As String, Optional ByVal silent As Boolean = False) As Boolean
 		' fromPath - can be single file or path with wildcard
 		' toPath - can be single file or path but cannot contain wildcard
-        toPath = Left(toPath, 1) & Mid(toPath, 2).Replace("\\", "\") ' a UNC path keeps its leading "\\"
+        toPath = CollapseDoubledBackslashes(toPath)
         Dim flags As FOF = FOF.NOFLAG
         If silent Then
 			flags = flags Or FOF.SILENT
@@ -133,7 +141,7 @@ Module modLocalCopyFiles
 	''' </summary>
 	Public Function LocalFileDelete(ByVal filepath As String)
 		Dim fileOp As New SHFILEOPSTRUCT
-        filepath = Left(filepath, 1) & Mid(filepath, 2).Replace("\\", "\") ' a UNC path keeps its leading "\\"
+        filepath = CollapseDoubledBackslashes(filepath)
         With fileOp
             .wFunc = FO.DELETE
             .fFlags = FOF.ALLOWUNDO Or FOF.NOCONFIRMATION Or FOF.SILENT
