@@ -609,13 +609,12 @@ Public Class ProfileTests
         WaitDone(oDone)
     End Sub
 
-    ' The scheduler's profile list of a missing profile file is reported, not retried forever.
+    ' The scheduler's profile list of a missing profile file is reported, not retried forever; on
+    ' the UI thread, as the scheduler window asks for it there.
     <Fact>
     Public Sub AutomationProfileListOfAMissingFileEnds()
         Dim oList As Object = "not ended"
-        Dim oThread As New Threading.Thread(Sub() oList = GetAutomationProfileList(Path.Combine(Application.StartupPath, "Data", "jp-missing.WUM"), "?")) With {.IsBackground = True}
-        oThread.Start()
-        Assert.True(oThread.Join(20000))
+        WaitDone(Post(Sub() oList = GetAutomationProfileList(Path.Combine(Application.StartupPath, "Data", "jp-missing.WUM"), "?")), 20)
         Assert.Null(oList)
         Assert.Contains("GetAutomationProfileList", ProgramHost.TakeErrors())
     End Sub
