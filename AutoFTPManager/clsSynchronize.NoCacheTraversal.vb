@@ -361,15 +361,16 @@ Partial Public Class clsSynchronize
 
         'Fetch the levels
         Try
-            ' This call only probes access. When the folder can't be read, an existing remote copy
-            ' is left by going back to the parent first, so the caller stays in step.
+            ' This call only probes access. A folder that can't be read is skipped, and an
+            ' existing remote copy is left by going back to the parent first, so the caller stays
+            ' in step.
             ofldr.GetDirectories("*")
         Catch ex As UnauthorizedAccessException
             If bDirExists = True Then
                 objFTP.SetFTPParentDirectory()
                 objDir = objFTP.GetDirectoryListing("")
-                Exit Function
             End If
+            Exit Function
 
         End Try
 
