@@ -649,10 +649,14 @@ Public Class frmBackupWizard
 
         Catch ex As FtpException
             Me.Cursor = Cursors.Arrow
+            Me.comboRemote.Enabled = True
+            Me.lblWait.Visible = False
             ShowMsgBoxWithOneString(AFM_Message.AFM_Messages.AFM_CONNECT_FAILED, ex.Message, Me)
             Exit Sub
         Catch ex As Exception
             Me.Cursor = Cursors.Arrow
+            Me.comboRemote.Enabled = True
+            Me.lblWait.Visible = False
             Exit Sub
         End Try
     End Sub

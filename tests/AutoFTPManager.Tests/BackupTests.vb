@@ -201,6 +201,7 @@ Public Class BackupTests
         BackupHost.RemoteFile(sRemote & "/z.txt", "z")
         BackupHost.NewProfile("j-backup site ten", ProgramHost.LocalFolder("j-backup-prof10"), sRemote)
         Dim iState As Integer = -1
+        Dim bUsable As Boolean
         BackupHost.OpenFromSiteBackUp()
         ProgramHost.WhenShown(Of frmBackupWizard)(Sub(w) BackupHost.Later(w, Sub()
                                                                                 w.btnNext.PerformClick()
@@ -214,12 +215,21 @@ Public Class BackupTests
                                                                                 w.btnSelectSource.PerformClick()   ' a checked, z.txt not
                                                                                 w.comboRemote.SelectedItem = sRemote & "/a"
                                                                                 iState = w.lstRemote.Items(0).StateImageIndex
+                                                                                ' A folder that the server no longer has is refused,
+                                                                                ' and the folder box stays usable.
+                                                                                w.comboRemote.SelectedItem = sRemote
+                                                                                Directory.Delete(ProgramHost.FtpRoot & sRemote & "/a", True)
+                                                                                w.comboRemote.SelectedItem = sRemote & "/a"
+                                                                                bUsable = w.comboRemote.Enabled AndAlso Not w.lblWait.Visible
                                                                                 w.btnCancel.PerformClick()
                                                                             End Sub))
+        BackupHost.Answer()
         BackupHost.Run(Sub() BackupHost.ClickToolbar(gfrm_main.tbBackup))
         ProgramHost.WaitAnswered()
         Assert.Equal("", ProgramHost.TakeErrors())
         Assert.Equal(1, iState)
+        Assert.Contains("550", BackupHost.TakeMessages())
+        Assert.True(bUsable)
     End Sub
 
     ' Checking a folder by its box keeps a chosen file whose name begins with the folder's name.
