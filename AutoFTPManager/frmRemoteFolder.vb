@@ -328,7 +328,7 @@ Public Class frmRemoteFolder
             If Not objProfileFTP.IsConnected Then
                 Try
                     If Not ConnectToServer() Then
-                        Me.Close()
+                        Me.Invoke(New MethodInvoker(AddressOf Close))
                         Exit Sub
                     End If
                 Catch ex As ThreadAbortException
@@ -337,7 +337,7 @@ Public Class frmRemoteFolder
                         MsgBox(e.Message, MsgBoxStyle.Critical, "Could not connect")
                     End If
                     Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
-                    Me.Close()
+                    Me.Invoke(New MethodInvoker(AddressOf Close))
                     Exit Sub
                 End Try
             End If
@@ -412,19 +412,21 @@ Public Class frmRemoteFolder
                 ' Timeouts are set only before a fresh connect. An engine passed in already
                 ' connected keeps its own settings.
                 objProfileFTP.SetFTPTimeOut(50, 50)
+                ' This runs on the worker thread: the message and the close go to the form's own
+                ' thread.
                 Try
                     If Not ConnectToServer() Then
-                        Me.Close()
+                        Me.Invoke(New MethodInvoker(AddressOf Close))
                         Exit Sub
                     End If
                 Catch ex As ThreadAbortException
                 Catch e As Exception
                     If Not bCancelClicked Then
                         'Cannot connect to server, [|]
-                        ShowMsgBoxWithOneString(AFM_Messages.msg_158_cannot_connect_to_server, e.Message, Me)
+                        Me.Invoke(New MethodInvoker(Sub() ShowMsgBoxWithOneString(AFM_Messages.msg_158_cannot_connect_to_server, e.Message, Me)))
                     End If
                     Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
-                    Me.Close()
+                    Me.Invoke(New MethodInvoker(AddressOf Close))
                     Exit Sub
                 End Try
             End If
@@ -734,7 +736,7 @@ Public Class frmRemoteFolder
             Return False
         Catch ex As FtpException
             'Cannot connect to server, [|]
-            ShowMsgBoxWithOneString(AFM_Messages.msg_158_cannot_connect_to_server, ex.Message, Me)
+            Me.Invoke(New MethodInvoker(Sub() ShowMsgBoxWithOneString(AFM_Messages.msg_158_cannot_connect_to_server, ex.Message, Me)))
             Return False
         Catch ex As Exception
             Dim frmBugReport As New frmSendError

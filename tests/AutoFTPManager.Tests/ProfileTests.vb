@@ -102,6 +102,11 @@ Public Class ProfileTests
             ProgramHost.UI(Sub() r.trvRemote.SelectedNode = oFolder)
             ProgramHost.UI(Sub() r.cmdOK.PerformClick())
             WaitDone(oBrowsed)
+            ' A refused login is reported and the dialog closes, on its own thread.
+            ProgramHost.UI(Sub() w.txtPassword.Text = "wrong")
+            Dim sRefusal As Func(Of String) = Answer()
+            WaitDone(Post(Sub() w.cmdRemoteBrowse.PerformClick()))
+            Assert.Contains("530", sRefusal())
         Finally
             Control.CheckForIllegalCrossThreadCalls = False
         End Try
